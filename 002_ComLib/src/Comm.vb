@@ -550,13 +550,14 @@ Public Class Comm
 
     End Sub
     ''' <summary>
-    ''' Runs on the serial port's event thread. In Bootload mode the raw bytes go to the XModem
-    ''' transfer through DataReceived. Otherwise they become a string, one character per byte.
+    ''' Runs on the serial port's event thread. In Bootload mode, and in FileTransfer mode once
+    ''' XModem has taken the port, the raw bytes go to the XModem transfer through DataReceived.
+    ''' Otherwise they become a string, one character per byte.
     ''' </summary>
     Private Sub serlPort_DataReceived(ByVal sender As Object, ByVal e As System.IO.Ports.SerialDataReceivedEventArgs) Handles serlPort.DataReceived
         Dim strtemp As String
 
-        If portmode = Mode.Bootload Then
+        If portmode = Mode.Bootload Or portmode = Mode.FileTransfer Then
             strtemp = ""
             Dim rcvBuffer(serlPort.BytesToRead) As Byte
             Dim r As Integer = serlPort.Read(rcvBuffer, 0, rcvBuffer.Length)

@@ -1876,7 +1876,7 @@ Public Class GulfStreamCL
                 Catch
                 End Try
                 GlobalData.msgboxtext = "An error occurred while attempting to set time: " + ex.Message
-                GlobalData.displayMsgThread = New Thread(AddressOf oThread2)
+                GlobalData.displayMsgThread = New Thread(oThread2)
                 GlobalData.displayMsgThread.Start()
             End If
         End Try
@@ -3478,7 +3478,7 @@ Public Class GulfStreamCL
                 Catch
                 End Try
                 GlobalData.msgboxtext = "An error occurred while attempting to add a pan: " + ex.Message
-                GlobalData.displayMsgThread = New Thread(AddressOf oThread2)
+                GlobalData.displayMsgThread = New Thread(oThread2)
                 GlobalData.displayMsgThread.Start()
             End If
         End Try
@@ -3600,7 +3600,7 @@ Public Class GulfStreamCL
                 Catch
                 End Try
                 GlobalData.msgboxtext = "An error occurred while attempting to add a device: " + ex.Message
-                GlobalData.displayMsgThread = New Thread(AddressOf oThread2)
+                GlobalData.displayMsgThread = New Thread(oThread2)
                 GlobalData.displayMsgThread.Start()
             End If
             Return (-1)
@@ -3730,7 +3730,7 @@ Public Class GulfStreamCL
                 Catch
                 End Try
                 GlobalData.msgboxtext = "An error occurred while attempting to identify device: " + ex.Message
-                GlobalData.displayMsgThread = New Thread(AddressOf oThread2)
+                GlobalData.displayMsgThread = New Thread(oThread2)
                 GlobalData.displayMsgThread.Start()
             End If
         End Try
@@ -3785,7 +3785,7 @@ Public Class GulfStreamCL
                 Catch
                 End Try
                 GlobalData.msgboxtext = "An error occurred while attempting to delete device: " + ex.Message
-                GlobalData.displayMsgThread = New Thread(AddressOf oThread2)
+                GlobalData.displayMsgThread = New Thread(oThread2)
                 GlobalData.displayMsgThread.Start()
             End If
             Return False
@@ -3829,7 +3829,7 @@ Public Class GulfStreamCL
                     Catch
                     End Try
                     GlobalData.msgboxtext = "The Room could not be added to the project. The maximum number of rooms has been reached. "
-                    GlobalData.displayMsgThread = New Thread(AddressOf oThread2)
+                    GlobalData.displayMsgThread = New Thread(oThread2)
                     GlobalData.displayMsgThread.Start()
                     Return -1
                 End If
@@ -3843,7 +3843,7 @@ Public Class GulfStreamCL
                 Catch
                 End Try
                 GlobalData.msgboxtext = "An error occurred while attempting to add a room: " + ex.Message
-                GlobalData.displayMsgThread = New Thread(AddressOf oThread2)
+                GlobalData.displayMsgThread = New Thread(oThread2)
                 GlobalData.displayMsgThread.Start()
                 Return (-1)
             End If
@@ -3884,7 +3884,7 @@ Public Class GulfStreamCL
                 Catch
                 End Try
                 GlobalData.msgboxtext = "An error occurred while attempting to delete room: " + ex.Message
-                GlobalData.displayMsgThread = New Thread(AddressOf oThread2)
+                GlobalData.displayMsgThread = New Thread(oThread2)
                 GlobalData.displayMsgThread.Start()
             End If
             Return False
@@ -3924,7 +3924,7 @@ Public Class GulfStreamCL
                     Catch
                     End Try
                     GlobalData.msgboxtext = "The Floor could not be added to the project. The maximum number of Floors has been reached. "
-                    GlobalData.displayMsgThread = New Thread(AddressOf oThread2)
+                    GlobalData.displayMsgThread = New Thread(oThread2)
                     GlobalData.displayMsgThread.Start()
                     Return -1
                 End If
@@ -3937,7 +3937,7 @@ Public Class GulfStreamCL
                 Catch
                 End Try
                 GlobalData.msgboxtext = "An error occurred while attempting to add a Floor: " + ex.Message
-                GlobalData.displayMsgThread = New Thread(AddressOf oThread2)
+                GlobalData.displayMsgThread = New Thread(oThread2)
                 GlobalData.displayMsgThread.Start()
                 Return (-1)
             End If
@@ -3983,7 +3983,7 @@ Public Class GulfStreamCL
                 Catch
                 End Try
                 GlobalData.msgboxtext = "An error occurred while attempting to delete Floor: " + ex.Message
-                GlobalData.displayMsgThread = New Thread(AddressOf oThread2)
+                GlobalData.displayMsgThread = New Thread(oThread2)
                 GlobalData.displayMsgThread.Start()
             End If
             Return False
@@ -4046,7 +4046,7 @@ Public Class GulfStreamCL
                     Catch
                     End Try
                     GlobalData.msgboxtext = "The Scene could not be added to the project. The maximum number of Scenes has been reached. "
-                    GlobalData.displayMsgThread = New Thread(AddressOf oThread2)
+                    GlobalData.displayMsgThread = New Thread(oThread2)
                     GlobalData.displayMsgThread.Start()
                     Return -1
                 End If
@@ -4059,7 +4059,7 @@ Public Class GulfStreamCL
                 Catch
                 End Try
                 GlobalData.msgboxtext = "An error occurred while attempting to add a Scene: " + ex.Message
-                GlobalData.displayMsgThread = New Thread(AddressOf oThread2)
+                GlobalData.displayMsgThread = New Thread(oThread2)
                 GlobalData.displayMsgThread.Start()
                 Return (-1)
             End If
@@ -4214,7 +4214,7 @@ Public Class GulfStreamCL
                 Catch
                 End Try
                 GlobalData.msgboxtext = "An error occurred while attempting decodetime: " + ex.Message
-                GlobalData.displayMsgThread = New Thread(AddressOf oThread2)
+                GlobalData.displayMsgThread = New Thread(oThread2)
                 GlobalData.displayMsgThread.Start()
             End If
         End Try
@@ -4347,7 +4347,7 @@ Public Class GulfStreamCL
                 Catch
                 End Try
                 GlobalData.msgboxtext = "An error occurred while attempting dateindst: " + ex.Message
-                GlobalData.displayMsgThread = New Thread(AddressOf oThread2)
+                GlobalData.displayMsgThread = New Thread(oThread2)
                 GlobalData.displayMsgThread.Start()
             End If
         End Try
