@@ -1059,7 +1059,10 @@ namespace Infragistics.Excel
 
 		private static BaseRecord CreateIntegerRecord(ushort row, ushort column, ushort ixfe, object cellValue)
 		{
-			// negative values are written as RK directly
+			// negative values down to -2^29 are written as RK directly; RK holds no smaller whole number
+			if (System.Convert.ToDouble(cellValue) < -(1 << 29))
+				return new NUMBER(row, column, ixfe, System.Convert.ToDouble(cellValue));
+
 			if (System.Convert.ToDouble(cellValue) < 0.0)
 				return new RK(row, column, ixfe, new RKNumber(false, cellValue));
 

@@ -1,0 +1,82 @@
+using System;
+using System.Collections.Generic;
+using System.IO;
+using Infragistics.Excel;
+using OpenMcdf;
+using Xunit;
+
+namespace Controls.Tests
+{
+    public class ExcelWriterTests
+    {
+        // BIFF8 record ids.
+        private static readonly Dictionary<int, string> RecordNames = new Dictionary<int, string>
+        {
+            { 0x0809, "BOF" }, { 0x000A, "EOF" }, { 0x0012, "PROTECT" }, { 0x003D, "WINDOW1" },
+            { 0x0031, "FONT" }, { 0x041E, "FORMAT" }, { 0x00E0, "XF" }, { 0x0293, "STYLE" },
+            { 0x0092, "PALETTE" }, { 0x0085, "BOUNDSHEET" }, { 0x00FC, "SST" }, { 0x00FF, "EXTSST" },
+            { 0x020B, "INDEX" }, { 0x0080, "GUTS" }, { 0x0225, "DEFAULTROWHEIGHT" }, { 0x0055, "DEFCOLWIDTH" },
+            { 0x0200, "DIMENSIONS" }, { 0x0208, "ROW" }, { 0x00FD, "LABELSST" }, { 0x027E, "RK" },
+            { 0x0203, "NUMBER" }, { 0x00D7, "DBCELL" }, { 0x023E, "WINDOW2" }
+        };
+
+        [Fact]
+        public void OneSheetWorkbookIsWrittenAsGlobalsThenTheSheet()
+        {
+            Workbook workbook = new Workbook();
+            Worksheet sheet = workbook.Worksheets.Add("Rooms");
+            sheet.Rows[0].Cells[0].Value = "Kitchen";
+            sheet.Rows[0].Cells[1].Value = 4;
+            sheet.Rows[1].Cells[1].Value = 40.25;
+
+            MemoryStream file = new MemoryStream();
+            BIFF8Writer.WriteWorkbookToStreamEx(workbook, file);
+
+            byte[] stream;
+            using (RootStorage root = RootStorage.Open(new MemoryStream(file.ToArray()), StorageModeFlags.None))
+            using (CfbStream workbookStream = root.OpenStream("Workbook"))
+            {
+                stream = new byte[workbookStream.Length];
+                int read = 0;
+                while (read < stream.Length)
+                    read += workbookStream.Read(stream, read, stream.Length - read);
+            }
+
+            // Zero padding follows the last EOF.
+            List<string> names = new List<string>();
+            List<int> bofPositions = new List<int>();
+            uint sheetPosition = 0;
+            for (int position = 0; position + 4 <= stream.Length && stream[position] + stream[position + 1] != 0; )
+            {
+                int id = BitConverter.ToUInt16(stream, position);
+                names.Add(RecordNames.ContainsKey(id) ? RecordNames[id] : id.ToString("X4"));
+                if (id == 0x0809)
+                    bofPositions.Add(position);
+                if (id == 0x0085)
+                    sheetPosition = BitConverter.ToUInt32(stream, position + 4);
+                position += 4 + BitConverter.ToUInt16(stream, position + 2);
+            }
+
+            Assert.Equal(
+                "BOF PROTECT WINDOW1 FONT*4 FORMAT*8 XF*21 STYLE*6 PALETTE BOUNDSHEET SST EXTSST EOF " +
+                "BOF INDEX GUTS DEFAULTROWHEIGHT PROTECT DEFCOLWIDTH DIMENSIONS ROW*2 LABELSST RK NUMBER DBCELL WINDOW2 EOF",
+                Runs(names));
+            Assert.Equal((uint)bofPositions[1], sheetPosition);
+        }
+
+        // The names with a repeat count where a record follows itself: "FONT*4".
+        private static string Runs(List<string> names)
+        {
+            List<string> runs = new List<string>();
+            for (int i = 0; i < names.Count; )
+            {
+                int n = 1;
+                while (i + n < names.Count && names[i + n] == names[i])
+                    n++;
+                runs.Add(n == 1 ? names[i] : names[i] + "*" + n);
+                i += n;
+            }
+            return string.Join(" ", runs);
+        }
+    }
+}
