@@ -23,6 +23,12 @@ Public Class Comm
     Private SendObj As Send        'object to be sent over serial port 
      
     Private AppClosing As Boolean = False
+    ''' <summary>
+    ''' True under Mono, whose SerialPort has no ReceivedBytesThreshold and never raises
+    ''' DataReceived; there PollPort reads the port instead.
+    ''' </summary>
+    Public Shared ReadOnly OnMono As Boolean = Type.GetType("Mono.Runtime") IsNot Nothing
+    Private PollThread As System.Threading.Thread
     Private ReceivedData As Boolean = False  'returns true if the system receives data from the zumlink 
     Private SysType As Integer       'sets/checks the type of system version 1 or 0 - serial port formats are different 
     Private BoolSunriseCalc As Boolean = False  'sets/checks to see if the zmdm performed a sunrise calculation 
@@ -128,6 +134,11 @@ Public Class Comm
                 ' Drops bytes that arrived before opening so the first reply is not mixed with
                 ' them.
                 serlPort.DiscardInBuffer() 'discard the rubbish that comes in there 
+                If OnMono AndAlso PollThread Is Nothing Then
+                    PollThread = New System.Threading.Thread(AddressOf PollPort)
+                    PollThread.IsBackground = True
+                    PollThread.Start()
+                End If
             End If
         Catch ex As Exception  'there was a problem opening the serial port 
             ' Open failures are swallowed; callers check IsOpen to see whether it worked.
@@ -288,7 +299,7 @@ Public Class Comm
         serlPort.WriteTimeout = 2000
         ' A threshold of 1 raises DataReceived for as little as one byte, so a reply can arrive
         ' split over several events.
-        serlPort.ReceivedBytesThreshold = 1
+        If Not OnMono Then serlPort.ReceivedBytesThreshold = 1
         portmode = JalreLix.Communications.FileTransfer.Mode.Communication
     End Sub
 
@@ -548,6 +559,19 @@ Public Class Comm
 
     Private Sub serlPort_Disposed(ByVal sender As Object, ByVal e As System.EventArgs) Handles serlPort.Disposed
 
+    End Sub
+    ''' <summary>
+    ''' Started by OpenPort under Mono only: hands what arrives to serlPort_DataReceived, as the
+    ''' DataReceived event does on Windows, until Dispose.
+    ''' </summary>
+    Private Sub PollPort()
+        Do Until AppClosing
+            Try
+                If serlPort.IsOpen AndAlso serlPort.BytesToRead > 0 Then serlPort_DataReceived(serlPort, Nothing)
+            Catch ex As Exception
+            End Try
+            System.Threading.Thread.Sleep(10)
+        Loop
     End Sub
     ''' <summary>
     ''' Runs on the serial port's event thread. In Bootload mode, and in FileTransfer mode once

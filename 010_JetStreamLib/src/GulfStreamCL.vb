@@ -480,7 +480,7 @@ Public Class GulfStreamCL
         Me.syscomm.BaudRate = Me.prjSettObj.CommBaud
         Me.syscomm.CommPort = Me.prjSettObj.Port
         Me.syscomm.serport.Handshake = Handshake.None
-        Me.syscomm.serport.ReceivedBytesThreshold = 1
+        If Not Comm.OnMono Then Me.syscomm.serport.ReceivedBytesThreshold = 1
         Me.syscomm.serport.RtsEnable = True
         Me.syscomm.OpenPort()
         Me.syscomm.TestConnection()
@@ -886,7 +886,7 @@ Public Class GulfStreamCL
         Dim bodylength As Integer
         Dim mbits As Integer
         Dim lbits As Integer
-        Dim hex As String
+        Dim hexstr As String
         Dim tapratemask As Integer
         Dim tempsend As Send
 
@@ -905,42 +905,42 @@ Public Class GulfStreamCL
                 tapratemask = Me.DeviceList.Item(deviceID).DimRate
                 mbits = tapratemask >> 8
                 lbits = tapratemask Mod 256
-                hex = CStr(Hex(mbits))
-                body = body & AddZeroes(hex.ToString, 2)
+                hexstr = CStr(Hex(mbits))
+                body = body & AddZeroes(hexstr.ToString, 2)
 
-                hex = CStr(Hex(lbits))
-                body = body & AddZeroes(hex.ToString, 2)
+                hexstr = CStr(Hex(lbits))
+                body = body & AddZeroes(hexstr.ToString, 2)
 
 
                 tapratemask = Me.DeviceList.Item(deviceID).SoftRateOn
                 mbits = tapratemask >> 8
                 lbits = tapratemask Mod 256
 
-                hex = CStr(Hex(mbits))
-                body = body & AddZeroes(hex.ToString, 2)
+                hexstr = CStr(Hex(mbits))
+                body = body & AddZeroes(hexstr.ToString, 2)
 
-                hex = CStr(Hex(lbits))
-                body = body & AddZeroes(hex.ToString, 2)
+                hexstr = CStr(Hex(lbits))
+                body = body & AddZeroes(hexstr.ToString, 2)
 
 
                 tapratemask = Me.DeviceList.Item(deviceID).SoftRateOff
                 mbits = tapratemask >> 8
                 lbits = tapratemask Mod 256
 
-                hex = CStr(Hex(mbits))
-                body = body & AddZeroes(hex.ToString, 2)
+                hexstr = CStr(Hex(mbits))
+                body = body & AddZeroes(hexstr.ToString, 2)
 
-                hex = CStr(Hex(lbits))
-                body = body & AddZeroes(hex.ToString, 2)
+                hexstr = CStr(Hex(lbits))
+                body = body & AddZeroes(hexstr.ToString, 2)
 
                 tapratemask = Me.DeviceList.Item(deviceID).Timeout
                 mbits = tapratemask >> 8
                 lbits = tapratemask Mod 256
-                hex = CStr(Hex(mbits))
-                body = body & AddZeroes(hex.ToString, 2)
+                hexstr = CStr(Hex(mbits))
+                body = body & AddZeroes(hexstr.ToString, 2)
 
-                hex = CStr(Hex(lbits))
-                body = body & AddZeroes(hex.ToString, 2)
+                hexstr = CStr(Hex(lbits))
+                body = body & AddZeroes(hexstr.ToString, 2)
 
 
                 ' The flag bits are: 1 dimmer, 2 soft on, 4 soft off, 8 double tap, 16 keypad
@@ -978,11 +978,11 @@ Public Class GulfStreamCL
                 Dim tempbyte As Byte = CByte(lbits)
                 mbits = 0
                 lbits = tempbyte
-                hex = CStr(Hex(mbits))
-                body = body & AddZeroes(hex.ToString, 2)
+                hexstr = CStr(Hex(mbits))
+                body = body & AddZeroes(hexstr.ToString, 2)
 
-                hex = CStr(Hex(lbits))
-                body = body & AddZeroes(hex.ToString, 2)
+                hexstr = CStr(Hex(lbits))
+                body = body & AddZeroes(hexstr.ToString, 2)
 
 
                 ' A device's FloorID and RoomID are indexes into FloorList and RoomList. The
@@ -1013,11 +1013,11 @@ Public Class GulfStreamCL
                 mbits = Me.DeviceList.Item(deviceID).DeviceID >> 8
 
                 lbits = Me.DeviceList.Item(deviceID).DeviceID Mod 256
-                hex = CStr(Hex(mbits))
-                body = body & AddZeroes(hex.ToString, 2)
+                hexstr = CStr(Hex(mbits))
+                body = body & AddZeroes(hexstr.ToString, 2)
 
-                hex = CStr(Hex(lbits))
-                body = body & AddZeroes(hex.ToString, 2)
+                hexstr = CStr(Hex(lbits))
+                body = body & AddZeroes(hexstr.ToString, 2)
 
                 ' The count sent is the larger of numDevices and the highest DeviceID. When
                 ' numDevices is the smaller, it is raised to that ID, so in this class it only
@@ -1030,11 +1030,11 @@ Public Class GulfStreamCL
                     lbits = Me.MaxDeviceCount Mod 256
                     Me.prjSettObj.numDevices = Me.MaxDeviceCount
                 End If
-                hex = CStr(Hex(mbits))
-                body = body & AddZeroes(hex.ToString, 2)
+                hexstr = CStr(Hex(mbits))
+                body = body & AddZeroes(hexstr.ToString, 2)
 
-                hex = CStr(Hex(lbits))
-                body = body & AddZeroes(hex.ToString, 2)
+                hexstr = CStr(Hex(lbits))
+                body = body & AddZeroes(hexstr.ToString, 2)
 
             ' The device name is a fixed 32-character field, cut or space-padded before StrToHex.
             Case 7
@@ -1100,12 +1100,12 @@ Public Class GulfStreamCL
 
         lbits = cluster Mod 256
 
-        ' The cluster is written as 0x plus four hex digits, high byte first: cluster 266 becomes
+        ' The cluster is written as 0x plus four hexstr digits, high byte first: cluster 266 becomes
         ' 0x010A.
         Dim strclusterbits As String = AddZeroes(Hex(mbits), 2) & AddZeroes(Hex(lbits), 2)
         strclusterbits = "0x" & strclusterbits
-        ' The length is counted in bytes at two hex digits each, so every field appended to body
-        ' must be whole hex bytes.
+        ' The length is counted in bytes at two hexstr digits each, so every field appended to body
+        ' must be whole hexstr bytes.
         bodylength = body.Length / 2
         Dim routestr As String
         tempsend.Command = "sendUnicast " & tempid & " 1 1 " & strclusterbits & " {" & body & "} " & bodylength.ToString & " " & vbCr

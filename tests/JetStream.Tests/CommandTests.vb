@@ -1,0 +1,48 @@
+Imports System.IO
+Imports System.Threading
+Imports JetStream_Lib
+
+''' <summary>
+''' The commands that GulfStreamCL builds and queues, as the gateway stand-in receives them.
+''' </summary>
+Public Class CommandTests
+
+    <Fact>
+    Public Sub DeviceConfigurationGoesOutAsUnicastOnCluster5WithIts24ByteBody()
+        Using gateway As New ConnectionTests.StandIn("--devices dimmer --joined")
+            Dim gulfstream As GulfStreamCL = ConnectionTests.Connect(gateway.Port)
+            Dim index As Integer = gulfstream.AddDevice("0x1001", "000D6F00004A5301", 0, True, "1.4", True)
+            With gulfstream.DeviceList(index)
+                .MinLevel = 10
+                .DimRate = 300
+                .Timeout = 0
+                .FloorID = -1
+                .RoomID = -1
+                .LEDDayOn = 10
+                .LEDDayOff = 2
+                .LEDNightOn = 5
+                .LEDNightOff = 1
+                .BacklightOn = 8
+                .BacklightOff = 0
+            End With
+            gulfstream.SendDevice(index, 5)
+
+            ' preset 100, minimum 10, dim rate 300, soft rates 2 and 2, no timeout, flags dimmer +
+            ' soft on + soft off, no floor or room, the six LED levels, DeviceID 1, one device.
+            Dim expected As String = "sendUnicast 0x1001 1 1 0x0005 {640A012C000200020000000700000A020501080000010001} 24 "
+            Assert.True(WaitForLog(gateway, expected), File.ReadAllText(Path.Combine(gateway.folder, "controller.log")))
+            gulfstream.Dispose()
+        End Using
+    End Sub
+
+    Private Shared Function WaitForLog(ByVal gateway As ConnectionTests.StandIn, ByVal text As String) As Boolean
+        For i As Integer = 1 To 50
+            Using reader As New StreamReader(New FileStream(Path.Combine(gateway.folder, "controller.log"), FileMode.Open, FileAccess.Read, FileShare.ReadWrite))
+                If reader.ReadToEnd().Contains(text) Then Return True
+            End Using
+            Thread.Sleep(100)
+        Next
+        Return False
+    End Function
+
+End Class

@@ -1,0 +1,113 @@
+Imports System.Diagnostics
+Imports System.IO
+Imports System.Threading
+Imports JetStream_Lib
+
+''' <summary>
+''' The link to the gateway (010 GulfStreamCL over 002 Comm) against the gateway stand-in of
+''' stubs/controller, which these tests start and stop through its start.sh. Under Mono the test
+''' run needs LD_PRELOAD of the stand-in's modem-line library (start.sh --lib prints its path).
+''' </summary>
+Public Class ConnectionTests
+
+    <Fact>
+    Public Sub SystemConnectEndsConnectedAfterTheHardwareInfoReply()
+        Using gateway As New StandIn("")
+            Dim gulfstream As GulfStreamCL = Connect(gateway.Port)
+            Assert.True(gulfstream.Connected)
+            gulfstream.Dispose()
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub QueuedWriteComesBackAcknowledged()
+        Using gateway As New StandIn("--devices dimmer --joined")
+            Dim gulfstream As GulfStreamCL = Connect(gateway.Port)
+            Dim received As New Text.StringBuilder
+            Dim acknowledged As New ManualResetEvent(False)
+            ' The ACK (command id 65535) of cluster 37 (identify) from the stand-in's first device.
+            Dim ack As String = "^" & Chr(12) & " 0x1001 0001  0002  00FFFF  0000 " & Chr(0) & Chr(37) & vbCrLf
+            AddHandler gulfstream.receivedQhandler,
+                Sub(text As String)
+                    SyncLock received
+                        received.Append(text)
+                        If received.ToString().Contains(ack) Then acknowledged.Set()
+                    End SyncLock
+                End Sub
+            Dim device As Integer = gulfstream.AddDevice("0x1001", "000D6F00004A5301", 0, True, "1.4", True)
+            gulfstream.IdentifyDevice(device)
+            Assert.True(acknowledged.WaitOne(5000), "no ACK among: " & received.ToString())
+            gulfstream.Dispose()
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ProbeOnAPortWithNothingBehindItEndsNotConnected()
+        Dim folder As String = NewFolder()
+        Dim silent As Process = Process.Start(New ProcessStartInfo("socat", "pty,raw,echo=0,link=" & folder & "/tty ""SYSTEM:cat >/dev/null""") With {.UseShellExecute = False})
+        Try
+            For i As Integer = 1 To 50
+                If File.Exists(folder & "/tty") Then Exit For
+                Thread.Sleep(100)
+            Next
+            Dim gulfstream As GulfStreamCL = Connect(folder & "/tty")
+            Assert.False(gulfstream.Connected)
+            gulfstream.Dispose()
+        Finally
+            silent.Kill()
+            silent.WaitForExit()
+            Directory.Delete(folder, True)
+        End Try
+    End Sub
+
+    Friend Shared Function Connect(ByVal port As String) As GulfStreamCL
+        Dim gulfstream As New GulfStreamCL()
+        gulfstream.Init()
+        gulfstream.AutoConnect = False
+        gulfstream.prjSettObj.Port = port
+        gulfstream.prjSettObj.CommBaud = "115200"
+        gulfstream.SystemConnect()
+        Return gulfstream
+    End Function
+
+    Friend Shared Function NewFolder() As String
+        Dim folder As String = Path.Combine(Path.GetTempPath(), "jetstream-" & Guid.NewGuid().ToString("N"))
+        Directory.CreateDirectory(folder)
+        Return folder
+    End Function
+
+    ''' <summary>The stand-in, started by start.sh in a folder of its own and stopped on Dispose.</summary>
+    Friend NotInheritable Class StandIn
+        Implements IDisposable
+
+        Public ReadOnly Port As String
+        Public ReadOnly folder As String = NewFolder()
+
+        Public Sub New(ByVal options As String)
+            Port = Script("--dir " & folder & " " & options).Trim()
+        End Sub
+
+        Public Sub Dispose() Implements IDisposable.Dispose
+            Script("--dir " & folder & " --stop")
+            Directory.Delete(folder, True)
+        End Sub
+
+        Private Shared Function Script(ByVal arguments As String) As String
+            Dim directory As New DirectoryInfo(AppDomain.CurrentDomain.BaseDirectory)
+            While Not File.Exists(Path.Combine(directory.FullName, "stubs", "controller", "start.sh"))
+                directory = directory.Parent
+            End While
+            Dim start As New ProcessStartInfo("bash", """" & Path.Combine(directory.FullName, "stubs", "controller", "start.sh") & """ " & arguments)
+            start.UseShellExecute = False
+            start.RedirectStandardOutput = True
+            start.RedirectStandardError = True
+            Using run As Process = Process.Start(start)
+                Dim output As String = run.StandardOutput.ReadToEnd()
+                run.StandardError.ReadToEnd()
+                run.WaitForExit()
+                Return output
+            End Using
+        End Function
+    End Class
+
+End Class
