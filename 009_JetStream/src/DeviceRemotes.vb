@@ -60,7 +60,7 @@ Public Class DeviceRemotes
         Else
             If gulfstreamcl.DeviceList(CurrentDevice).remoteDeviceList(num) IsNot Nothing Then
                 Dim addrs As String = gulfstreamcl.DeviceList(CurrentDevice).remoteDeviceList(num)
-                Dim devID As Integer = gulfstreamcl.getDeviceID(addrs)
+                Dim devID As Integer = gulfstreamcl.getDeviceID(addrs, 1)
                 Dim nametoset As String
                 ' A negative ID means the address matches no known device, so only the address is
                 ' shown.

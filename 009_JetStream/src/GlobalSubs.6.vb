@@ -6,69 +6,68 @@ Partial Module GlobalSubs
     ''' </summary>
     Public Sub FillTableTopForm(ByVal intdevicenum As Integer, ByVal button As Integer)
        
-        With GlobalData
             'device info
-            .tableTopForm.DevNameTB.Text = .gulfstreamcl.DeviceList(intdevicenum).Name
-            .tableTopForm.devIDTB.Text = .gulfstreamcl.DeviceList(intdevicenum).DeviceID
-            .tableTopForm.macTB.Text = .gulfstreamcl.DeviceList(intdevicenum).EmberID
-            .tableTopForm.shortIDTB.Text = .gulfstreamcl.DeviceList(intdevicenum).MakoID
+            GlobalData.tableTopForm.DevNameTB.Text = GlobalData.gulfstreamcl.DeviceList(intdevicenum).Name
+            GlobalData.tableTopForm.devIDTB.Text = GlobalData.gulfstreamcl.DeviceList(intdevicenum).DeviceID
+            GlobalData.tableTopForm.macTB.Text = GlobalData.gulfstreamcl.DeviceList(intdevicenum).EmberID
+            GlobalData.tableTopForm.shortIDTB.Text = GlobalData.gulfstreamcl.DeviceList(intdevicenum).MakoID
             ' Type codes with no name in DevType give Nothing here rather than an error.
-            .tableTopForm.DevTypeBox.Text = DevType(.gulfstreamcl.DeviceList(intdevicenum).Type)
+            GlobalData.tableTopForm.DevTypeBox.Text = DevType(GlobalData.gulfstreamcl.DeviceList(intdevicenum).Type)
 
             ' The replace button is shown only in replace mode and hidden otherwise, so a form
             ' reused across modes never keeps a stale state.
-            If .ReplaceMode Then
-                .tableTopForm.replaceBtn.Visible = True
+            If GlobalData.ReplaceMode Then
+                GlobalData.tableTopForm.replaceBtn.Visible = True
             Else
-                .tableTopForm.replaceBtn.Visible = False
+                GlobalData.tableTopForm.replaceBtn.Visible = False
             End If
 
             ' The device ID can be edited only in advanced debug mode.
-            If .AdvancedDebugMode Then
-                .tableTopForm.devIDTB.ReadOnly = False
+            If GlobalData.AdvancedDebugMode Then
+                GlobalData.tableTopForm.devIDTB.ReadOnly = False
             Else
-                .tableTopForm.devIDTB.ReadOnly = True
+                GlobalData.tableTopForm.devIDTB.ReadOnly = True
             End If
 
             ' A device already set to send third party stays enabled so the user can clear it.
             ' Otherwise the box is unchecked and enabled only if a third party update exists.
-            If .gulfstreamcl.DeviceList(intdevicenum).SendThirdParty Then
-                .tableTopForm.sendthirdpartyCB.Checked = True
-                .tableTopForm.sendthirdpartyCB.Enabled = True
+            If GlobalData.gulfstreamcl.DeviceList(intdevicenum).SendThirdParty Then
+                GlobalData.tableTopForm.sendthirdpartyCB.Checked = True
+                GlobalData.tableTopForm.sendthirdpartyCB.Enabled = True
             Else
-                .tableTopForm.sendthirdpartyCB.Checked = False
+                GlobalData.tableTopForm.sendthirdpartyCB.Checked = False
                 If ThirdPartyUpdateExists() Then
-                    .tableTopForm.sendthirdpartyCB.Enabled = True
+                    GlobalData.tableTopForm.sendthirdpartyCB.Enabled = True
                 Else
-                    .tableTopForm.sendthirdpartyCB.Enabled = False
+                    GlobalData.tableTopForm.sendthirdpartyCB.Enabled = False
                 End If
             End If
 
             ' The device is fetched only when connected and the device is captured. And evaluates
             ' both sides, so DeviceList(intdevicenum) is read even when not connected.
-            If .gulfstreamcl.Connected And .gulfstreamcl.DeviceList(intdevicenum).Captured Then
-                .gulfstreamcl.GetDevice(intdevicenum, 27)
+            If GlobalData.gulfstreamcl.Connected And GlobalData.gulfstreamcl.DeviceList(intdevicenum).Captured Then
+                GlobalData.gulfstreamcl.GetDevice(intdevicenum, 27)
             End If
             ' The selected button is stored on the form before the event section fills its combos.
-            .tableTopForm.CurrentButton = button
+            GlobalData.tableTopForm.CurrentButton = button
 
             'event info...
-            If .gulfstreamcl.DeviceList(intdevicenum).buttonList(button).tap.BtnAction < 7 Then
-                .tableTopForm.FillDeviceCombo()
-                .tableTopForm.loadRB.Checked = True
-                .tableTopForm.toggleGB.Visible = False
+            If GlobalData.gulfstreamcl.DeviceList(intdevicenum).buttonList(button).tap.BtnAction < 7 Then
+                GlobalData.tableTopForm.FillDeviceCombo()
+                GlobalData.tableTopForm.loadRB.Checked = True
+                GlobalData.tableTopForm.toggleGB.Visible = False
             ' Actions 0 to 6 are loads shown through the device combo. Actions 7 and up are
             ' scenes, which also show the toggle/activate choice.
-            ElseIf .gulfstreamcl.DeviceList(intdevicenum).buttonList(button).tap.BtnAction > 6 Then
-                .tableTopForm.FillSceneCombo()
-                .tableTopForm.sceneRB.Checked = True
-                .tableTopForm.toggleGB.Visible = True
+            ElseIf GlobalData.gulfstreamcl.DeviceList(intdevicenum).buttonList(button).tap.BtnAction > 6 Then
+                GlobalData.tableTopForm.FillSceneCombo()
+                GlobalData.tableTopForm.sceneRB.Checked = True
+                GlobalData.tableTopForm.toggleGB.Visible = True
                 ' Only the scene branch sets toggleBtn or activateBtn. A load action leaves both
                 ' as they were and hides their group.
-                If .gulfstreamcl.DeviceList(intdevicenum).buttonList(button).tap.Toggle Then
-                    .tableTopForm.toggleBtn.Checked = True
+                If GlobalData.gulfstreamcl.DeviceList(intdevicenum).buttonList(button).tap.Toggle Then
+                    GlobalData.tableTopForm.toggleBtn.Checked = True
                 Else
-                    .tableTopForm.activateBtn.Checked = True
+                    GlobalData.tableTopForm.activateBtn.Checked = True
                 End If
             End If
 
@@ -77,87 +76,86 @@ Partial Module GlobalSubs
             ' to 7 matches no case and leaves the images as they were.
             Select Case button
                 Case 0
-                    .tableTopForm.Button1.Appearance.ImageBackground = My.Resources.button2
-                    .tableTopForm.Button2.Appearance.ImageBackground = My.Resources.button
-                    .tableTopForm.Button3.Appearance.ImageBackground = My.Resources.button
-                    .tableTopForm.Button4.Appearance.ImageBackground = My.Resources.button
-                    .tableTopForm.Button5.Appearance.ImageBackground = My.Resources.button
-                    .tableTopForm.Button6.Appearance.ImageBackground = My.Resources.button
-                    .tableTopForm.Button8.Appearance.ImageBackground = My.Resources.button
-                    .tableTopForm.Button7.Appearance.ImageBackground = My.Resources.button
+                    GlobalData.tableTopForm.Button1.Appearance.ImageBackground = My.Resources.button2
+                    GlobalData.tableTopForm.Button2.Appearance.ImageBackground = My.Resources.button
+                    GlobalData.tableTopForm.Button3.Appearance.ImageBackground = My.Resources.button
+                    GlobalData.tableTopForm.Button4.Appearance.ImageBackground = My.Resources.button
+                    GlobalData.tableTopForm.Button5.Appearance.ImageBackground = My.Resources.button
+                    GlobalData.tableTopForm.Button6.Appearance.ImageBackground = My.Resources.button
+                    GlobalData.tableTopForm.Button8.Appearance.ImageBackground = My.Resources.button
+                    GlobalData.tableTopForm.Button7.Appearance.ImageBackground = My.Resources.button
 
                 Case 1
-                    .tableTopForm.Button1.Appearance.ImageBackground = My.Resources.button
-                    .tableTopForm.Button2.Appearance.ImageBackground = My.Resources.button2
-                    .tableTopForm.Button3.Appearance.ImageBackground = My.Resources.button
-                    .tableTopForm.Button4.Appearance.ImageBackground = My.Resources.button
-                    .tableTopForm.Button5.Appearance.ImageBackground = My.Resources.button
-                    .tableTopForm.Button6.Appearance.ImageBackground = My.Resources.button
-                    .tableTopForm.Button8.Appearance.ImageBackground = My.Resources.button
-                    .tableTopForm.Button7.Appearance.ImageBackground = My.Resources.button
+                    GlobalData.tableTopForm.Button1.Appearance.ImageBackground = My.Resources.button
+                    GlobalData.tableTopForm.Button2.Appearance.ImageBackground = My.Resources.button2
+                    GlobalData.tableTopForm.Button3.Appearance.ImageBackground = My.Resources.button
+                    GlobalData.tableTopForm.Button4.Appearance.ImageBackground = My.Resources.button
+                    GlobalData.tableTopForm.Button5.Appearance.ImageBackground = My.Resources.button
+                    GlobalData.tableTopForm.Button6.Appearance.ImageBackground = My.Resources.button
+                    GlobalData.tableTopForm.Button8.Appearance.ImageBackground = My.Resources.button
+                    GlobalData.tableTopForm.Button7.Appearance.ImageBackground = My.Resources.button
 
                 Case 2
-                    .tableTopForm.Button1.Appearance.ImageBackground = My.Resources.button
-                    .tableTopForm.Button2.Appearance.ImageBackground = My.Resources.button
-                    .tableTopForm.Button3.Appearance.ImageBackground = My.Resources.button2
-                    .tableTopForm.Button4.Appearance.ImageBackground = My.Resources.button
-                    .tableTopForm.Button5.Appearance.ImageBackground = My.Resources.button
-                    .tableTopForm.Button6.Appearance.ImageBackground = My.Resources.button
-                    .tableTopForm.Button8.Appearance.ImageBackground = My.Resources.button
-                    .tableTopForm.Button7.Appearance.ImageBackground = My.Resources.button
+                    GlobalData.tableTopForm.Button1.Appearance.ImageBackground = My.Resources.button
+                    GlobalData.tableTopForm.Button2.Appearance.ImageBackground = My.Resources.button
+                    GlobalData.tableTopForm.Button3.Appearance.ImageBackground = My.Resources.button2
+                    GlobalData.tableTopForm.Button4.Appearance.ImageBackground = My.Resources.button
+                    GlobalData.tableTopForm.Button5.Appearance.ImageBackground = My.Resources.button
+                    GlobalData.tableTopForm.Button6.Appearance.ImageBackground = My.Resources.button
+                    GlobalData.tableTopForm.Button8.Appearance.ImageBackground = My.Resources.button
+                    GlobalData.tableTopForm.Button7.Appearance.ImageBackground = My.Resources.button
 
                 Case 3
-                    .tableTopForm.Button1.Appearance.ImageBackground = My.Resources.button
-                    .tableTopForm.Button2.Appearance.ImageBackground = My.Resources.button
-                    .tableTopForm.Button3.Appearance.ImageBackground = My.Resources.button
-                    .tableTopForm.Button4.Appearance.ImageBackground = My.Resources.button2
-                    .tableTopForm.Button5.Appearance.ImageBackground = My.Resources.button
-                    .tableTopForm.Button6.Appearance.ImageBackground = My.Resources.button
-                    .tableTopForm.Button8.Appearance.ImageBackground = My.Resources.button
-                    .tableTopForm.Button7.Appearance.ImageBackground = My.Resources.button
+                    GlobalData.tableTopForm.Button1.Appearance.ImageBackground = My.Resources.button
+                    GlobalData.tableTopForm.Button2.Appearance.ImageBackground = My.Resources.button
+                    GlobalData.tableTopForm.Button3.Appearance.ImageBackground = My.Resources.button
+                    GlobalData.tableTopForm.Button4.Appearance.ImageBackground = My.Resources.button2
+                    GlobalData.tableTopForm.Button5.Appearance.ImageBackground = My.Resources.button
+                    GlobalData.tableTopForm.Button6.Appearance.ImageBackground = My.Resources.button
+                    GlobalData.tableTopForm.Button8.Appearance.ImageBackground = My.Resources.button
+                    GlobalData.tableTopForm.Button7.Appearance.ImageBackground = My.Resources.button
 
                 Case 4
-                    .tableTopForm.Button1.Appearance.ImageBackground = My.Resources.button
-                    .tableTopForm.Button2.Appearance.ImageBackground = My.Resources.button
-                    .tableTopForm.Button3.Appearance.ImageBackground = My.Resources.button
-                    .tableTopForm.Button4.Appearance.ImageBackground = My.Resources.button
-                    .tableTopForm.Button5.Appearance.ImageBackground = My.Resources.button2
-                    .tableTopForm.Button6.Appearance.ImageBackground = My.Resources.button
-                    .tableTopForm.Button8.Appearance.ImageBackground = My.Resources.button
-                    .tableTopForm.Button7.Appearance.ImageBackground = My.Resources.button
+                    GlobalData.tableTopForm.Button1.Appearance.ImageBackground = My.Resources.button
+                    GlobalData.tableTopForm.Button2.Appearance.ImageBackground = My.Resources.button
+                    GlobalData.tableTopForm.Button3.Appearance.ImageBackground = My.Resources.button
+                    GlobalData.tableTopForm.Button4.Appearance.ImageBackground = My.Resources.button
+                    GlobalData.tableTopForm.Button5.Appearance.ImageBackground = My.Resources.button2
+                    GlobalData.tableTopForm.Button6.Appearance.ImageBackground = My.Resources.button
+                    GlobalData.tableTopForm.Button8.Appearance.ImageBackground = My.Resources.button
+                    GlobalData.tableTopForm.Button7.Appearance.ImageBackground = My.Resources.button
 
                 Case 5
-                    .tableTopForm.Button1.Appearance.ImageBackground = My.Resources.button
-                    .tableTopForm.Button2.Appearance.ImageBackground = My.Resources.button
-                    .tableTopForm.Button3.Appearance.ImageBackground = My.Resources.button
-                    .tableTopForm.Button4.Appearance.ImageBackground = My.Resources.button
-                    .tableTopForm.Button5.Appearance.ImageBackground = My.Resources.button
-                    .tableTopForm.Button6.Appearance.ImageBackground = My.Resources.button2
-                    .tableTopForm.Button8.Appearance.ImageBackground = My.Resources.button
-                    .tableTopForm.Button7.Appearance.ImageBackground = My.Resources.button
+                    GlobalData.tableTopForm.Button1.Appearance.ImageBackground = My.Resources.button
+                    GlobalData.tableTopForm.Button2.Appearance.ImageBackground = My.Resources.button
+                    GlobalData.tableTopForm.Button3.Appearance.ImageBackground = My.Resources.button
+                    GlobalData.tableTopForm.Button4.Appearance.ImageBackground = My.Resources.button
+                    GlobalData.tableTopForm.Button5.Appearance.ImageBackground = My.Resources.button
+                    GlobalData.tableTopForm.Button6.Appearance.ImageBackground = My.Resources.button2
+                    GlobalData.tableTopForm.Button8.Appearance.ImageBackground = My.Resources.button
+                    GlobalData.tableTopForm.Button7.Appearance.ImageBackground = My.Resources.button
 
                 Case 6
-                    .tableTopForm.Button1.Appearance.ImageBackground = My.Resources.button
-                    .tableTopForm.Button2.Appearance.ImageBackground = My.Resources.button
-                    .tableTopForm.Button3.Appearance.ImageBackground = My.Resources.button
-                    .tableTopForm.Button4.Appearance.ImageBackground = My.Resources.button
-                    .tableTopForm.Button5.Appearance.ImageBackground = My.Resources.button
-                    .tableTopForm.Button6.Appearance.ImageBackground = My.Resources.button
-                    .tableTopForm.Button8.Appearance.ImageBackground = My.Resources.button
-                    .tableTopForm.Button7.Appearance.ImageBackground = My.Resources.button2
+                    GlobalData.tableTopForm.Button1.Appearance.ImageBackground = My.Resources.button
+                    GlobalData.tableTopForm.Button2.Appearance.ImageBackground = My.Resources.button
+                    GlobalData.tableTopForm.Button3.Appearance.ImageBackground = My.Resources.button
+                    GlobalData.tableTopForm.Button4.Appearance.ImageBackground = My.Resources.button
+                    GlobalData.tableTopForm.Button5.Appearance.ImageBackground = My.Resources.button
+                    GlobalData.tableTopForm.Button6.Appearance.ImageBackground = My.Resources.button
+                    GlobalData.tableTopForm.Button8.Appearance.ImageBackground = My.Resources.button
+                    GlobalData.tableTopForm.Button7.Appearance.ImageBackground = My.Resources.button2
 
                 Case 7
-                    .tableTopForm.Button1.Appearance.ImageBackground = My.Resources.button
-                    .tableTopForm.Button2.Appearance.ImageBackground = My.Resources.button
-                    .tableTopForm.Button3.Appearance.ImageBackground = My.Resources.button
-                    .tableTopForm.Button4.Appearance.ImageBackground = My.Resources.button
-                    .tableTopForm.Button5.Appearance.ImageBackground = My.Resources.button
-                    .tableTopForm.Button6.Appearance.ImageBackground = My.Resources.button
-                    .tableTopForm.Button7.Appearance.ImageBackground = My.Resources.button
-                    .tableTopForm.Button8.Appearance.ImageBackground = My.Resources.button2
+                    GlobalData.tableTopForm.Button1.Appearance.ImageBackground = My.Resources.button
+                    GlobalData.tableTopForm.Button2.Appearance.ImageBackground = My.Resources.button
+                    GlobalData.tableTopForm.Button3.Appearance.ImageBackground = My.Resources.button
+                    GlobalData.tableTopForm.Button4.Appearance.ImageBackground = My.Resources.button
+                    GlobalData.tableTopForm.Button5.Appearance.ImageBackground = My.Resources.button
+                    GlobalData.tableTopForm.Button6.Appearance.ImageBackground = My.Resources.button
+                    GlobalData.tableTopForm.Button7.Appearance.ImageBackground = My.Resources.button
+                    GlobalData.tableTopForm.Button8.Appearance.ImageBackground = My.Resources.button2
             End Select
 
-        End With
     End Sub
 
     ''' <summary>

@@ -4,7 +4,6 @@ Imports System.Collections
 Imports JetStream_Lib
 Partial Module GlobalSubs
     'Network Delegates
-    Delegate Sub AddDeviceToTree(ByVal devid As Integer, ByVal Floorid As Integer, ByVal Roomid As Integer, ByVal manualadd As Boolean)
     Delegate Sub SceneFormFill()
 
     'Network Functions

@@ -19,7 +19,7 @@ Partial Public Class MainFrm
     Private WithEvents UltraTree_DropHightLight_DrawFilter As UltraTree_DropHightLight_DrawFilter_Class
 
 
-    Private Sub DeviceTree_DragOver(ByVal sender As Object, ByVal e As System.Windows.Forms.DragEventArgs)
+    Private Sub DeviceTree_DragOver(ByVal sender As Object, ByVal e As System.Windows.Forms.DragEventArgs) Handles DeviceTree.DragOver
         'Get target node from drop location:
         Dim NodeAtDropPoint As UltraTreeNode = DeviceTree.GetNodeFromPoint(DeviceTree.PointToClient(New Point(e.X, e.Y)))
 
@@ -148,7 +148,7 @@ Partial Public Class MainFrm
     ''' <summary>
     ''' DragOver does not run again after a cancel, so the highlight has to be cleared here.
     ''' </summary>
-    Private Sub DeviceTree_QueryContinueDrag(ByVal sender As Object, ByVal e As System.Windows.Forms.QueryContinueDragEventArgs)
+    Private Sub DeviceTree_QueryContinueDrag(ByVal sender As Object, ByVal e As System.Windows.Forms.QueryContinueDragEventArgs) Handles DeviceTree.QueryContinueDrag
         'Cancel drop if escape key is pressed while dragging.
         If e.EscapePressed Then
             e.Action = DragAction.Cancel
@@ -157,12 +157,12 @@ Partial Public Class MainFrm
         End If
     End Sub
 
-    Private Sub UltraTree_DropHightLight_DrawFilter_Invalidate(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub UltraTree_DropHightLight_DrawFilter_Invalidate(ByVal sender As Object, ByVal e As System.EventArgs) Handles UltraTree_DropHightLight_DrawFilter.Invalidate
         'UltraTree_DropHightLight_DrawFilter raises this event when the ultratree needs to be refreshed.
         DeviceTree.Invalidate()
     End Sub
 
-    Private Sub UltraTree_DropHightLight_DrawFilter_QueryStateAllowedForNode(ByVal sender As Object, ByVal e As UltraTree_DropHightLight_DrawFilter_Class.QueryStateAllowedForNodeEventArgs)
+    Private Sub UltraTree_DropHightLight_DrawFilter_QueryStateAllowedForNode(ByVal sender As Object, ByVal e As UltraTree_DropHightLight_DrawFilter_Class.QueryStateAllowedForNodeEventArgs) Handles UltraTree_DropHightLight_DrawFilter.QueryStateAllowedForNode
 
     End Sub
 
@@ -186,12 +186,12 @@ Partial Public Class MainFrm
     ''' <summary>
     ''' Without this the highlight would stay drawn after the pointer leaves the tree.
     ''' </summary>
-    Private Sub UltraTree1_DragLeave(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub UltraTree1_DragLeave(ByVal sender As Object, ByVal e As System.EventArgs) Handles DeviceTree.DragLeave
         UltraTree_DropHightLight_DrawFilter.ClearDropHighlight()
 
     End Sub
 
-    Private Sub SceneTree_AfterLabelEdit(ByVal sender As Object, ByVal e As Infragistics.Win.UltraWinTree.NodeEventArgs)
+    Private Sub SceneTree_AfterLabelEdit(ByVal sender As Object, ByVal e As Infragistics.Win.UltraWinTree.NodeEventArgs) Handles SceneTree.AfterLabelEdit
         'rename scene node
         Try
             If SceneTree.SelectedNodes(0).Key.StartsWith("SCENE") Then
@@ -222,7 +222,7 @@ Partial Public Class MainFrm
 
     End Sub
 
-    Private Sub SceneTree_KeyUp(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs)
+    Private Sub SceneTree_KeyUp(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles SceneTree.KeyUp
         'Scene Tree
         If e.KeyCode <> Keys.Up And e.KeyCode <> Keys.Down Then Exit Sub
         ' A missing ActiveNode leaves key empty, so neither branch below runs.
@@ -257,7 +257,7 @@ Partial Public Class MainFrm
         End Try
     End Sub
 
-    Private Sub SceneTree_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+    Private Sub SceneTree_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles SceneTree.MouseDown
         Dim clickedNode As UltraTreeNode
         Dim key As String
         Dim index As Integer
@@ -319,7 +319,7 @@ Partial Public Class MainFrm
         End If
     End Sub
 
-    Private Sub AddScnBtn_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub AddScnBtn_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles AddScnBtn.Click
 
         Dim index As Integer
         ' AddScene returns -1 when no scene was added, and then nothing else happens.
@@ -356,7 +356,7 @@ Partial Public Class MainFrm
         End If
     End Sub
 
-    Private Sub SendScnBtn_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub SendScnBtn_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles SendAllScenesBtn.Click
 
         ' One send goes out for each load slot that is not Nothing in each scene, so the number of
         ' messages equals the total number of filled slots.
@@ -370,7 +370,7 @@ Partial Public Class MainFrm
 
     End Sub
 
-    Private Sub discoverybtn_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub discoverybtn_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles discoveryBtn.Click
         ' The button toggles discovery. While discovery is running, a press ends it, after a
         ' confirmation in condomode. ReplaceDevice is reset only when discovery actually ends.
         If DiscoveryMode = True Then
@@ -396,20 +396,20 @@ Partial Public Class MainFrm
         End If
     End Sub
 
-    Private Sub openbtn_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub openbtn_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles openbtn.Click
         OpenFile("")
     End Sub
 
-    Private Sub saveBtn_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub saveBtn_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles saveBtn.Click
         SaveFile(False)
     End Sub
 
-    Private Sub allonBtn_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub allonBtn_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles allonBtn.Click
         ' Scene 0 is used for all on and all off.
         gulfstreamcl.ActivateScene(0)
     End Sub
 
-    Private Sub alloffbtn_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub alloffbtn_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles alloffbtn.Click
         gulfstreamcl.DeactivateScene(0)
     End Sub
 

@@ -234,7 +234,7 @@ Partial Public Class MainFrm
 
 #Region " Navigator Subroutines "
 
-    Private Sub ExpMenu_GroupClick(ByVal sender As Object, ByVal e As Infragistics.Win.UltraWinExplorerBar.GroupEventArgs)
+    Private Sub ExpMenu_GroupClick(ByVal sender As Object, ByVal e As Infragistics.Win.UltraWinExplorerBar.GroupEventArgs) Handles ExpMenu.GroupClick
         'load proper menu
         Select Case (e.Group.Index)
             Case 0 'projects
@@ -307,7 +307,7 @@ Partial Public Class MainFrm
 
 #Region " Form Closing Routine "
 
-    Private Sub MainFrm_FormClosing(ByVal sender As System.Object, ByVal e As System.Windows.Forms.FormClosingEventArgs)
+    Private Sub MainFrm_FormClosing(ByVal sender As System.Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
         If Me.InvokeRequired Then
             Dim x As New CloseMe(AddressOf MainFrm_FormClosing)
             Me.BeginInvoke(x, New Object() {sender, e})
@@ -350,11 +350,11 @@ Partial Public Class MainFrm
     End Sub
 
     ''' <summary>
-    ''' The three thread fields are used without checks, so each must be assigned before closing
-    ''' reaches here.
+    ''' The Parser thread fields are created with the module; FadeOutThread is aborted only when
+    ''' it has been set.
     ''' </summary>
     Private Sub killthreads()
-        FadeOutThread.Abort()
+        If FadeOutThread IsNot Nothing Then FadeOutThread.Abort()
         Parser.nameDeviceThread.Abort()
         Parser.displayMsgThread.Abort()
     End Sub
@@ -363,7 +363,7 @@ Partial Public Class MainFrm
 
 #Region " Device Tree Subroutines "
 
-    Private Sub DeviceTree_AfterLabelEdit(ByVal sender As Object, ByVal e As Infragistics.Win.UltraWinTree.NodeEventArgs)
+    Private Sub DeviceTree_AfterLabelEdit(ByVal sender As Object, ByVal e As Infragistics.Win.UltraWinTree.NodeEventArgs) Handles DeviceTree.AfterLabelEdit
         'save new label
         Try
             ' The key is read from the first selected node, not from e.TreeNode, so the edited
@@ -438,7 +438,7 @@ Partial Public Class MainFrm
         End Try
     End Sub
 
-    Private Sub DeviceTree_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+    Private Sub DeviceTree_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles DeviceTree.MouseDown
         Dim pt As New Point(e.X, e.Y)
         TVPoint = pt
         Dim r, f As Integer
@@ -498,7 +498,7 @@ Partial Public Class MainFrm
         End If
     End Sub
 
-    Private Sub DeviceTree_SelectionDragStart(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub DeviceTree_SelectionDragStart(ByVal sender As Object, ByVal e As System.EventArgs) Handles DeviceTree.SelectionDragStart
         'initialize drag and drop
         DeviceTree.DoDragDrop(DeviceTree.SelectedNodes, DragDropEffects.Move)
     End Sub

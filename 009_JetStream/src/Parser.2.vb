@@ -11,7 +11,7 @@ Partial Module Parser
 #Region "Data Parsing"
 
     Sub parseData(ByVal strIn As String)
-        AddHandler ReportIn, AddressOf reportInSub
+        AddHandler ReportInEvent, AddressOf reportInSub
 
         Dim splitarr() As String
         Dim commandcount As Integer = 0
@@ -117,7 +117,7 @@ Partial Module Parser
 
                     End Try
                     msgboxtext = "Update was successful"
-                    displayMsgThread = New Thread(AddressOf oThread2)
+                    displayMsgThread = New Thread(oThread2)
                     displayMsgThread.Start()
                     filetransfer = False
                     MainProgUpdate.DynamicInvoke(0, 0)
@@ -128,7 +128,7 @@ Partial Module Parser
 
                     End Try
                     msgboxtext = "Update failed. Please try again"
-                    displayMsgThread = New Thread(AddressOf oThread2)
+                    displayMsgThread = New Thread(oThread2)
                     displayMsgThread.Start()
                     filetransfer = False
                     MainProgUpdate.DynamicInvoke(0, 0)
@@ -139,7 +139,7 @@ Partial Module Parser
 
                     End Try
                     msgboxtext = "Update has been cancelled"
-                    displayMsgThread = New Thread(AddressOf oThread2)
+                    displayMsgThread = New Thread(oThread2)
                     displayMsgThread.Start()
                     filetransfer = False
                     MainProgUpdate.DynamicInvoke(0, 0)
@@ -316,7 +316,7 @@ Partial Module Parser
                                         gulfstreamcl.SendDeviceCapAck(i, 2, False)
                                         Thread.Sleep(100)
                                         msgboxtext = "Device is not the same type. Please capture a device of the same type"
-                                        displayMsgThread = New Thread(AddressOf oThread2)
+                                        displayMsgThread = New Thread(oThread2)
                                         displayMsgThread.Start()
                                         Exit Select
                                     End If
@@ -485,7 +485,7 @@ Partial Module Parser
                                             gulfstreamcl.SendDeviceCapAck(i, 2, False)
                                             Thread.Sleep(100)
                                             msgboxtext = "Device is not the same type. Please capture a device of the same type"
-                                            displayMsgThread = New Thread(AddressOf oThread2)
+                                            displayMsgThread = New Thread(oThread2)
                                             displayMsgThread.Start()
                                             Exit Select
                                         End If
@@ -675,7 +675,7 @@ Partial Module Parser
 
                                             Next
                                             msgboxtext = "All devices have been captured for this file"
-                                            displayMsgThread = New Thread(AddressOf oThread2)
+                                            displayMsgThread = New Thread(oThread2)
                                             displayMsgThread.Start()
                                         Else
                                             Dim foundmore As Boolean = False
@@ -737,7 +737,7 @@ Partial Module Parser
                                                     End If
                                                 Next
                                                 msgboxtext = "All devices have been captured for this file"
-                                                displayMsgThread = New Thread(AddressOf oThread2)
+                                                displayMsgThread = New Thread(oThread2)
                                                 displayMsgThread.Start()
                                             End If
                                         End If
@@ -799,7 +799,7 @@ Partial Module Parser
                                             mainForm.UpdateDiscovery("Captured Device " & i.ToString, False, False, False)
                                             strShortID = makoid
                                             If nameDeviceThread.IsAlive = False Then 'Check if thread is running
-                                                nameDeviceThread = New Thread(AddressOf oThread) 'Initialization must be done each time a thread is started
+                                                nameDeviceThread = New Thread(oThread) 'Initialization must be done each time a thread is started
                                                 nameDeviceThread.Start()
                                                 nameDeviceThread.IsBackground = True
                                             Else
@@ -915,7 +915,7 @@ Partial Module Parser
                                             strShortID = makoid
 
                                             If nameDeviceThread.IsAlive = False Then 'Check if thread is running
-                                                nameDeviceThread = New Thread(AddressOf oThread) 'Initialization must be done each time a thread is started
+                                                nameDeviceThread = New Thread(oThread) 'Initialization must be done each time a thread is started
                                                 nameDeviceThread.Start()
                                                 nameDeviceThread.IsBackground = True
                                             Else
@@ -1803,7 +1803,7 @@ Partial Module Parser
                                         buttonid = buttonid + 1
                                         msgboxtext = msgboxtext & "Device """ & gulfstreamcl.DeviceList(deviceid).Name & """ button " &
                                             buttonid.ToString & " pressed"
-                                        displayMsgThread = New Thread(AddressOf oThread2)
+                                        displayMsgThread = New Thread(oThread2)
                                         displayMsgThread.Start()
 
                                     ElseIf deviceupdatecapture = True Then
@@ -1933,21 +1933,21 @@ Partial Module Parser
                                         hexstring &= AddZeroes(Hex(Asc(strIn.Substring(j + pr, 1))), 2)
 
                                     Next
-                                    gulfstreamcl.DeviceList(deviceid).tpdevice.Item(0) = hexstring
+                                    gulfstreamcl.DeviceList(deviceid).tpdevice(0) = hexstring
                                     hexstring = ""
                                     For pr = 8 To 15
 
                                         hexstring &= AddZeroes(Hex(Asc(strIn.Substring(j + pr, 1))), 2)
 
                                     Next
-                                    gulfstreamcl.DeviceList(deviceid).tpdevice.Item(1) = hexstring
+                                    gulfstreamcl.DeviceList(deviceid).tpdevice(1) = hexstring
                                     hexstring = ""
                                     For pr = 16 To 23
 
                                         hexstring &= AddZeroes(Hex(Asc(strIn.Substring(j + pr, 1))), 2)
 
                                     Next
-                                    gulfstreamcl.DeviceList(deviceid).tpdevice.Item(2) = hexstring
+                                    gulfstreamcl.DeviceList(deviceid).tpdevice(2) = hexstring
 
 
                                 End If
@@ -2304,7 +2304,7 @@ Partial Module Parser
                                     remoteDevice.buttonList(2).tap.RemoteID = Asc(strIn.Substring(j + 36, 1)) * 256
                                     remoteDevice.buttonList(2).tap.RemoteID = remoteDevice.buttonList(2).tap.RemoteID + Asc(strIn.Substring(j + 37, 1))
                                     If Not nameRemoteThread.IsAlive Then
-                                        nameRemoteThread = New Thread(AddressOf oThread4)
+                                        nameRemoteThread = New Thread(oThread4)
                                         nameRemoteThread.Start()
                                         nameRemoteThread.IsBackground = True
                                     End If
@@ -2325,7 +2325,7 @@ Partial Module Parser
                                         remoteDevice.buttonList(2).tap.RemoteID = Asc(strIn.Substring(j + 36, 1)) * 256
                                         remoteDevice.buttonList(2).tap.RemoteID = remoteDevice.buttonList(2).tap.RemoteID + Asc(strIn.Substring(j + 37, 1))
                                         If Not nameRemoteThread.IsAlive Then
-                                            nameRemoteThread = New Thread(AddressOf oThread4)
+                                            nameRemoteThread = New Thread(oThread4)
                                             nameRemoteThread.Start()
                                             nameRemoteThread.IsBackground = True
                                         End If
@@ -2362,7 +2362,7 @@ Partial Module Parser
                                     tempstr2 = strIn.Substring(j + 13, 1)
                                     sensorDevice.InputID = (Asc(tempstr2) + Asc(tempstr1) * 256) / 240
                                     If Not nameRemoteThread.IsAlive Then
-                                        nameRemoteThread = New Thread(AddressOf oThread5)
+                                        nameRemoteThread = New Thread(oThread5)
                                         nameRemoteThread.Start()
                                         nameRemoteThread.IsBackground = True
                                     End If
@@ -2389,7 +2389,7 @@ Partial Module Parser
                                         tempstr2 = strIn.Substring(j + 13, 1)
                                         sensorDevice.InputID = (Asc(tempstr2) + Asc(tempstr1) * 256) / 240
                                         If Not nameRemoteThread.IsAlive Then
-                                            nameRemoteThread = New Thread(AddressOf oThread5)
+                                            nameRemoteThread = New Thread(oThread5)
                                             nameRemoteThread.Start()
                                             nameRemoteThread.IsBackground = True
                                         End If
@@ -2416,7 +2416,7 @@ Partial Module Parser
 
                                     sensorDevice.InputID = strIn.Substring(j + 36, 1)
                                     If Not nameRemoteThread.IsAlive Then
-                                        nameRemoteThread = New Thread(AddressOf oThread4)
+                                        nameRemoteThread = New Thread(oThread4)
                                         nameRemoteThread.Start()
                                         nameRemoteThread.IsBackground = True
                                     End If
@@ -2435,7 +2435,7 @@ Partial Module Parser
 
                                         sensorDevice.InputID = strIn.Substring(j + 36, 1)
                                         If Not nameRemoteThread.IsAlive Then
-                                            nameRemoteThread = New Thread(AddressOf oThread4)
+                                            nameRemoteThread = New Thread(oThread4)
                                             nameRemoteThread.Start()
                                             nameRemoteThread.IsBackground = True
                                         End If
@@ -2472,7 +2472,7 @@ Partial Module Parser
                                     Catch ex As Exception
 
                                     End Try
-                                    displayMsgThread = New Thread(AddressOf oThread2)
+                                    displayMsgThread = New Thread(oThread2)
                                     displayMsgThread.Start()
 
                                 ElseIf command = 49 Then
@@ -2490,7 +2490,7 @@ Partial Module Parser
                                             Catch ex As Exception
 
                                             End Try
-                                            displayMsgThread = New Thread(AddressOf oThread2)
+                                            displayMsgThread = New Thread(oThread2)
                                             displayMsgThread.Start()
                                             Exit Select
                                     End Select
@@ -2581,7 +2581,7 @@ Partial Module Parser
                     End Try
                     msgboxtext = "An error occured while receiving data. " & ex.ToString
                     criticalbox = True
-                    displayMsgThread = New Thread(AddressOf oThread2)
+                    displayMsgThread = New Thread(oThread2)
                     displayMsgThread.Start()
                 End Try
                 strIn = strIn.Remove(intStart, intEnd)
@@ -2754,7 +2754,7 @@ Partial Module Parser
                         End Try
 
                         msgboxtext = "Not connected to a zigbee network"
-                        displayMsgThread = New Thread(AddressOf oThread2)
+                        displayMsgThread = New Thread(oThread2)
                         displayMsgThread.Start()
                     Case 90
                         Try
@@ -2779,7 +2779,7 @@ Partial Module Parser
                         End Try
                         refreshData()
                         msgboxtext = "Successfully left network"
-                        displayMsgThread = New Thread(AddressOf oThread2)
+                        displayMsgThread = New Thread(oThread2)
                         displayMsgThread.Start()
                         Try
                             AvailableNetworksFrm.NetUpdate.DynamicInvoke()
@@ -2798,7 +2798,7 @@ Partial Module Parser
                         End Try
                         msgboxtext = "The network is not permitting joins. To allow joins press any button" & vbCrLf &
                             "of a dimmer that is currently on the network."
-                        displayMsgThread = New Thread(AddressOf oThread2)
+                        displayMsgThread = New Thread(oThread2)
                         displayMsgThread.Start()
                         Try
                             AvailableNetworksFrm.NetUpdate.DynamicInvoke()
@@ -2812,7 +2812,7 @@ Partial Module Parser
                         gulfstreamcl.netSettObj.PANID = ""
                         gulfstreamcl.netSettObj.extPANID = ""
                         msgboxtext = "Failed to create network"
-                        displayMsgThread = New Thread(AddressOf oThread2)
+                        displayMsgThread = New Thread(oThread2)
                         displayMsgThread.Start()
                         Try
                             AvailableNetworksFrm.NetUpdate.DynamicInvoke()
@@ -2824,7 +2824,7 @@ Partial Module Parser
                         gulfstreamcl.netSettObj.PANID = ""
                         gulfstreamcl.netSettObj.extPANID = ""
                         msgboxtext = "Failed to join network"
-                        displayMsgThread = New Thread(AddressOf oThread2)
+                        displayMsgThread = New Thread(oThread2)
                         displayMsgThread.Start()
                         Try
                             AvailableNetworksFrm.NetUpdate.DynamicInvoke()
@@ -2834,7 +2834,7 @@ Partial Module Parser
                     Case 0
                         criticalbox = True
                         msgboxtext = "Network successfully created: channel " & gulfstreamcl.netSettObj.NetworkChannel & " panid " & gulfstreamcl.netSettObj.PANID
-                        displayMsgThread = New Thread(AddressOf oThread2)
+                        displayMsgThread = New Thread(oThread2)
                         displayMsgThread.Start()
 
                 End Select

@@ -315,8 +315,4 @@ end1:
 #End Region
 
     Delegate Sub ReportInHandler()
-    Public displayMsgThread As Thread, _
-    nameDeviceThread As Thread, _
-    nameRemoteThread As Thread, _
-    nameSensorThread As Thread
 End Module

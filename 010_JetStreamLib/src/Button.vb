@@ -23,6 +23,8 @@ Imports Com_Lib.Comm_Functions
         SceneDim = 8
         SceneToLevel = 9
         SceneActivate = 10
+        CustomMSG = SceneToggle 'a scene button; with Toggle it also carries the scene masks
+        DevSCA = RemoteToggle 'a button bound to its own device's EmberID
     End Enum
 
     ''' <summary>

@@ -3,6 +3,9 @@ Imports System.IO
 Imports System.Threading
 Imports JetStream_Lib
 
+' The tests share the machine's serial ports and the stand-ins' /dev/ttyUSB links, so they run one at a time.
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
 ''' <summary>
 ''' The link to the gateway (010 GulfStreamCL over 002 Comm) against the gateway stand-in of
 ''' stubs/controller, which these tests start and stop through its start.sh. Under Mono the test
