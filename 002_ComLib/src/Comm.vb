@@ -197,9 +197,8 @@ Public Class Comm
 
 
                 End Select
-                ' DataReceived sets this event once a reply holds "^" & Chr(2), but SysConnect
-                ' becomes True only if the reply also holds CrLf, so an early wake can still end
-                ' in failure.
+                ' DataReceived sets this event, with SysConnect True, once a reply holding "^" &
+                ' Chr(2) has come in with its CrLf, over one read or several.
                 connectionwait.WaitOne(3000, False)
 
                 If SysConnect = True Then
@@ -583,8 +582,9 @@ Public Class Comm
 
         If portmode = Mode.Bootload Or portmode = Mode.FileTransfer Then
             strtemp = ""
-            Dim rcvBuffer(serlPort.BytesToRead) As Byte
+            Dim rcvBuffer(serlPort.BytesToRead - 1) As Byte
             Dim r As Integer = serlPort.Read(rcvBuffer, 0, rcvBuffer.Length)
+            ReDim Preserve rcvBuffer(r - 1)
             Try
 
                 OnStringReceived(rcvBuffer)
@@ -618,15 +618,16 @@ Public Class Comm
                         strGlobal = ""
                         resetglobal = False
                     End If
+                    ' Kept, so an answer split over several reads is matched whole.
+                    strGlobal = strtemp
 
                     If InStr(strtemp, "^" & Chr(2)) > 0 And strtemp.Length > 2 Then
-                        'when the device responds with stx it can respond w/o crlf 
+                        ' The answer counts, and is passed on, only once its CrLf has come too.
                         If InStr(strtemp, ControlChars.CrLf) Then
                             SysConnect = True
+                            RaiseEvent receivedqhandler(strtemp)
+                            connectionwait.Set()
                         End If
-
-                        RaiseEvent receivedqhandler(strtemp)
-                        connectionwait.Set()
                     End If
                     ' An ack while not connected is passed on and ends handling of this chunk.
                     If InStr(strtemp, Chr(6)) > 0 Then   'system objects do not respond to acks yet

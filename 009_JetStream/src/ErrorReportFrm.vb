@@ -186,7 +186,7 @@ Public Class ErrorReportFrm
                         Case ErrorType.DEVICE
                             Name = """" & gulfstreamcl.DeviceList(arrErrorReport(x).errorObjID).Name & """"
                             If Name = "" Then
-                                Name = "Device " & gulfstreamcl.DeviceList(arrErrorReport(x).errorItemID).DeviceID
+                                Name = "Device " & gulfstreamcl.DeviceList(arrErrorReport(x).errorObjID).DeviceID
                             End If
                             itemStr = Name & arrErrorReport(x).errorMessage
 
@@ -218,7 +218,7 @@ Public Class ErrorReportFrm
                         Case ErrorType.DEVICE
                             Name = """" & gulfstreamcl.DeviceList(arrErrorReport(x).errorObjID).Name & """"
                             If Name = "" Then
-                                Name = "Device " & gulfstreamcl.DeviceList(arrErrorReport(x).errorItemID).DeviceID
+                                Name = "Device " & gulfstreamcl.DeviceList(arrErrorReport(x).errorObjID).DeviceID
                             End If
                             itemStr = arrErrorReport(x).errorMessage & Name
 

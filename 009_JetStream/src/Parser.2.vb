@@ -229,14 +229,15 @@ Partial Module Parser
             End If
             If boolCommand("^" & Chr(14), strIn) Then
                 Dim commandlength As Integer
-                Dim emberid As Integer
+                Dim emberid As String
+                Dim clusterid As Integer
                 Dim commandid As Integer
                 If InStr(testcommandstr, vbCr & vbLf) > 0 Then
                     commandlength = CInt("&H" & strIn.Substring(intStart + 3, 6))
-                    emberid = CInt("&H" & strIn.Substring(intStart + 10, 6))
+                    emberid = strIn.Substring(intStart + 10, 6)
                     Dim sourceclusterid As Integer = CInt("&H" & strIn.Substring(intStart + 17, 4))
 
-                    Dim clusterid As Integer = CInt("&H" & strIn.Substring(intStart + 22, 4))
+                    clusterid = CInt("&H" & strIn.Substring(intStart + 22, 4))
                     commandid = CInt("&H" & strIn.Substring(intStart + 27, 4))
                     strglobal = ""
                 Else
@@ -245,9 +246,9 @@ Partial Module Parser
                 End If
 
                 If commandid = 0 Then
-                    gulfstreamcl.RemoveCommand(0, emberid, False)
+                    gulfstreamcl.RemoveCommand(emberid, clusterid, False)
                 Else
-                    gulfstreamcl.RemoveCommand(0, emberid, True)
+                    gulfstreamcl.RemoveCommand(emberid, clusterid, True)
                 End If
                 strIn = strIn.Remove(intStart, intEnd)
             End If
@@ -1642,24 +1643,24 @@ Partial Module Parser
                                             sceneid = gulfstreamcl.AddScene(False, scenehash)
                                             If sceneid > -1 Then
                                                 gulfstreamcl.SceneList(sceneid).Hash = temphash
-                                                Dim brightness As Integer = Asc(strIn.Substring(j + 6, 1)) * 256
-                                                brightness = brightness + Asc(strIn.Substring(j + 7, 1))
-                                                Dim fadetime As Integer = Asc(strIn.Substring(j + 8, 1)) * 256
-                                                fadetime = fadetime + Asc(strIn.Substring(j + 9, 1))
-                                                Dim delay As Integer = Asc(strIn.Substring(j + 10, 1)) * 256
-                                                delay = delay + Asc(strIn.Substring(j + 11, 1))
+                                                Dim brightness As Integer = Asc(strIn.Substring(j + 6 + z, 1)) * 256
+                                                brightness = brightness + Asc(strIn.Substring(j + 7 + z, 1))
+                                                Dim fadetime As Integer = Asc(strIn.Substring(j + 8 + z, 1)) * 256
+                                                fadetime = fadetime + Asc(strIn.Substring(j + 9 + z, 1))
+                                                Dim delay As Integer = Asc(strIn.Substring(j + 10 + z, 1)) * 256
+                                                delay = delay + Asc(strIn.Substring(j + 11 + z, 1))
                                                 Dim position As Integer = gulfstreamcl.SceneList(sceneid).AddDevice(i, gulfstreamcl.DeviceList(i), brightness, fadetime, delay)
                                                 gulfstreamcl.GetScene(sceneid, i, 20)
                                             End If
                                         ElseIf gulfstreamcl.SceneList(sceneid).Name = "@$PS" Then
                                             If sceneid > -1 Then
                                                 gulfstreamcl.SceneList(sceneid).Hash = temphash
-                                                Dim brightness As Integer = Asc(strIn.Substring(j + 6, 1)) * 256
-                                                brightness = brightness + Asc(strIn.Substring(j + 7, 1))
-                                                Dim fadetime As Integer = Asc(strIn.Substring(j + 8, 1)) * 256
-                                                fadetime = fadetime + Asc(strIn.Substring(j + 9, 1))
-                                                Dim delay As Integer = Asc(strIn.Substring(j + 10, 1)) * 256
-                                                delay = delay + Asc(strIn.Substring(j + 11, 1))
+                                                Dim brightness As Integer = Asc(strIn.Substring(j + 6 + z, 1)) * 256
+                                                brightness = brightness + Asc(strIn.Substring(j + 7 + z, 1))
+                                                Dim fadetime As Integer = Asc(strIn.Substring(j + 8 + z, 1)) * 256
+                                                fadetime = fadetime + Asc(strIn.Substring(j + 9 + z, 1))
+                                                Dim delay As Integer = Asc(strIn.Substring(j + 10 + z, 1)) * 256
+                                                delay = delay + Asc(strIn.Substring(j + 11 + z, 1))
                                                 Dim position As Integer = gulfstreamcl.SceneList(sceneid).AddDevice(i, gulfstreamcl.DeviceList(i), brightness, fadetime, delay)
                                                 gulfstreamcl.GetScene(sceneid, i, 20)
                                             End If
@@ -2210,7 +2211,7 @@ Partial Module Parser
                                     gulfstreamcl.SceneList(j2).asciiinfo.AsciiOn = strIn.Substring(j + 6, 20)
                                     gulfstreamcl.SceneList(j2).asciiinfo.AsciiOn = gulfstreamcl.SceneList(j2).asciiinfo.AsciiOn.Trim(" ")
                                     gulfstreamcl.SceneList(j2).asciiinfo.AsciiOn = gulfstreamcl.SceneList(j2).asciiinfo.AsciiOn.Trim(Chr(0))
-                                    gulfstreamcl.SceneList(j2).asciiinfo.AsciiOff = strIn.Substring(j + 25, 20)
+                                    gulfstreamcl.SceneList(j2).asciiinfo.AsciiOff = strIn.Substring(j + 26, 20)
                                     gulfstreamcl.SceneList(j2).asciiinfo.AsciiOff = gulfstreamcl.SceneList(j2).asciiinfo.AsciiOff.Trim(" ")
                                     gulfstreamcl.SceneList(j2).asciiinfo.AsciiOff = gulfstreamcl.SceneList(j2).asciiinfo.AsciiOff.Trim(Chr(0))
 
@@ -2242,7 +2243,7 @@ Partial Module Parser
                                         gulfstreamcl.SceneList(j2).asciiinfo.AsciiOn = strIn.Substring(j + 6, 20)
                                         gulfstreamcl.SceneList(j2).asciiinfo.AsciiOn = gulfstreamcl.SceneList(j2).asciiinfo.AsciiOn.Trim(" ")
                                         gulfstreamcl.SceneList(j2).asciiinfo.AsciiOn = gulfstreamcl.SceneList(j2).asciiinfo.AsciiOn.Trim(Chr(0))
-                                        gulfstreamcl.SceneList(j2).asciiinfo.AsciiOff = strIn.Substring(j + 25, 20)
+                                        gulfstreamcl.SceneList(j2).asciiinfo.AsciiOff = strIn.Substring(j + 26, 20)
                                         gulfstreamcl.SceneList(j2).asciiinfo.AsciiOff = gulfstreamcl.SceneList(j2).asciiinfo.AsciiOff.Trim(" ")
                                         gulfstreamcl.SceneList(j2).asciiinfo.AsciiOff = gulfstreamcl.SceneList(j2).asciiinfo.AsciiOff.Trim(Chr(0))
                                         GenerateSceneTree()
@@ -2849,7 +2850,7 @@ Partial Module Parser
                 If DebugMode Then
                     Beep()
                 End If
-                Dim deviceid As String = strIn.Substring(intStart + 3, 4)
+                Dim deviceid As String = strIn.Substring(intStart + 3, 6)
                 RouteError = True
 
                 gulfstreamcl.ReleaseRoute(deviceid)

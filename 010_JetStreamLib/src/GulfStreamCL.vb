@@ -635,7 +635,7 @@ Public Class GulfStreamCL
 
     End Sub
     Public Sub StopScan()
-        Me.syscomm.SendCmd("stopScan")
+        Me.syscomm.SendCmd("stopScan" & vbCr)
     End Sub
     ''' <summary>
     ''' panid is a PanList index, not a PAN ID. The extended PAN ID is space-padded to 8 characters
@@ -656,7 +656,7 @@ Public Class GulfStreamCL
         templength = temp.Length
         temp = "0x" & temp.Substring(2, templength - 2)
         tempstring = StrToHex(tempstring)
-        Me.syscomm.SendCmd("joinNetwork " & temp & " " & tempid & " " & Chr(34) & tempstring & Chr(34) & radioPwr.ToString & vbCr)
+        Me.syscomm.SendCmd("joinNetwork " & temp & " " & tempid & " " & Chr(34) & tempstring & Chr(34) & " " & radioPwr.ToString & vbCr)
 
     End Sub
 
@@ -664,7 +664,7 @@ Public Class GulfStreamCL
     ''' All values are passed through as given; extpanid is quoted without hex conversion.
     ''' </summary>
     Public Sub CreateNetwork(ByVal panid As String, ByVal extpanid As String, ByVal radioPwr As Integer, ByVal radioChannel As String)
-        Me.syscomm.SendCmd("formNetwork " & radioChannel & " " & panid & " " & Chr(34) & extpanid & Chr(34) & radioPwr.ToString & vbCr)
+        Me.syscomm.SendCmd("formNetwork " & radioChannel & " " & panid & " " & Chr(34) & extpanid & Chr(34) & " " & radioPwr.ToString & vbCr)
     End Sub
 
     Public Sub LeaveNetwork()
@@ -1771,8 +1771,9 @@ Public Class GulfStreamCL
         Me.syscomm.InsertCommand(tempsend)
     End Sub
     ''' <summary>
-    ''' Queues a clock set to a bridge. datestr is read by fixed positions as dd?mm?yyyy and timestr
-    ''' as hh?mm?ss, so both must keep that layout. Only the last two year digits are sent.
+    ''' Queues a clock set to a bridge. datestr is read by fixed positions as MM?DD?YYYY, the order
+    ''' its callers pass (so dd holds the month and mm the day), and timestr as hh?mm?ss, so both
+    ''' must keep that layout. Only the last two year digits are sent.
     ''' </summary>
     Public Sub SetTime(ByVal thirdpartydevid As Integer, ByVal timestr As String, ByVal datestr As String, ByVal dayofweek As Integer, ByVal pm As Boolean)
         Dim cluster As Integer = 257
@@ -1829,7 +1830,7 @@ Public Class GulfStreamCL
                 hr = newDT.Hour
             End If
 
-            ' The body is 8 bytes: 00, seconds, minutes, hour, weekday, month, day, year. Each
+            ' The body is 8 bytes: 00, seconds, minutes, hour, weekday, day, month, year. Each
             ' field is written as its decimal digits, so each byte reads as BCD (hour 14 goes out
             ' as 0x14), the form DecodeTime takes apart with BCDConv.
             temp = hr
