@@ -1,7 +1,9 @@
 // Plain stand-in for part of the Infragistics.Win library, which can't be had:
 // Appearance (colours, gradient, images, alignment and font of an element), FontData,
-// and the value-list items that the combo editor holds. Written from the callers' use.
-// An appearance can be changed after it was given to its owner; Changed tells the owner to repaint.
+// and the value-list items that the combo editor and value lists hold. Written from the callers' use.
+// An appearance can be changed after it was given to its owner; Changed tells the owner to repaint,
+// and SubObjectPropChanged tells an owner that keeps the settings elsewhere. ToData and ApplyData turn
+// the settings that are set into an AppearanceData and back.
 
 using System;
 using System.Collections;
@@ -9,10 +11,21 @@ using System.Collections.Generic;
 using System.Drawing;
 using System.Drawing.Drawing2D;
 using System.Windows.Forms;
+using Infragistics.Shared;
 
 namespace Infragistics.Win
 {
-    public class Appearance
+    // An appearance that can be kept under a key; its changes are told through SubObjectPropChanged.
+    public abstract class AppearanceBase : KeyedSubObjectBase
+    {
+        // Puts every setting back to not set.
+        public abstract void Reset();
+
+        // True when any setting is set.
+        public abstract bool ShouldSerialize();
+    }
+
+    public class Appearance : AppearanceBase
     {
         private Color backColor = Color.Empty;
         private Color backColor2 = Color.Empty;
@@ -140,6 +153,69 @@ namespace Infragistics.Win
             EventHandler handler = Changed;
             if (handler != null)
                 handler(this, EventArgs.Empty);
+            NotifyPropChange(AppearancePropIds.Appearance);
+        }
+
+        public override void Reset()
+        {
+            ApplyData(new AppearanceData(), true);
+        }
+
+        public override bool ShouldSerialize()
+        {
+            return ToData().NonDefaultSettings != 0;
+        }
+
+        // The settings that are set, as an AppearanceData.
+        public AppearanceData ToData()
+        {
+            AppearanceData data = new AppearanceData();
+            if (!backColor.IsEmpty) data.BackColor = backColor;
+            if (!backColor2.IsEmpty) data.BackColor2 = backColor2;
+            if (!borderColor.IsEmpty) data.BorderColor = borderColor;
+            if (!foreColor.IsEmpty) data.ForeColor = foreColor;
+            if (backGradientStyle != GradientStyle.Default) data.BackGradientStyle = backGradientStyle;
+            if (backGradientAlignment != GradientAlignment.Default) data.BackGradientAlignment = backGradientAlignment;
+            if (image != null) data.Image = image;
+            if (imageHAlign != HAlign.Default) data.ImageHAlign = imageHAlign;
+            if (imageVAlign != VAlign.Default) data.ImageVAlign = imageVAlign;
+            if (textHAlign != HAlign.Default) data.TextHAlign = textHAlign;
+            if (textVAlign != VAlign.Default) data.TextVAlign = textVAlign;
+            if (themedElementAlpha != Alpha.Default) data.ThemedElementAlpha = themedElementAlpha;
+            data.FontData.Name = fontData.Name;
+            data.FontData.SizeInPoints = fontData.SizeInPoints;
+            data.FontData.Bold = fontData.Bold;
+            data.FontData.Italic = fontData.Italic;
+            data.FontData.Underline = fontData.Underline;
+            data.FontData.Strikeout = fontData.Strikeout;
+            return data;
+        }
+
+        // Takes the settings that data has set; with clearOthers, the others are put back to not set.
+        public void ApplyData(AppearanceData data, bool clearOthers)
+        {
+            AppearancePropFlags set = data.NonDefaultSettings;
+            if (clearOthers || (set & AppearancePropFlags.BackColor) != 0) backColor = data.BackColor;
+            if (clearOthers || (set & AppearancePropFlags.BackColor2) != 0) backColor2 = data.BackColor2;
+            if (clearOthers || (set & AppearancePropFlags.BorderColor) != 0) borderColor = data.BorderColor;
+            if (clearOthers || (set & AppearancePropFlags.ForeColor) != 0) foreColor = data.ForeColor;
+            if (clearOthers || (set & AppearancePropFlags.BackGradientStyle) != 0) backGradientStyle = data.BackGradientStyle;
+            if (clearOthers || (set & AppearancePropFlags.BackGradientAlignment) != 0) backGradientAlignment = data.BackGradientAlignment;
+            if (clearOthers || (set & AppearancePropFlags.Image) != 0) image = data.Image;
+            if (clearOthers || (set & AppearancePropFlags.ImageHAlign) != 0) imageHAlign = data.ImageHAlign;
+            if (clearOthers || (set & AppearancePropFlags.ImageVAlign) != 0) imageVAlign = data.ImageVAlign;
+            if (clearOthers || (set & AppearancePropFlags.TextHAlign) != 0) textHAlign = data.TextHAlign;
+            if (clearOthers || (set & AppearancePropFlags.TextVAlign) != 0) textVAlign = data.TextVAlign;
+            if (clearOthers || (set & AppearancePropFlags.ThemedElementAlpha) != 0) themedElementAlpha = data.ThemedElementAlpha;
+            fontData.Apply(data.FontData, clearOthers);
+            OnChanged();
+        }
+
+        // Copies into data the settings that are set and still requested, and clears their flags.
+        public void MergeData(ref AppearanceData data, ref AppearancePropFlags requestedProps)
+        {
+            AppearanceData own = ToData();
+            AppearanceData.Merge(ref data, ref own, ref requestedProps);
         }
 
         // The image this appearance names: the Image itself, or the entry of imageList at the Integer index.
@@ -241,6 +317,9 @@ namespace Infragistics.Win
     public class FontData
     {
         private DefaultableBoolean bold = DefaultableBoolean.Default;
+        private DefaultableBoolean italic = DefaultableBoolean.Default;
+        private DefaultableBoolean underline = DefaultableBoolean.Default;
+        private DefaultableBoolean strikeout = DefaultableBoolean.Default;
         private string name;
         private float sizeInPoints;
         private Font cachedFont;
@@ -260,10 +339,39 @@ namespace Infragistics.Win
             set { Bold = (DefaultableBoolean)Enum.Parse(typeof(DefaultableBoolean), value, true); }
         }
 
+        public DefaultableBoolean Italic
+        {
+            get { return italic; }
+            set { italic = value; OnChanged(); }
+        }
+
+        public DefaultableBoolean Underline
+        {
+            get { return underline; }
+            set { underline = value; OnChanged(); }
+        }
+
+        public DefaultableBoolean Strikeout
+        {
+            get { return strikeout; }
+            set { strikeout = value; OnChanged(); }
+        }
+
         public string Name
         {
             get { return name; }
             set { name = value; OnChanged(); }
+        }
+
+        internal void Apply(AppearanceFontData data, bool clearOthers)
+        {
+            if (clearOthers || !string.IsNullOrEmpty(data.Name)) name = data.Name;
+            if (clearOthers || data.SizeInPoints > 0) sizeInPoints = data.SizeInPoints;
+            if (clearOthers || data.Bold != DefaultableBoolean.Default) bold = data.Bold;
+            if (clearOthers || data.Italic != DefaultableBoolean.Default) italic = data.Italic;
+            if (clearOthers || data.Underline != DefaultableBoolean.Default) underline = data.Underline;
+            if (clearOthers || data.Strikeout != DefaultableBoolean.Default) strikeout = data.Strikeout;
+            OnChanged();
         }
 
         public float SizeInPoints
@@ -283,19 +391,29 @@ namespace Infragistics.Win
         // baseFont with these settings applied; baseFont itself when none is set.
         public Font GetFont(Font baseFont)
         {
-            if (bold == DefaultableBoolean.Default && string.IsNullOrEmpty(name) && sizeInPoints <= 0)
+            if (bold == DefaultableBoolean.Default && italic == DefaultableBoolean.Default && underline == DefaultableBoolean.Default
+                && strikeout == DefaultableBoolean.Default && string.IsNullOrEmpty(name) && sizeInPoints <= 0)
                 return baseFont;
             if (cachedFont != null && cachedBaseFont == baseFont)
                 return cachedFont;
             FontStyle style = baseFont.Style;
-            if (bold == DefaultableBoolean.True)
-                style |= FontStyle.Bold;
-            else if (bold == DefaultableBoolean.False)
-                style &= ~FontStyle.Bold;
+            style = Apply(style, bold, FontStyle.Bold);
+            style = Apply(style, italic, FontStyle.Italic);
+            style = Apply(style, underline, FontStyle.Underline);
+            style = Apply(style, strikeout, FontStyle.Strikeout);
             cachedFont = new Font(string.IsNullOrEmpty(name) ? baseFont.Name : name,
                 sizeInPoints > 0 ? sizeInPoints : baseFont.SizeInPoints, style, GraphicsUnit.Point);
             cachedBaseFont = baseFont;
             return cachedFont;
+        }
+
+        private static FontStyle Apply(FontStyle style, DefaultableBoolean setting, FontStyle flag)
+        {
+            if (setting == DefaultableBoolean.True)
+                return style | flag;
+            if (setting == DefaultableBoolean.False)
+                return style & ~flag;
+            return style;
         }
     }
 
@@ -304,11 +422,17 @@ namespace Infragistics.Win
     {
         private object dataValue;
         private string displayText;
+        private Appearance appearance;
+        private ValueList valueList;
 
         public ValueListItem(object dataValue, string displayText)
         {
             this.dataValue = dataValue;
             this.displayText = displayText;
+        }
+
+        public ValueListItem(object dataValue) : this(dataValue, null)
+        {
         }
 
         // The value behind the item; changing it leaves the shown text as it was.
@@ -324,18 +448,68 @@ namespace Infragistics.Win
             set { displayText = value; }
         }
 
+        // The text shown: DisplayText, or the value's text when none is set.
+        public string DisplayString
+        {
+            get
+            {
+                if (displayText != null)
+                    return displayText;
+                return dataValue == null ? string.Empty : dataValue.ToString();
+            }
+        }
+
+        public Appearance Appearance
+        {
+            get
+            {
+                if (appearance == null)
+                    appearance = new Appearance();
+                return appearance;
+            }
+        }
+
+        public bool HasAppearance
+        {
+            get { return appearance != null; }
+        }
+
+        // The value list that holds the item; null when it is in none.
+        public ValueList ValueList
+        {
+            get { return valueList; }
+        }
+
+        internal void SetValueList(ValueList owner)
+        {
+            valueList = owner;
+        }
+
         public override string ToString()
         {
             return displayText ?? string.Empty;
         }
     }
 
-    public class ValueListItemsCollection : IEnumerable<ValueListItem>
+    public class ValueListItemsCollection : IEnumerable<ValueListItem>, ICollection
     {
         private readonly List<ValueListItem> items = new List<ValueListItem>();
+        private readonly ValueList owner;
 
         // Raised when items are added or removed, so that the owning editor can refresh its list.
         public event EventHandler Changed;
+
+        // Raised with the item added or removed, or with a reset when the list is cleared.
+        public event ValueListChangedEventHandler ListChanged;
+
+        public ValueListItemsCollection()
+        {
+        }
+
+        internal ValueListItemsCollection(ValueList owner)
+        {
+            this.owner = owner;
+        }
 
         public int Count
         {
@@ -350,16 +524,37 @@ namespace Infragistics.Win
         // Adds an item whose value is dataValue and whose text is the value's text at this moment.
         public ValueListItem Add(object dataValue)
         {
-            ValueListItem item = new ValueListItem(dataValue, dataValue == null ? string.Empty : dataValue.ToString());
+            return Add(new ValueListItem(dataValue, dataValue == null ? string.Empty : dataValue.ToString()));
+        }
+
+        public ValueListItem Add(object dataValue, string displayText)
+        {
+            return Add(new ValueListItem(dataValue, displayText));
+        }
+
+        public ValueListItem Add(ValueListItem item)
+        {
             items.Add(item);
-            OnChanged();
+            item.SetValueList(owner);
+            OnChanged(ValueListChangeType.ItemAdded, item);
             return item;
+        }
+
+        public void Remove(ValueListItem item)
+        {
+            if (items.Remove(item))
+            {
+                item.SetValueList(null);
+                OnChanged(ValueListChangeType.ItemRemoved, item);
+            }
         }
 
         public void Clear()
         {
+            foreach (ValueListItem item in items)
+                item.SetValueList(null);
             items.Clear();
-            OnChanged();
+            OnChanged(ValueListChangeType.Reset, null);
         }
 
         public int IndexOf(ValueListItem item)
@@ -367,11 +562,35 @@ namespace Infragistics.Win
             return items.IndexOf(item);
         }
 
-        private void OnChanged()
+        public bool Contains(ValueListItem item)
+        {
+            return items.Contains(item);
+        }
+
+        // The first item (from index on, then from the start) whose DataValue equals dataValue; index receives its position.
+        public ValueListItem GetItemFromDataValue(ref int index, object dataValue)
+        {
+            if (index >= 0 && index < items.Count && Equals(items[index].DataValue, dataValue))
+                return items[index];
+            for (int i = 0; i < items.Count; i++)
+            {
+                if (Equals(items[i].DataValue, dataValue))
+                {
+                    index = i;
+                    return items[i];
+                }
+            }
+            return null;
+        }
+
+        private void OnChanged(ValueListChangeType changeType, ValueListItem item)
         {
             EventHandler handler = Changed;
             if (handler != null)
                 handler(this, EventArgs.Empty);
+            ValueListChangedEventHandler listHandler = ListChanged;
+            if (listHandler != null)
+                listHandler(this, new ValueListChangedEventArgs(changeType, item));
         }
 
         public IEnumerator<ValueListItem> GetEnumerator()
@@ -382,6 +601,21 @@ namespace Infragistics.Win
         IEnumerator IEnumerable.GetEnumerator()
         {
             return items.GetEnumerator();
+        }
+
+        void ICollection.CopyTo(Array array, int index)
+        {
+            ((ICollection)items).CopyTo(array, index);
+        }
+
+        bool ICollection.IsSynchronized
+        {
+            get { return false; }
+        }
+
+        object ICollection.SyncRoot
+        {
+            get { return ((ICollection)items).SyncRoot; }
         }
     }
 }

@@ -82,12 +82,6 @@ namespace JetStream.Controller
                 else if (b != 10)
                 {
                     line.Append((char)b);
-                    // The program sends stopScan with no CR (GulfStreamCL.StopScan).
-                    if (line.ToString() == "stopScan")
-                    {
-                        line.Length = 0;
-                        Command("stopScan");
-                    }
                 }
                 lastWasCr = b == 13;
             }

@@ -69,8 +69,6 @@ namespace Infragistics.Win.FormattedLinkLabel
 				for (int i = 0, len = this.SpaceCount; i < len; i++)
 					appendStringBuilder.Append('&').Append(entity).Append(';');
 			}
-
-			base.GetInnerText(appendStringBuilder, raw);
 		}
 		#endregion Public Methods
 

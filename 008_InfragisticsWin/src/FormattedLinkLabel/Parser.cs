@@ -132,7 +132,7 @@ namespace Infragistics.Win.FormattedLinkLabel
 		{
 			// Walks backwards so that '&' is escaped first. Escaping it after '<' or '>' would
 			// turn "&lt;" into "&amp;lt;".
-			for (int i = Parser.entities.Length - 1; i > 0; i -= 2)
+			for (int i = Parser.entities.Length - 1; i > 1; i -= 2)
 			{
 				text = text.Replace(Parser.entities[i], '&' + Parser.entities[i - 1] + ';');
 			}
@@ -327,7 +327,7 @@ namespace Infragistics.Win.FormattedLinkLabel
 
 		internal static string EscapeAttributeValue(string attributeValue)
 		{
-			return attributeValue;
+			return attributeValue.Replace("&", "&amp;").Replace("<", "&lt;").Replace("\"", "&quot;");
 		}
 
 		internal static string EscapeAttributeName(string attributeName)
@@ -347,7 +347,7 @@ namespace Infragistics.Win.FormattedLinkLabel
 
 			sb.Append(EscapeAttributeName(attributeName));
 			sb.Append('=');
-			sb.Append(EscapeAttributeValue(attributeValue));
+			sb.Append('"').Append(EscapeAttributeValue(attributeValue)).Append('"');
 		}
 
 		internal static bool StringEquals(string aa, string bb, bool caseInsensitive)
