@@ -1427,7 +1427,7 @@ namespace Infragistics.Win.UltraWinToolbars
             {
                 // A separate role is used for each orientation, so styling can differ between
                 // horizontal and vertical bars.
-                return StyleUtils.GetRole(this.ToolbarsManagerInControl, this.IsVertical ? StyleUtils.Role.ToolbarButtonProgressBarVertical : StyleUtils.Role.ToolbarButtonProgressBarHorizontal);
+                return StyleUtils.GetRole(this.ToolbarsManagerInControl, this.IsVertical ? StyleUtils.Role.ToolbarItemProgressBarVertical : StyleUtils.Role.ToolbarItemProgressBar);
             }
         }
 

@@ -25,7 +25,7 @@ Public Class AvailableNetworks
         Else
             Dim port As Integer
             Dim networklist As New UltraWinListView.UltraListViewItem
-            port = gulfstreamcl.netSettObj.NetworkChannel
+            port = CInt("&H" & gulfstreamcl.netSettObj.NetworkChannel.Substring(2))
             UltraButton1.Text = "Disconnect"
             progressLbl.Text = "Net ID: " + gulfstreamcl.netSettObj.PANID + " - Channel: " + port.ToString
             progressLbl.Text = progressLbl.Text + Chr(13) + Chr(10) + "Extended Net ID: " + gulfstreamcl.netSettObj.extPANID
@@ -145,13 +145,13 @@ Public Class AvailableNetworks
                     ' to decide whether to show the press-and-hold tool tip.
                     If gulfstreamcl.PanList(i).permitJoin Then
                         perm = "joins allowed"
-                        port = gulfstreamcl.PanList(i).Channel
+                        port = CInt("&H" & gulfstreamcl.PanList(i).Channel.Substring(2))
                         networklist.Value = "Connect: Channel " + port.ToString + ": network ID " + gulfstreamcl.PanList(i).ID
                         networklist.Value += " Extended ID " + gulfstreamcl.PanList(i).extPanID.Trim
                         networklist.Appearance.ForeColor = Color.Green
                     Else
                         perm = "joins not allowed"
-                        port = gulfstreamcl.PanList(i).Channel
+                        port = CInt("&H" & gulfstreamcl.PanList(i).Channel.Substring(2))
                         networklist.Value = "Channel " + port.ToString + ": network ID " + gulfstreamcl.PanList(i).ID
                         networklist.Value += " Extended ID " + gulfstreamcl.PanList(i).extPanID.Trim + " - " + perm
                         networklist.Appearance.ForeColor = Color.Red
@@ -190,7 +190,7 @@ Public Class AvailableNetworks
                 Dim networklist As New UltraWinListView.UltraListViewItem
                 UltraListView1.Items.Clear()
                 UltraButton1.Enabled = True
-                port = gulfstreamcl.netSettObj.NetworkChannel
+                port = CInt("&H" & gulfstreamcl.netSettObj.NetworkChannel.Substring(2))
                 UltraButton1.Text = "Disconnect"
                 progressLbl.Text = "Net ID: " + gulfstreamcl.netSettObj.PANID + " - Chnl: " + port.ToString
                 progressLbl.Text += Chr(13) + Chr(10) + "Extended Net ID: " + gulfstreamcl.netSettObj.extPANID

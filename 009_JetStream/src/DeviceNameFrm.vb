@@ -399,7 +399,7 @@ Public Class DeviceNameFrm
    End Sub
 
    Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
-      Me.Dispose()
+      Me.Close()
    End Sub
 
    Private Sub locationbox_KeyUp(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles locationbox.KeyUp

@@ -527,6 +527,7 @@ Partial Module GlobalSubs
         gulfstreamcl.prjSettObj.Port = portToolItem.Text
 
         Call gulfstreamcl.SystemConnect()
+        mainForm.ShowConnection()
 
         ' A 200 ms background wait runs after SystemConnect. Devices are refreshed only if the
         ' connection came up with a PANID and ReportIn is not set. Assigning the WithEvents field

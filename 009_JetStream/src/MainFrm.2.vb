@@ -191,6 +191,76 @@ Partial Public Class MainFrm
 
     End Sub
 
+    ''' <summary>
+    ''' Does the move that DragOver allowed: the selected rooms go onto the floor (or the root)
+    ''' dropped on, and the selected devices into the room, onto the floor or to the root. Each
+    ''' moved device is sent its new location as the device name form sends it, and the tree is
+    ''' rebuilt.
+    ''' </summary>
+    Private Sub DeviceTree_DragDrop(ByVal sender As Object, ByVal e As System.Windows.Forms.DragEventArgs) Handles DeviceTree.DragDrop
+        Dim NodeAtDropPoint As UltraTreeNode = DeviceTree.GetNodeFromPoint(DeviceTree.PointToClient(New Point(e.X, e.Y)))
+        UltraTree_DropHightLight_DrawFilter.ClearDropHighlight()
+        If NodeAtDropPoint Is Nothing Then Exit Sub
+        Dim floor As Integer = -1
+        Dim room As Integer = -1
+        If IsFloorNode(NodeAtDropPoint) Then
+            floor = CInt(NodeAtDropPoint.Key.Substring(5, 2))
+        ElseIf IsRoomNode(NodeAtDropPoint) Then
+            room = CInt(NodeAtDropPoint.Key.Substring(4, 2))
+        End If
+        Try
+            For Each node As UltraTreeNode In DeviceTree.SelectedNodes
+                If IsRoomNode(node) Then
+                    Dim r As Integer = CInt(node.Key.Substring(4, 2))
+                    gulfstreamcl.RoomList(r).FloorID = floor
+                    For d As Integer = 0 To gulfstreamcl.DeviceList.Count - 1
+                        If gulfstreamcl.DeviceList(d) IsNot Nothing AndAlso gulfstreamcl.DeviceList(d).RoomID = r Then
+                            gulfstreamcl.DeviceList(d).FloorID = floor
+                            SendLocation(d, floor >= 0, False)
+                        End If
+                    Next
+                ElseIf IsDeviceNode(node) Then
+                    Dim d As Integer = CInt(node.Key.Substring(6, 3))
+                    gulfstreamcl.DeviceList(d).RoomID = room
+                    If room >= 0 Then
+                        ' A room passes on its floor; in a room without a floor the device keeps its own.
+                        If gulfstreamcl.RoomList(room).FloorID <> -1 Then
+                            gulfstreamcl.DeviceList(d).FloorID = gulfstreamcl.RoomList(room).FloorID
+                        End If
+                        SendLocation(d, gulfstreamcl.RoomList(room).FloorID <> -1, True)
+                    Else
+                        gulfstreamcl.DeviceList(d).FloorID = floor
+                        SendLocation(d, floor >= 0, False)
+                    End If
+                End If
+            Next
+        Catch ex As Exception
+            If DebugMode Then
+                MsgBox("An error occurred while attempting to move nodes: " & ex.Message, MsgBoxStyle.Critical)
+            End If
+        End Try
+        GenerateDevTree()
+    End Sub
+
+    ''' <summary>
+    ''' Sends a device the configuration (cluster 5) that carries its floor and room, and the floor
+    ''' (9) and room (11) records when it has them; bridges through their third-party form.
+    ''' </summary>
+    Private Sub SendLocation(ByVal d As Integer, ByVal floor As Boolean, ByVal room As Boolean)
+        If Not gulfstreamcl.Connected Then Exit Sub
+        Dim clusters As New List(Of Integer)
+        If floor Then clusters.Add(9)
+        If room Then clusters.Add(11)
+        clusters.Add(5)
+        For Each cluster As Integer In clusters
+            If gulfstreamcl.DeviceList(d).Type < 9 Then
+                gulfstreamcl.SendDevice(d, cluster, False)
+            ElseIf gulfstreamcl.DeviceList(d).Type = 42 Or gulfstreamcl.DeviceList(d).Type = 43 Then
+                gulfstreamcl.SendThirdParty(d, cluster)
+            End If
+        Next
+    End Sub
+
     Private Sub SceneTree_AfterLabelEdit(ByVal sender As Object, ByVal e As Infragistics.Win.UltraWinTree.NodeEventArgs) Handles SceneTree.AfterLabelEdit
         'rename scene node
         Try
@@ -598,6 +668,92 @@ Partial Public Class MainFrm
         Catch ex As Exception
             If DebugMode Then
                 MsgBox("An error occurred while attempting to add room: " & ex.Message, MsgBoxStyle.Critical)
+            End If
+        End Try
+    End Sub
+
+    Protected Sub menuAddFloor_Click(ByVal sender As Object, ByVal e As EventArgs)
+        Try
+            Dim floor As Integer = gulfstreamcl.AddFloor(-1, "", 0)
+            If floor >= 0 Then
+                AddFloorToTree(floor)
+                RootNode.Expanded = True
+                ShowRenameForm(1, floor, False)
+            End If
+        Catch ex As Exception
+            If DebugMode Then
+                MsgBox("An error occurred while attempting to add floor: " & ex.Message, MsgBoxStyle.Critical)
+            End If
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' Opens the rename form for a device, floor, room or scene (type 0 to 3), or points the open
+    ''' one at it; send makes it send the name when it closes.
+    ''' </summary>
+    Private Sub ShowRenameForm(ByVal type As Integer, ByVal id As Integer, ByVal send As Boolean)
+        If nodeRenameForm Is Nothing OrElse nodeRenameForm.Created = False Then
+            nodeRenameForm = New TreeNameFrm
+            nodeRenameForm.type = type
+            nodeRenameForm.id = id
+            nodeRenameForm.send = send
+            nodeRenameForm.Show()
+        Else
+            nodeRenameForm.type = type
+            nodeRenameForm.id = id
+            nodeRenameForm.send = send
+            If type = 1 Then
+                nodeRenameForm.TextBox1.Text = gulfstreamcl.FloorList(id).Name
+            ElseIf type = 3 Then
+                nodeRenameForm.TextBox1.Text = gulfstreamcl.SceneList(id).Name
+            End If
+            nodeRenameForm.TextBox1.Focus()
+        End If
+    End Sub
+
+    Protected Sub menuRemoveFloor_Click(ByVal sender As Object, ByVal e As EventArgs)
+        Try
+            CurrentNode = DeviceTree.GetNodeFromPoint(TVPoint)
+            If MsgBox("Are you sure you want to delete Floor?", MsgBoxStyle.YesNo) = MsgBoxResult.Yes Then
+                Dim floor As Integer = CInt(CurrentNode.Key.Substring(5, 2))
+                If gulfstreamcl.DeleteFloor(floor) Then
+                    If pnlView = "FLOOR" & AddZeroes(floor, 2) Then
+                        PnlFrm.Controls.Clear()
+                        CurrentForm = Nothing
+                        pnlView = "ROOTVIEW"
+                        CurrentFloor = -1
+                    End If
+                    CurrentNode = Nothing
+                    GenerateDevTree()
+                End If
+            End If
+        Catch ex As Exception
+            If DebugMode Then
+                MsgBox("An error occurred while attempting to remove floor: " & ex.Message, MsgBoxStyle.Critical)
+            End If
+        End Try
+    End Sub
+
+    ''' <summary>Opens the scene under the last mouse-down and the form that adds or removes its devices.</summary>
+    Protected Sub menuSceneDevices_Click(ByVal sender As Object, ByVal e As EventArgs)
+        Try
+            CurrentScene = CInt(SceneTree.GetNodeFromPoint(TVPoint).Key.Substring(5, 3))
+            ShowScene(CurrentScene)
+            addDeviceForm = New AddDeviceFrm
+            addDeviceForm.ShowDialog()
+        Catch ex As Exception
+            If DebugMode Then
+                MsgBox("An error occurred while attempting to add devices: " & ex.Message, MsgBoxStyle.Critical)
+            End If
+        End Try
+    End Sub
+
+    Protected Sub menuRenameScene_Click(ByVal sender As Object, ByVal e As EventArgs)
+        Try
+            ShowRenameForm(3, CInt(SceneTree.GetNodeFromPoint(TVPoint).Key.Substring(5, 3)), True)
+        Catch ex As Exception
+            If DebugMode Then
+                MsgBox("An error occurred while attempting to rename scene: " & ex.Message, MsgBoxStyle.Critical)
             End If
         End Try
     End Sub

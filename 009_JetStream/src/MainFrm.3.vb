@@ -57,6 +57,8 @@ Partial Public Class MainFrm
     Friend WithEvents AboutToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents WwwjalrelixcomToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
 
+    Private queuePeak As Integer
+
     Delegate Sub CloseMe(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs)
 
     Public Sub New()
@@ -91,6 +93,9 @@ Partial Public Class MainFrm
         MainProgUpdate = New Action(Of Integer, Integer)(AddressOf UpdateMainProgress)
         reportinwaithandle = New AutoResetEvent(False)
         AddHandler gulfstreamcl.receivedQhandler, AddressOf parseData
+        AddHandler gulfstreamcl.QueHandler, AddressOf QueueChanged
+        AddHandler gulfstreamcl.QueProgress, AddressOf QueueChanged
+        AddHandler gulfstreamcl.QueFinished, AddressOf QueueFinished
         UltraTree_DropHightLight_DrawFilter = New UltraTree_DropHightLight_DrawFilter_Class
         AutoConnectToolStripMenuItem.Checked = gulfstreamcl.AutoConnect
         GenerateDevTree()
@@ -99,7 +104,17 @@ Partial Public Class MainFrm
         GetPorts()
         If gulfstreamcl.AutoConnect Then
             gulfstreamcl.SystemConnect()
+            ShowConnection()
         End If
+    End Sub
+
+    ''' <summary>
+    ''' Commands still waiting when the window was closed defer the exit (MainFrm_FormClosing);
+    ''' the close is tried again until the queue is empty.
+    ''' </summary>
+    Private Sub ExitTimer_Tick(ByVal sender As Object, ByVal e As System.EventArgs) Handles ExitTimer.Tick
+        ExitTimer.Enabled = False
+        Me.Close()
     End Sub
 
 #End Region
@@ -124,6 +139,15 @@ Partial Public Class MainFrm
             Exit Sub
         End If
         StatusBar1.Panels(0).Text = text
+    End Sub
+
+    ''' <summary>Shows in the status bar the gateway the port is connected to, as OpenFile does.</summary>
+    Public Sub ShowConnection()
+        If gulfstreamcl.Connected Then
+            SetText("Connected to " & gulfstreamcl.JalrelixGateway & " v" & gulfstreamcl.Firmware, True)
+        Else
+            SetText("Not Connected", False)
+        End If
     End Sub
 
     ''' <summary>Empties the right-hand panel.</summary>
@@ -181,6 +205,20 @@ Partial Public Class MainFrm
     End Sub
 
     ''' <summary>
+    ''' The send queue's events: the progress panel counts the commands sent since the queue was
+    ''' last empty, out of the most that were waiting at once.
+    ''' </summary>
+    Private Sub QueueChanged(ByVal count As Integer)
+        queuePeak = Math.Max(queuePeak, count)
+        UpdateMainProgress(queuePeak - count, queuePeak)
+    End Sub
+
+    Private Sub QueueFinished()
+        queuePeak = 0
+        UpdateMainProgress(0, 0)
+    End Sub
+
+    ''' <summary>
     ''' Sets a device node's icon from the last reported signal strength: ImageList1 images 0 to
     ''' 2 are full, medium and low signal, 3 is a device whose signal is not known.
     ''' </summary>
@@ -230,15 +268,21 @@ Partial Public Class MainFrm
 
     ''' <summary>
     ''' Offers, for the device tree node under the last mouse-down, what can be done to it: add a
-    ''' room to the root or a floor, remove a room, remove a device.
+    ''' floor to the root, add a room to the root or a floor, remove a floor, a room or a device.
     ''' </summary>
     Private Sub ContextMenuStrip1_Opening(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles ContextMenuStrip1.Opening
         Dim node As UltraTreeNode = DeviceTree.GetNodeFromPoint(TVPoint)
         ContextMenuStrip1.Items.Clear()
+        ' Add Room takes its floor from CurrentNode.
+        CurrentNode = node
         If node Is Nothing Then
             e.Cancel = True
-        ElseIf node.Key.StartsWith("ROOT") Or node.Key.StartsWith("FLOOR") Then
+        ElseIf node.Key.StartsWith("ROOT") Then
+            ContextMenuStrip1.Items.Add("Add Floor", Nothing, AddressOf menuAddFloor_Click)
             ContextMenuStrip1.Items.Add("Add Room", Nothing, AddressOf menuAddRoom_Click)
+        ElseIf node.Key.StartsWith("FLOOR") Then
+            ContextMenuStrip1.Items.Add("Add Room", Nothing, AddressOf menuAddRoom_Click)
+            ContextMenuStrip1.Items.Add("Remove Floor", Nothing, AddressOf menuRemoveFloor_Click)
         ElseIf node.Key.StartsWith("ROOM") Then
             ContextMenuStrip1.Items.Add("Remove Room", Nothing, AddressOf menuRemoveRoom_Click)
         ElseIf node.Key.StartsWith("DEVICE") Then
@@ -246,6 +290,22 @@ Partial Public Class MainFrm
         Else
             e.Cancel = True
         End If
+    End Sub
+
+    ''' <summary>For a scene under the last mouse-down: add or remove its devices, rename it.</summary>
+    Private Sub ContextMenuStrip2_Opening(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles ContextMenuStrip2.Opening
+        Dim node As UltraTreeNode = SceneTree.GetNodeFromPoint(TVPoint)
+        ContextMenuStrip2.Items.Clear()
+        If node IsNot Nothing AndAlso node.Key.StartsWith("SCENE") Then
+            ContextMenuStrip2.Items.Add("Add Devices", Nothing, AddressOf menuSceneDevices_Click)
+            ContextMenuStrip2.Items.Add("Rename Scene", Nothing, AddressOf menuRenameScene_Click)
+        Else
+            e.Cancel = True
+        End If
+    End Sub
+
+    Private Sub FileToolStripMenuItem_DropDownOpening(ByVal sender As Object, ByVal e As System.EventArgs) Handles FileToolStripMenuItem.DropDownOpening
+        LoadPrevFiles()
     End Sub
 
     Private Sub OpenToolStripMenuItem_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles OpenToolStripMenuItem.Click
@@ -289,6 +349,7 @@ Partial Public Class MainFrm
             Disconnected = False
             DisconnectToolStripMenuItem.Text = "Disconnect"
             gulfstreamcl.SystemConnect()
+            ShowConnection()
         Else
             gulfstreamcl.ClosePort()
             gulfstreamcl.Connected = False
@@ -300,6 +361,21 @@ Partial Public Class MainFrm
 
     Private Sub PortsToolStripMenuItem_DropDownOpening(ByVal sender As Object, ByVal e As System.EventArgs) Handles PortsToolStripMenuItem.DropDownOpening
         GetPorts()
+    End Sub
+
+    ''' <summary>
+    ''' Puts the opened file onto the network's devices: discovery runs, and each device captured
+    ''' takes the place of the next device of the file (the parser's condomode branch).
+    ''' </summary>
+    Private Sub SendFileToolStripMenuItem_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles SendFileToolStripMenuItem.Click
+        If gulfstreamcl.Connected = True And gulfstreamcl.netSettObj.JoinedNetwork And Not ReportIn Then
+            condomode = True
+            gulfstreamcl.DiscoverSwitches()
+            ProgressForm = New ProgressFrm
+            ProgressForm.ShowDialog()
+        Else
+            MsgBox("Must be connected to a network to send the file")
+        End If
     End Sub
 
     Private Sub UpdateFirmwareToolStripMenuItem1_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles UpdateFirmwareToolStripMenuItem1.Click
@@ -325,8 +401,21 @@ Partial Public Class MainFrm
         aboutForm.ShowDialog()
     End Sub
 
-    Private Sub WwwjalrelixcomToolStripMenuItem_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles WwwjalrelixcomToolStripMenuItem.Click
-        Process.Start("http://" & WwwjalrelixcomToolStripMenuItem.Text)
+#End Region
+
+#Region " Tool strips "
+
+    ''' <summary>Rebuilds the project from the devices that report in.</summary>
+    Private Sub ToolStripButton1_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles ToolStripButton1.Click
+        RefreshDevices()
+    End Sub
+
+    Private Sub ToolStripButton2_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles ToolStripButton2.Click
+        gulfstreamcl.Announce()
+    End Sub
+
+    Private Sub SendAllDevBtn_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles SendAllDevBtn.Click
+        SendAllDevices()
     End Sub
 
 #End Region

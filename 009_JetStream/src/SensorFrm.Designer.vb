@@ -61,7 +61,7 @@ Partial Class SensorFrm
         Me.TableLayoutPanel1.RowStyles.Add(New System.Windows.Forms.RowStyle)
         Me.TableLayoutPanel1.RowStyles.Add(New System.Windows.Forms.RowStyle)
         Me.TableLayoutPanel1.RowStyles.Add(New System.Windows.Forms.RowStyle)
-        Me.TableLayoutPanel1.Size = New System.Drawing.Size(300, 135)
+        Me.TableLayoutPanel1.Size = New System.Drawing.Size(300, 160)
         Me.TableLayoutPanel1.TabIndex = 0
         '
         'typeLbl
@@ -143,7 +143,7 @@ Partial Class SensorFrm
         '
         'infoLbl
         '
-        Me.infoLbl.Location = New System.Drawing.Point(12, 152)
+        Me.infoLbl.Location = New System.Drawing.Point(12, 177)
         Me.infoLbl.Name = "infoLbl"
         Me.infoLbl.Size = New System.Drawing.Size(300, 30)
         Me.infoLbl.TabIndex = 1
@@ -151,7 +151,7 @@ Partial Class SensorFrm
         '
         'closeBtn
         '
-        Me.closeBtn.Location = New System.Drawing.Point(237, 188)
+        Me.closeBtn.Location = New System.Drawing.Point(237, 213)
         Me.closeBtn.Name = "closeBtn"
         Me.closeBtn.Size = New System.Drawing.Size(75, 26)
         Me.closeBtn.TabIndex = 2
@@ -162,7 +162,7 @@ Partial Class SensorFrm
         '
         Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 14.0!)
         Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
-        Me.ClientSize = New System.Drawing.Size(324, 226)
+        Me.ClientSize = New System.Drawing.Size(324, 251)
         Me.Controls.Add(Me.closeBtn)
         Me.Controls.Add(Me.infoLbl)
         Me.Controls.Add(Me.TableLayoutPanel1)

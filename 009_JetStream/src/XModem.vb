@@ -53,34 +53,65 @@ Namespace Global.xmodem
             Next
             If retry > 16 Then
                 Cancel()
-                Return -2
+                Return Finished(-2)
             End If
 
+            Dim totalblocks As Integer = (srcsz + BlockSize - 1) \ BlockSize
+            Dim totalretries As Integer = 0
+            Show(Sub(frm As JetStream.XmodemFrm)
+                     frm.StartTimer()
+                     frm.UpdateStatus("Transferring")
+                 End Sub)
             While sent < srcsz
                 Dim packet() As Byte = MakeBlock(src, sent, srcsz, blockno, useCrc)
                 For retry = 0 To MaxRetries
+                    If retry > 0 Then
+                        totalretries += 1
+                        Show(Sub(frm As JetStream.XmodemFrm) frm.UpdateRetries(retry, totalretries))
+                    End If
                     port.Write(packet, 0, packet.Length)
                     c = ReadByte(10000)
                     If c = ACK Then Exit For
                     If c = CAN AndAlso ReadByte(1000) = CAN Then
                         WriteByte(ACK)
-                        Return -1
+                        Return Finished(-1)
                     End If
                 Next
                 If retry > MaxRetries Then
                     Cancel()
-                    Return -4
+                    Return Finished(-4)
                 End If
                 sent += BlockSize
                 blockno = (blockno + 1) Mod 256
+                Show(Sub(frm As JetStream.XmodemFrm) frm.UpdateProgress(sent \ BlockSize, totalblocks))
             End While
 
             For retry = 0 To 10
                 WriteByte(EOT)
-                If ReadByte(2000) = ACK Then Return srcsz
+                If ReadByte(2000) = ACK Then Return Finished(srcsz)
             Next
-            Return -5
+            Return Finished(-5)
         End Function
+
+        ''' <summary>Ends the transfer form's display: the result, the timer stopped, its buttons back.</summary>
+        Private Shared Function Finished(ByVal result As Integer) As Integer
+            Show(Sub(frm As JetStream.XmodemFrm)
+                     frm.UpdateStatus(If(result >= 0, "Transfer complete", "Transfer Failed"))
+                     frm.StopTimer()
+                 End Sub)
+            Return result
+        End Function
+
+        ''' <summary>
+        ''' Shows the transfer on the firmware update form (XmodemFrm), which marshals the calls to
+        ''' its own thread; a form that has been closed is left alone, as the parser does.
+        ''' </summary>
+        Private Shared Sub Show(ByVal update As Action(Of JetStream.XmodemFrm))
+            Try
+                update(JetStream.GlobalData.xmodemform)
+            Catch ex As Exception
+            End Try
+        End Sub
 
         ''' <summary>SOH, block number and its complement, 128 data bytes, then CRC or checksum.</summary>
         Private Shared Function MakeBlock(ByVal src() As Byte, ByVal offset As Integer, ByVal srcsz As Integer, ByVal blockno As Integer, ByVal useCrc As Boolean) As Byte()

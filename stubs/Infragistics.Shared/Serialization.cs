@@ -63,7 +63,7 @@ namespace Infragistics.Shared.Serialization
         }
     }
 
-    public static class Utils
+    public static partial class Utils
     {
         // The entry's value as type (converted when it is of another type); defaultValue when it can't be.
         public static object DeserializeProperty(SerializationEntry entry, Type type, object defaultValue)

@@ -94,7 +94,7 @@ namespace Infragistics.Shared
     }
 
     // An object owned by another, which it tells of its property changes through SubObjectPropChanged.
-    public abstract class SubObjectBase : DisposableObject
+    public abstract partial class SubObjectBase : DisposableObject
     {
         private object tag;
 
@@ -130,7 +130,7 @@ namespace Infragistics.Shared
     }
 
     // A sub-object with a key, unique within the collection that holds it.
-    public abstract class KeyedSubObjectBase : SubObjectBase
+    public abstract partial class KeyedSubObjectBase : SubObjectBase
     {
         private string key;
 

@@ -16,6 +16,10 @@ Namespace Infragistics.Win.UltraWinGrid
         Public Event InitializeLayout(ByVal sender As Object, ByVal e As InitializeLayoutEventArgs)
 
         Public Sub New()
+            ' Mono's DataGrid edits its current cell when it gets the focus, and throws when that
+            ' happens as its dialog opens, before the rows are laid out; a click still gives it the
+            ' focus.
+            TabStop = False
             AddHandler displayLayoutValue.Changed, AddressOf OnLayoutChanged
             ApplyLayout()
         End Sub

@@ -1,6 +1,10 @@
 // Plain stand-in for part of the Infragistics.Win.UltraWinToolbars library, which can't be had:
 // the dock area of an UltraToolbarsManager. It docks itself to the edge named by DockedPosition and
-// shows the manager's toolbars there as tool strips of text buttons; a click raises ToolClick.
+// shows the manager's toolbars docked at that edge as tool strips (text buttons when the toolbar shows
+// text, vertical strips at the left and right), in the order of their rows and columns; clicking a
+// button is a click of its tool (the manager's ToolClick).
+
+using System.Drawing;
 using System.Linq;
 using System.Windows.Forms;
 
@@ -10,6 +14,7 @@ namespace Infragistics.Win.UltraWinToolbars
     {
         private DockedPosition dockedPosition;
         private UltraToolbarsManager toolbarsManager;
+        private ControlUIElementBase controlElement;
 
         public UltraToolbarsDockArea()
         {
@@ -29,7 +34,6 @@ namespace Infragistics.Win.UltraWinToolbars
                     case DockedPosition.Top: this.Dock = DockStyle.Top; break;
                     case DockedPosition.Bottom: this.Dock = DockStyle.Bottom; break;
                 }
-                this.BuildToolbars();
             }
         }
 
@@ -43,13 +47,28 @@ namespace Infragistics.Win.UltraWinToolbars
                 this.toolbarsManager = value;
                 if (value != null)
                     value.AddDockArea(this);
-                this.BuildToolbars();
             }
         }
 
+        // The element of the area; the toolbars are shown by tool strips, so it has no children.
+        public ControlUIElementBase ControlElement
+        {
+            get
+            {
+                if (this.controlElement == null)
+                    this.controlElement = new ControlUIElementBase(this, null);
+                return this.controlElement;
+            }
+        }
+
+        // Puts the controls a floating task pane holds back into the area; the toolbars here hold none.
+        internal void ReparentContainedControls(bool force)
+        {
+        }
+
         /// <summary>
-        /// Puts one tool strip per toolbar of the manager into the area and sizes the area to them.
-        /// The toolbars dock at the top, so the other areas stay empty.
+        /// Puts one tool strip per toolbar of the manager docked at this area's edge into the area and
+        /// sizes the area to them.
         /// </summary>
         internal void BuildToolbars()
         {
@@ -62,28 +81,35 @@ namespace Infragistics.Win.UltraWinToolbars
                 if (this.Parent == null && this.toolbarsManager.DockWithinContainer != null)
                     this.toolbarsManager.DockWithinContainer.Controls.Add(this);
 
-                if (this.dockedPosition == DockedPosition.Top)
+                bool vertical = this.dockedPosition == DockedPosition.Left || this.dockedPosition == DockedPosition.Right;
+                foreach (UltraToolbar toolbar in this.toolbarsManager.Toolbars.Cast<UltraToolbar>()
+                    .Where(t => t.DockedPosition == this.dockedPosition)
+                    .OrderBy(t => t.DockedRow).ThenBy(t => t.DockedColumn))
                 {
-                    foreach (UltraToolbar toolbar in this.toolbarsManager.Toolbars.All.OrderBy(t => t.DockedRow).ThenBy(t => t.DockedColumn))
+                    ToolStrip strip = new ToolStrip();
+                    strip.Text = toolbar.Text;
+                    strip.Tag = toolbar;
+                    strip.GripStyle = ToolStripGripStyle.Hidden;
+                    strip.LayoutStyle = vertical ? ToolStripLayoutStyle.VerticalStackWithOverflow : ToolStripLayoutStyle.HorizontalStackWithOverflow;
+                    strip.Dock = vertical ? (this.dockedPosition == DockedPosition.Left ? DockStyle.Left : DockStyle.Right)
+                        : (this.dockedPosition == DockedPosition.Top ? DockStyle.Top : DockStyle.Bottom);
+                    foreach (ToolBase tool in toolbar.Tools)
                     {
-                        ToolStrip strip = new ToolStrip();
-                        strip.Text = toolbar.Text;
-                        strip.GripStyle = ToolStripGripStyle.Hidden;
-                        strip.Dock = DockStyle.Top;
-                        foreach (ToolBase tool in toolbar.Tools.All)
+                        ToolBase clickedTool = tool;
+                        ToolStripButton button = new ToolStripButton();
+                        button.DisplayStyle = tool.InstanceDisplaysText ? ToolStripItemDisplayStyle.Text : ToolStripItemDisplayStyle.Image;
+                        button.Tag = tool;
+                        button.Click += (sender, e) =>
                         {
-                            ToolBase clickedTool = tool;
-                            ToolStripButton button = new ToolStripButton();
-                            button.DisplayStyle = ToolStripItemDisplayStyle.Text;
-                            button.Tag = tool;
-                            button.Click += (sender, e) => this.toolbarsManager.OnToolClick(clickedTool);
-                            strip.Items.Add(button);
-                        }
-                        this.Controls.Add(strip);
-                        // Docking places the control added last at the edge; this keeps the first row on top.
-                        strip.BringToFront();
-                        extent += strip.Height;
+                            if (clickedTool.EnabledResolved)
+                                clickedTool.OnToolClick();
+                        };
+                        strip.Items.Add(button);
                     }
+                    this.Controls.Add(strip);
+                    // Docking places the control added last at the edge; this keeps the first row at it.
+                    strip.BringToFront();
+                    extent += vertical ? strip.Width : strip.Height;
                 }
             }
 
@@ -94,18 +120,34 @@ namespace Infragistics.Win.UltraWinToolbars
             this.UpdateTools();
         }
 
-        /// <summary>Shows each button with the caption and visibility of its tool.</summary>
+        /// <summary>Shows each toolbar and button with the visibility, caption and state of its toolbar and tool.</summary>
         internal void UpdateTools()
         {
             foreach (ToolStrip strip in this.Controls.OfType<ToolStrip>())
             {
+                strip.Visible = ((UltraToolbar)strip.Tag).Visible;
                 foreach (ToolStripItem button in strip.Items)
                 {
                     ToolBase tool = (ToolBase)button.Tag;
-                    button.Text = tool.SharedProps.Caption;
+                    button.Text = tool.CaptionResolved;
+                    button.Enabled = tool.EnabledResolved;
                     button.Available = tool.IsShown;
                 }
+                // Lays the buttons out again, so that a button shown again takes its place in the row.
+                strip.PerformLayout();
             }
+        }
+
+        // The tool whose button is under the screen point.
+        internal ToolBase ToolFromScreenPoint(Point point)
+        {
+            foreach (ToolStrip strip in this.Controls.OfType<ToolStrip>())
+            {
+                ToolStripItem button = strip.GetItemAt(strip.PointToClient(point));
+                if (button != null)
+                    return (ToolBase)button.Tag;
+            }
+            return null;
         }
     }
 }

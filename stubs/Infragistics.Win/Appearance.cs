@@ -16,7 +16,7 @@ using Infragistics.Shared;
 namespace Infragistics.Win
 {
     // An appearance that can be kept under a key; its changes are told through SubObjectPropChanged.
-    public abstract class AppearanceBase : KeyedSubObjectBase
+    public abstract partial class AppearanceBase : KeyedSubObjectBase
     {
         // Puts every setting back to not set.
         public abstract void Reset();
@@ -25,7 +25,7 @@ namespace Infragistics.Win
         public abstract bool ShouldSerialize();
     }
 
-    public class Appearance : AppearanceBase
+    public partial class Appearance : AppearanceBase
     {
         private Color backColor = Color.Empty;
         private Color backColor2 = Color.Empty;
@@ -212,7 +212,7 @@ namespace Infragistics.Win
         }
 
         // Copies into data the settings that are set and still requested, and clears their flags.
-        public void MergeData(ref AppearanceData data, ref AppearancePropFlags requestedProps)
+        public override void MergeData(ref AppearanceData data, ref AppearancePropFlags requestedProps)
         {
             AppearanceData own = ToData();
             AppearanceData.Merge(ref data, ref own, ref requestedProps);

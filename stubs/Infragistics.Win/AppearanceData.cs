@@ -49,7 +49,13 @@ namespace Infragistics.Win
         Cursor = 1L << 34,
         FontData = FontBold | FontItalic | FontName | FontSize | FontStrikeout | FontUnderline,
         AllRender = (1L << 34) - 1,
-        AllRenderAndCursor = AllRender | Cursor
+        AllRenderAndCursor = AllRender | Cursor,
+        BorderColor2 = 1L << 35,
+        TextRenderingMode = 1L << 36,
+        AllRenderingFlags = AllRender | BorderColor2 | TextRenderingMode,
+        ImageBackgroundOrientation = 1L << 37,
+        BackColorHatch = 1L << 38,
+        AllPlusIcons = AllRenderAndCursor | ImageBackgroundOrientation | BackColorHatch
     }
 
     // Ids of the appearance properties, as change notifications carry them.
@@ -92,7 +98,7 @@ namespace Infragistics.Win
         }
     }
 
-    public struct AppearanceData
+    public partial struct AppearanceData
     {
         private AppearancePropFlags setFlags;
         private Color backColor, backColor2, foreColor, borderColor;

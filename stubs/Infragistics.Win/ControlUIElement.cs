@@ -23,7 +23,7 @@ namespace Infragistics.Win
     {
     }
 
-    public interface ISelectionManager
+    public partial interface ISelectionManager
     {
     }
 
@@ -210,7 +210,7 @@ namespace Infragistics.Win
     }
 
     // A control drawn by its element tree; mouse input goes to the elements.
-    public abstract class UltraControlBase : Control, IUltraControl, IUltraControlElement
+    public abstract partial class UltraControlBase : Control, IUltraControl, IUltraControlElement
     {
         public event EventHandler<UIElementEventArgs> MouseEnterElement;
         public event EventHandler<UIElementEventArgs> MouseLeaveElement;

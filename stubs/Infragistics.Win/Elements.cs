@@ -20,7 +20,7 @@ namespace Infragistics.Win
         public bool DelayUntilMouseHover { get; set; }
     }
 
-    public class AdjustableUIElement : UIElement
+    public partial class AdjustableUIElement : UIElement
     {
         private readonly bool supportsLeftRightAdjustments;
         private readonly bool supportsUpDownAdjustments;
@@ -38,7 +38,7 @@ namespace Infragistics.Win
     }
 
     // Draws an image, scaled into the element when Scaled is set.
-    public class ImageUIElement : UIElement
+    public class ImageUIElement : ImageUIElementBase
     {
         private Image image;
         private bool scaled;
@@ -77,7 +77,7 @@ namespace Infragistics.Win
     }
 
     // Draws a text in the resolved fore colour and font, aligned in the element.
-    public class TextUIElement : UIElement
+    public partial class TextUIElement : UIElement
     {
         private string text;
 
@@ -137,7 +137,7 @@ namespace Infragistics.Win
         }
     }
 
-    public static class DrawUtility
+    public static partial class DrawUtility
     {
         // A graphics object for measuring: the control's, or a screen-compatible one when it has no window yet.
         public static Graphics GetCachedGraphics(Control control)

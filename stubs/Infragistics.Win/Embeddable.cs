@@ -12,7 +12,7 @@ using System.Windows.Forms;
 namespace Infragistics.Win
 {
     // The host of an embeddable editor: answers for one owner context (a cell, a tool, ...).
-    public abstract class EmbeddableEditorOwnerBase
+    public abstract partial class EmbeddableEditorOwnerBase
     {
         public enum ActionableArea
         {
@@ -115,7 +115,9 @@ namespace Infragistics.Win
         {
             Text,
             Button,
-            Link
+            Link,
+            GlyphArea,
+            DropDownButton
         }
 
         private readonly EmbeddableUIElementBase element;
@@ -165,7 +167,7 @@ namespace Infragistics.Win
     public delegate void EmbeddableDoubleClickEventHandler(object sender, EmbeddableClickEventArgs e);
 
     // An editor that shows values inside elements of other controls.
-    public abstract class EmbeddableEditorBase : IDisposable
+    public abstract partial class EmbeddableEditorBase : IDisposable
     {
         private bool disposed;
 

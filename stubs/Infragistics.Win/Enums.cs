@@ -104,7 +104,11 @@ namespace Infragistics.Win
         None,
         Solid,
         Inset,
-        Raised
+        Raised,
+        InsetSoft,
+        RaisedSoft,
+        Dashed,
+        Dotted
     }
 
     public enum UIElementButtonStyle
@@ -112,7 +116,8 @@ namespace Infragistics.Win
         Default,
         Button,
         Flat,
-        WindowsXPCommandButton
+        WindowsXPCommandButton,
+        PopupSoftBorderless
     }
 
     public enum UIElementButtonState
@@ -142,7 +147,8 @@ namespace Infragistics.Win
     {
         Default,
         Opaque,
-        Transparent
+        Transparent,
+        UseAlphaLevel
     }
 
     // The modifier keys a key mapping requires or excludes.
@@ -170,7 +176,10 @@ namespace Infragistics.Win
         Default,
         Text,
         Button,
-        Custom
+        Custom,
+        Item,
+        Header,
+        UserEdit
     }
 
     public enum EmbeddableElementDisplayStyle

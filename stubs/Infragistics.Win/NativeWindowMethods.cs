@@ -12,7 +12,7 @@ using System.Windows.Forms;
 
 namespace Infragistics.Win
 {
-    public static class NativeWindowMethods
+    public static partial class NativeWindowMethods
     {
         public const int WM_ENTERMENULOOP = 0x0211;
         public const int WM_EXITMENULOOP = 0x0212;
@@ -81,7 +81,7 @@ namespace Infragistics.Win
         }
     }
 
-    public static class Utilities
+    public static partial class Utilities
     {
         public static void AddPreFilterMessageFilter(IMessageFilter filter)
         {

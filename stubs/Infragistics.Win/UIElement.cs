@@ -13,7 +13,7 @@ using Infragistics.Win.AppStyling;
 
 namespace Infragistics.Win
 {
-    public class UIElement : IDisposable
+    public partial class UIElement : IDisposable
     {
         protected UIElement parentElement;
         protected UIElementsCollection childElementsCollection;
@@ -23,6 +23,7 @@ namespace Infragistics.Win
         private IToolTipItem toolTipItem;
         private bool positioning;
         private bool disposed;
+        private bool disabled;
 
         public UIElement(UIElement parent)
         {
@@ -88,15 +89,19 @@ namespace Infragistics.Win
             }
         }
 
+        // False once set to false; otherwise the parent's (or the control's) state.
         public virtual bool Enabled
         {
             get
             {
+                if (disabled)
+                    return false;
                 if (parentElement != null)
                     return parentElement.Enabled;
                 Control control = Control;
                 return control == null || control.Enabled;
             }
+            set { disabled = !value; }
         }
 
         public object PrimaryContext
@@ -448,7 +453,7 @@ namespace Infragistics.Win
                 parentElement.InitAppearance(ref appData, ref requestedProps);
         }
 
-        internal void ResolveAppearance(ref AppearanceData appData, ref AppearancePropFlags requestedProps)
+        public void ResolveAppearance(ref AppearanceData appData, ref AppearancePropFlags requestedProps)
         {
             InitAppearance(ref appData, ref requestedProps);
         }
@@ -609,7 +614,7 @@ namespace Infragistics.Win
     }
 
     // What an element draws with: the graphics, its resolved appearance and the region to paint.
-    public struct UIElementDrawParams
+    public partial struct UIElementDrawParams
     {
         private readonly UIElement element;
         private readonly Graphics graphics;

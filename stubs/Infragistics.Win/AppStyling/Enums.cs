@@ -37,7 +37,8 @@ namespace Infragistics.Win.AppStyling
         None = 0,
         BorderStyle = 1,
         ButtonStyle = 2,
-        All = BorderStyle | ButtonStyle
+        Appearance = 4,
+        All = BorderStyle | ButtonStyle | Appearance
     }
 
     [Flags]
@@ -59,7 +60,9 @@ namespace Infragistics.Win.AppStyling
         Standard,
         Office2003,
         Office2007,
-        VisualStudio2005
+        VisualStudio2005,
+        Office2000,
+        OfficeXP
     }
 
     // Whether the style's settings or the control's own settings win, or only one of them counts.
@@ -69,7 +72,9 @@ namespace Infragistics.Win.AppStyling
         ControlOnly,
         StyleOnly,
         ControlThenStyle,
-        StyleThenControl
+        StyleThenControl,
+        // The control's own settings only (where no component role says otherwise).
+        ForcePropertyResolution
     }
 
     [Flags]

@@ -23,7 +23,7 @@ namespace Infragistics.Win.AppStyling
     }
 
     // Names a component (a control of a kind) to the style library, which may give it a style set of its own.
-    public class ComponentRole : IDisposable
+    public partial class ComponentRole : IDisposable
     {
         private readonly string name;
         private bool enabled = true;
@@ -61,7 +61,7 @@ namespace Infragistics.Win.AppStyling
     }
 
     // A role of the current style set: resolves the appearance its style gives for a state.
-    public class UIRole
+    public partial class UIRole
     {
         private readonly string name;
         private readonly StyleManager manager;
@@ -129,7 +129,7 @@ namespace Infragistics.Win.AppStyling
         }
     }
 
-    public static class StyleUtilities
+    public static partial class StyleUtilities
     {
         // Hashtable of the style library; keys compare as written.
         internal class StyleHashtable : Hashtable
@@ -529,7 +529,7 @@ namespace Infragistics.Win.AppStyling.Definitions
     }
 
     // A custom property a component or shared object has in a style library: its name, type and default.
-    public class AppStyleProperty
+    public partial class AppStyleProperty
     {
         private readonly string propertyName;
         private readonly Type propertyType;

@@ -6,6 +6,8 @@ namespace Infragistics.Win.UltraWinProgressBar
     public enum ProgressBarStyle
     {
         Default,
-        Continuous
+        Continuous,
+        Segmented,
+        SegmentedPartial
     }
 }

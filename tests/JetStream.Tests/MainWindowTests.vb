@@ -1,0 +1,278 @@
+Imports System.IO
+Imports System.Threading
+Imports System.Windows.Forms
+Imports Infragistics.Win.UltraWinTree
+Imports JetStream
+
+''' <summary>
+''' The main window's jobs, started as the program starts it (MainFrm's Load with the saved
+''' settings) and driven through its menus, tool strips and trees, against the gateway stand-in.
+''' </summary>
+Public Class MainWindowTests
+
+    <Fact>
+    Public Sub DiscoveryAddsTheJoiningDevicesToTheDeviceTree()
+        Using gateway As New ConnectionTests.StandIn("--devices dimmer,keypad3 --join-interval 300")
+            Using window As New Window(gateway.Port)
+                Assert.True(window.WaitFor(Function() GlobalData.gulfstreamcl.netSettObj.JoinedNetwork, 5000), "not on the gateway's network")
+                window.Form.discoveryBtn.PerformClick()
+                Dim joined As Boolean = window.WaitFor(Function() DeviceNodes(window.Form).Count = 2, 15000)
+                GlobalData.gulfstreamcl.EndDiscovery()
+                window.WaitFor(Function() Not GlobalData.DiscoveryMode, 5000)
+                Assert.True(joined, Tree(window.Form))
+                Assert.Equal({"Device 1", "Device 2"}, DeviceNodes(window.Form).ConvertAll(Function(node) node.Text).ToArray())
+                Assert.Equal("JetStream(2)", window.Form.DeviceTree.GetNodeByKey("ROOT").Text)
+            End Using
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub SaveCloseAndOpenAgainGiveTheSameTree()
+        Dim file As String = Path.Combine(ConnectionTests.NewFolder(), "project.jts")
+        Using window As New Window("")
+            Dim floor As Integer = GlobalData.gulfstreamcl.AddFloor(-1, "", 0)
+            Dim room As Integer = GlobalData.gulfstreamcl.AddRoom(-1, floor, "", 0)
+            Dim dimmer As Integer = GlobalData.gulfstreamcl.AddDevice("0x1001", "000D6F00004A5301", 0, True, "1.4", True)
+            Dim keypad As Integer = GlobalData.gulfstreamcl.AddDevice("0x1002", "000D6F00004A5302", 3, False, "1.4", True)
+            GlobalData.gulfstreamcl.DeviceList(dimmer).RoomID = room
+            GlobalData.gulfstreamcl.DeviceList(keypad).FloorID = floor
+            GlobalSubs.GenerateDevTree()
+            Dim before As String = Tree(window.Form)
+
+            GlobalData.CurrentFileName = file
+            window.Form.SaveToolStripMenuItem.PerformClick()
+            window.Form.CloseToolStripMenuItem.PerformClick()
+            Assert.Equal("ROOT=JetStream(0)" & vbLf, Tree(window.Form))
+
+            GlobalSubs.LoadPrevFiles()
+            window.Form.previousfile1.PerformClick()
+            Assert.Equal(before, Tree(window.Form))
+            Assert.Contains("DEVICE000=Device 1", before)
+        End Using
+        Directory.Delete(Path.GetDirectoryName(file), True)
+    End Sub
+
+    <Fact>
+    Public Sub DropMovesADeviceIntoARoomAndSendsItsNewLocation()
+        Using gateway As New ConnectionTests.StandIn("--devices dimmer --joined")
+            Using window As New Window(gateway.Port)
+                Dim device As Integer = GlobalData.gulfstreamcl.AddDevice("0x1001", "000D6F00004A5301", 0, True, "1.4", True)
+                Dim room As Integer = GlobalData.gulfstreamcl.AddRoom(-1, -1, "", 0)
+                GlobalSubs.GenerateDevTree()
+
+                window.Drop({window.Form.DeviceTree.GetNodeByKey("DEVICE000")}, window.Form.DeviceTree.GetNodeByKey("ROOM00"))
+
+                Assert.Equal(room, GlobalData.gulfstreamcl.DeviceList(device).RoomID)
+                Assert.Equal("ROOM00", window.Form.DeviceTree.GetNodeByKey("DEVICE000").Parent.Key)
+                Assert.True(LogLine(gateway, "sendUnicast 0x1001 1 1 0x000B") IsNot Nothing, "no room record sent")
+                ' The configuration's room byte (body bytes 12-13: floor, room) is the room's ID, 1.
+                Dim configuration As String = LogLine(gateway, "sendUnicast 0x1001 1 1 0x0005")
+                Assert.NotNull(configuration)
+                Assert.Equal("0001", configuration.Substring(configuration.IndexOf("{") + 1 + 24, 4))
+            End Using
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub RoomAddedOnAFloorFromTheContextMenuStaysOnItWhenTheTreeIsRebuilt()
+        Using window As New Window("")
+            window.ContextMenuClick(window.Form.DeviceTree.GetNodeByKey("ROOT"), "Add Floor")
+            window.ContextMenuClick(window.Form.DeviceTree.GetNodeByKey("FLOOR00"), "Add Room")
+            Assert.Equal(0, GlobalData.gulfstreamcl.RoomList(0).FloorID)
+            GlobalSubs.GenerateDevTree()
+            Assert.Equal("FLOOR00", window.Form.DeviceTree.GetNodeByKey("ROOM00").Parent.Key)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub RoomDroppedOnTheRootTakesItsDevicesOffTheirFloor()
+        Using window As New Window("")
+            Dim floor As Integer = GlobalData.gulfstreamcl.AddFloor(-1, "", 0)
+            Dim room As Integer = GlobalData.gulfstreamcl.AddRoom(-1, floor, "", 0)
+            Dim device As Integer = GlobalData.gulfstreamcl.AddDevice("0x1001", "000D6F00004A5301", 0, True, "1.4", True)
+            GlobalData.gulfstreamcl.DeviceList(device).FloorID = floor
+            GlobalData.gulfstreamcl.DeviceList(device).RoomID = room
+            GlobalSubs.GenerateDevTree()
+
+            window.Drop({window.Form.DeviceTree.GetNodeByKey("ROOM00")}, window.Form.DeviceTree.GetNodeByKey("ROOT"))
+
+            Assert.Equal(-1, GlobalData.gulfstreamcl.RoomList(room).FloorID)
+            Assert.Equal(-1, GlobalData.gulfstreamcl.DeviceList(device).FloorID)
+            Assert.Equal(room, GlobalData.gulfstreamcl.DeviceList(device).RoomID)
+            Assert.Equal("ROOT", window.Form.DeviceTree.GetNodeByKey("ROOM00").Parent.Key)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ClosingWhileCommandsWaitDefersTheExitUntilTheyAreSent()
+        Using gateway As New ConnectionTests.StandIn("--devices dimmer --joined")
+            Using window As New Window(gateway.Port)
+                Dim device As Integer = GlobalData.gulfstreamcl.AddDevice("0x1001", "000D6F00004A5301", 0, True, "1.4", True)
+                For i As Integer = 1 To 10
+                    GlobalData.gulfstreamcl.SendDevice(device, 7)
+                Next
+                window.Form.Close()
+                Assert.False(window.Form.IsDisposed, "closed with commands waiting")
+                Assert.True(window.WaitFor(Function() window.Form.IsDisposed, 10000), "the deferred exit never came")
+                Assert.True(window.WaitFor(Function() LogLines(gateway, "sendUnicast 0x1001 1 1 0x0007").Count = 10, 3000))
+            End Using
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub BridgeFirmwareUpdateEndsWithTheTransferShownCompleteOnTheForm()
+        Dim folder As String = ConnectionTests.NewFolder()
+        Dim image As String = Path.Combine(folder, "marlin.ebl")
+        File.WriteAllBytes(image, New Byte(999) {})
+        Using gateway As New ConnectionTests.StandIn("")
+            Using window As New Window(gateway.Port)
+                window.Form.UpdateFirmwareToolStripMenuItem1.PerformClick()
+                Dim update As XmodemFrm = GlobalData.xmodemform
+                GlobalData.updatefilename = image
+                update.StartBtn.PerformClick()
+                Assert.True(window.WaitFor(Function() update.StatusTB.Text = "Transfer complete", 20000), update.StatusTB.Text)
+                window.WaitFor(Function() update.closebtn.Enabled, 2000)
+                Assert.Equal("8 Of 8", update.PacketTB.Text)
+                Assert.True(update.closebtn.Enabled)
+                Assert.NotNull(LogLine(gateway, "image for the gateway received: 1024 bytes in 8 blocks"))
+                update.Close()
+            End Using
+        End Using
+        Directory.Delete(folder, True)
+    End Sub
+
+    ''' <summary>The device nodes of the device tree, in tree order.</summary>
+    Private Shared Function DeviceNodes(ByVal form As MainFrm) As List(Of UltraTreeNode)
+        Dim found As New List(Of UltraTreeNode)
+        For Each node As UltraTreeNode In AllNodes(form.DeviceTree.Nodes)
+            If node.Key.StartsWith("DEVICE") Then found.Add(node)
+        Next
+        Return found
+    End Function
+
+    Private Shared Iterator Function AllNodes(ByVal nodes As TreeNodesCollection) As IEnumerable(Of UltraTreeNode)
+        For Each node As UltraTreeNode In nodes
+            Yield node
+            For Each child As UltraTreeNode In AllNodes(node.Nodes)
+                Yield child
+            Next
+        Next
+    End Function
+
+    ''' <summary>The device tree as text: a line per node, "key=caption", indented by depth.</summary>
+    Private Shared Function Tree(ByVal form As MainFrm) As String
+        Dim text As New Text.StringBuilder
+        For Each node As UltraTreeNode In AllNodes(form.DeviceTree.Nodes)
+            text.Append(New String(" "c, 2 * node.Level)).Append(node.Key).Append("=").Append(node.Text).Append(vbLf)
+        Next
+        Return text.ToString()
+    End Function
+
+    Private Shared Function LogLines(ByVal gateway As ConnectionTests.StandIn, ByVal text As String) As List(Of String)
+        Dim found As New List(Of String)
+        Using reader As New StreamReader(New FileStream(Path.Combine(gateway.folder, "controller.log"), FileMode.Open, FileAccess.Read, FileShare.ReadWrite))
+            Dim line As String = reader.ReadLine()
+            While line IsNot Nothing
+                If line.Contains(text) Then found.Add(line)
+                line = reader.ReadLine()
+            End While
+        End Using
+        Return found
+    End Function
+
+    ''' <summary>The first line of the stand-in's log holding text, waiting up to 5 s for it.</summary>
+    Private Shared Function LogLine(ByVal gateway As ConnectionTests.StandIn, ByVal text As String) As String
+        For i As Integer = 1 To 50
+            Dim found As List(Of String) = LogLines(gateway, text)
+            If found.Count > 0 Then Return found(0)
+            Thread.Sleep(100)
+        Next
+        Return Nothing
+    End Function
+
+    ''' <summary>
+    ''' The main window as the program starts it: the saved settings name the port (Auto Connect
+    ''' on) or, with no port, leave it unconnected. The settings the test found are put back when
+    ''' it ends, since closing the window saves its own.
+    ''' </summary>
+    Friend NotInheritable Class Window
+        Implements IDisposable
+
+        Private Const App As String = "Suite_JetStream"
+        Private Const Section As String = "Startup"
+        Public ReadOnly Form As MainFrm
+        Private ReadOnly saved(,) As String
+
+        Public Sub New(ByVal port As String)
+            saved = GetAllSettings(App, Section)
+            SaveSetting(App, Section, "CommPort", port)
+            SaveSetting(App, Section, "AutoConnect", (port <> "").ToString())
+            GlobalData.CurrentFileName = ""
+            Form = New MainFrm
+            Form.Show()
+            WaitFor(Function() False, 300)
+        End Sub
+
+        ''' <summary>Runs the window's messages until condition holds or timeout ms have passed.</summary>
+        Public Function WaitFor(ByVal condition As Func(Of Boolean), ByVal timeout As Integer) As Boolean
+            Dim watch As Diagnostics.Stopwatch = Diagnostics.Stopwatch.StartNew()
+            Do
+                Application.DoEvents()
+                If condition() Then Return True
+                Thread.Sleep(20)
+            Loop While watch.ElapsedMilliseconds < timeout
+            Return condition()
+        End Function
+
+        ''' <summary>Opens the device tree's context menu on node, as a right click does, and clicks item.</summary>
+        Public Sub ContextMenuClick(ByVal node As UltraTreeNode, ByVal item As String)
+            Dim point As New Drawing.Point(node.Bounds.X + 2, node.Bounds.Y + node.Bounds.Height \ 2)
+            GlobalData.TVPoint = point
+            Form.ContextMenuStrip1.Show(Form.DeviceTree, point)
+            For Each entry As ToolStripItem In Form.ContextMenuStrip1.Items
+                If entry.Text = item Then
+                    entry.PerformClick()
+                    Exit For
+                End If
+            Next
+            Form.ContextMenuStrip1.Close()
+            If GlobalData.nodeRenameForm IsNot Nothing Then GlobalData.nodeRenameForm.Close()
+            WaitFor(Function() False, 200)
+        End Sub
+
+        ''' <summary>Selects nodes and drops them on target, as the tree's DragDrop reports a drop.</summary>
+        Public Sub Drop(ByVal nodes() As UltraTreeNode, ByVal target As UltraTreeNode)
+            Dim tree As UltraTree = Form.DeviceTree
+            For Each node As UltraTreeNode In nodes
+                node.Selected = True
+            Next
+            Dim point As Drawing.Point = tree.PointToScreen(New Drawing.Point(target.Bounds.X + 2, target.Bounds.Y + target.Bounds.Height \ 2))
+            Dim drop As New DragEventArgs(New DataObject(tree.SelectedNodes), 0, point.X, point.Y, DragDropEffects.Move, DragDropEffects.Move)
+            GetType(Control).GetMethod("OnDragDrop", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(tree, New Object() {drop})
+            WaitFor(Function() False, 200)
+        End Sub
+
+        Public Sub Dispose() Implements IDisposable.Dispose
+            Try
+                If Not Form.IsDisposed Then Form.Close()
+                WaitFor(Function() Form.IsDisposed, 10000)
+                ' The closed forms' fonts are freed now, while no other thread draws: Mono's
+                ' drawing library can fail when its finalizer frees a font during another thread's
+                ' drawing.
+                GC.Collect()
+                GC.WaitForPendingFinalizers()
+            Finally
+                Try
+                    DeleteSetting(App, Section)
+                Catch ex As ArgumentException
+                End Try
+                If saved IsNot Nothing Then
+                    For i As Integer = 0 To saved.GetUpperBound(0)
+                        SaveSetting(App, Section, saved(i, 0), saved(i, 1))
+                    Next
+                End If
+            End Try
+        End Sub
+    End Class
+
+End Class
