@@ -2362,10 +2362,10 @@ Partial Module Parser
                                     tempstr1 = strIn.Substring(j + 12, 1)
                                     tempstr2 = strIn.Substring(j + 13, 1)
                                     sensorDevice.InputID = (Asc(tempstr2) + Asc(tempstr1) * 256) / 240
-                                    If Not nameRemoteThread.IsAlive Then
-                                        nameRemoteThread = New Thread(oThread5)
-                                        nameRemoteThread.Start()
-                                        nameRemoteThread.IsBackground = True
+                                    If Not nameSensorThread.IsAlive Then
+                                        nameSensorThread = New Thread(oThread5)
+                                        nameSensorThread.Start()
+                                        nameSensorThread.IsBackground = True
                                     End If
                                 Else
                                     If sensorform.Visible = False Then
@@ -2389,10 +2389,10 @@ Partial Module Parser
                                         tempstr1 = strIn.Substring(j + 12, 1)
                                         tempstr2 = strIn.Substring(j + 13, 1)
                                         sensorDevice.InputID = (Asc(tempstr2) + Asc(tempstr1) * 256) / 240
-                                        If Not nameRemoteThread.IsAlive Then
-                                            nameRemoteThread = New Thread(oThread5)
-                                            nameRemoteThread.Start()
-                                            nameRemoteThread.IsBackground = True
+                                        If Not nameSensorThread.IsAlive Then
+                                            nameSensorThread = New Thread(oThread5)
+                                            nameSensorThread.Start()
+                                            nameSensorThread.IsBackground = True
                                         End If
 
                                     Else

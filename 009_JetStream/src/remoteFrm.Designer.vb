@@ -53,7 +53,7 @@ Partial Class remoteFrm
         Me.TableLayoutPanel1.RowStyles.Add(New System.Windows.Forms.RowStyle)
         Me.TableLayoutPanel1.RowStyles.Add(New System.Windows.Forms.RowStyle)
         Me.TableLayoutPanel1.RowStyles.Add(New System.Windows.Forms.RowStyle)
-        Me.TableLayoutPanel1.Size = New System.Drawing.Size(300, 110)
+        Me.TableLayoutPanel1.Size = New System.Drawing.Size(300, 124)
         Me.TableLayoutPanel1.TabIndex = 0
         '
         'nameLbl
@@ -118,7 +118,7 @@ Partial Class remoteFrm
         '
         'infoLbl
         '
-        Me.infoLbl.Location = New System.Drawing.Point(12, 128)
+        Me.infoLbl.Location = New System.Drawing.Point(12, 142)
         Me.infoLbl.Name = "infoLbl"
         Me.infoLbl.Size = New System.Drawing.Size(300, 30)
         Me.infoLbl.TabIndex = 1
@@ -126,7 +126,7 @@ Partial Class remoteFrm
         '
         'closeBtn
         '
-        Me.closeBtn.Location = New System.Drawing.Point(237, 164)
+        Me.closeBtn.Location = New System.Drawing.Point(237, 178)
         Me.closeBtn.Name = "closeBtn"
         Me.closeBtn.Size = New System.Drawing.Size(75, 26)
         Me.closeBtn.TabIndex = 2
@@ -137,7 +137,7 @@ Partial Class remoteFrm
         '
         Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 14.0!)
         Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
-        Me.ClientSize = New System.Drawing.Size(324, 202)
+        Me.ClientSize = New System.Drawing.Size(324, 216)
         Me.Controls.Add(Me.closeBtn)
         Me.Controls.Add(Me.infoLbl)
         Me.Controls.Add(Me.TableLayoutPanel1)

@@ -2,7 +2,8 @@
 // ...). It keeps what the program writes to it, per cluster (and per button, scene or event
 // where a cluster holds several), acknowledges each write, and answers each read from what it
 // keeps, in the layouts JetStream's parser reads. Level unicasts, button taps and scene
-// broadcasts change its level.
+// broadcasts change its level. A car remote or a sensor sends reports of its settings instead,
+// and takes new ones.
 
 using System;
 using System.Collections.Generic;
@@ -51,7 +52,7 @@ namespace JetStream.Controller
             Eui = new byte[] { 0x00, 0x0D, 0x6F, 0x00, 0x00, 0x4A, 0x53, (byte)(index + 1) };
             fwMajor = IsBridge ? (byte)2 : (byte)1;
             fwMinor = 4;
-            router = !(type == 2 || type == 3 || type == 8 || type == 9);
+            router = !(type == 2 || type == 3 || type == 8 || Reports);
         }
 
         public string EmberId { get { return Gateway.Hex(Eui); } }
@@ -59,6 +60,24 @@ namespace JetStream.Controller
         public string Label { get { return TypeName + " " + (Index + 1) + " (" + MakoId + ")"; } }
 
         private bool IsBridge { get { return Type == 41 || Type == 42 || Type == 43; } }
+
+        /// <summary>A car remote or a sensor: it reports its settings, and is not captured.</summary>
+        public bool Reports { get { return Type == 9 || Type == 62 || Type == 63; } }
+
+        /// <summary>The buttons that a find-device broadcast can be answered from.</summary>
+        public int Buttons
+        {
+            get
+            {
+                switch (Type)
+                {
+                    case 0: case 2: case 4: case 6: case 7: return 1;
+                    case 1: case 3: case 5: return 3;
+                    case 8: return 8;
+                    default: return 0;
+                }
+            }
+        }
 
         private string TypeName
         {
@@ -75,6 +94,9 @@ namespace JetStream.Controller
                     case 6: return "Lamp module";
                     case 7: return "Appliance module";
                     case 8: return "Table top";
+                    case 9: return "Car remote";
+                    case 62:
+                    case 63: return "Sensor";
                     case 41: return "USB bridge";
                     case 42: return "RS232 bridge";
                     case 43: return "Ethernet bridge";
@@ -127,6 +149,28 @@ namespace JetStream.Controller
         {
             byte[] name;
             return written.TryGetValue(7, out name) ? Fit(name, 32, 32) : Fit(Link.Bytes(TypeName + " " + (Index + 1)), 32, 32);
+        }
+
+        /// <summary>
+        /// A remote's report (command 517): name(32), then the scene ID(2) of each of its three
+        /// buttons; a sensor's (523): type, contact type, master ID(2), its EUI, supervision
+        /// seconds(2). Both as last written to it (clusters 516 and 524).
+        /// </summary>
+        public KeyValuePair<int, byte[]> Report()
+        {
+            byte[] settings;
+            if (Type == 9)
+            {
+                settings = Get(516) ?? Link.Bytes(TypeName + " " + (Index + 1));
+                return Reply(517, Fit(settings, 32, 32).Concat(Fit(settings.Skip(32).ToArray(), 6, 0)).ToArray());
+            }
+            // 524: 01, contact type, master ID(2), the ID as the program keeps it, seconds(2).
+            settings = Get(524) ?? new byte[] { 1, 0, 0, 0, 0, 240 };
+            var report = new List<byte> { (byte)Type, Fit(settings, 2, 0)[1] };
+            report.AddRange(Fit(settings.Skip(2).ToArray(), 2, 0));
+            report.AddRange(Eui);
+            report.AddRange(Fit(settings.Skip(settings.Length - 2).ToArray(), 2, 0));
+            return Reply(523, report.ToArray());
         }
 
         /// <summary>Handles a unicast and returns the replies (command id, payload).</summary>
@@ -197,6 +241,11 @@ namespace JetStream.Controller
                 case 50: thirdParties.RemoveAll(e => e.SequenceEqual(body)); return 0;
                 case 257: SetClock(body); return 0;
                 case 37: log.Line(Label + " flashes to identify itself"); return 0;
+                case 516:
+                case 524:
+                    written[cluster] = body;
+                    log.Line(Label + " takes its new settings");
+                    return 0;
                 case 40: return 0;
                 default: written[cluster] = body; return 0;
             }

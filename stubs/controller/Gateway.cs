@@ -1,7 +1,8 @@
 // A plain stand-in for the lighting gateway: its text console (hardware info, network state,
 // scans, forming, joining and leaving a network, permit joining), the relay of unicasts and
-// broadcasts to the simulated devices, and its bootloader (XModem-CRC uploads of its own
-// firmware and of a device's). Commands end in CR; every frame it writes ends in CR LF.
+// broadcasts to the simulated devices and of their reports and button presses, and its
+// bootloader (XModem-CRC uploads of its own firmware and of a device's). Commands end in CR;
+// every frame it writes ends in CR LF.
 
 using System;
 using System.Collections.Generic;
@@ -50,6 +51,11 @@ namespace JetStream.Controller
             this.log = log;
             for (int i = 0; i < options.DeviceTypes.Count; i++)
                 devices.Add(new Device(i, options.DeviceTypes[i], devices, log) { Joined = options.Joined, Captured = options.Joined });
+            // Remotes and sensors are on the network from the start; they report every interval.
+            foreach (Device d in devices.FindAll(d => d.Reports))
+                d.Joined = options.OnNetwork;
+            if (options.ReportInterval > 0 && devices.Exists(d => d.Reports))
+                link.After(options.ReportInterval, SendReports);
             if (options.OnNetwork)
                 network = new Network(11, 0x1A2B, Hex(Link.Bytes("JETSTRM1")), 0, 40);
             neighbours.Add(new Network(15, 0x2B3C, Hex(Link.Bytes("JETSTRM2")), 1, 45));
@@ -302,7 +308,7 @@ namespace JetStream.Controller
             // Each device not yet captured by the program sends its join message, one after another.
             foreach (Device d in devices)
             {
-                if (d.Captured)
+                if (d.Captured || d.Reports)
                     continue;
                 Device device = d;
                 link.After(delay += options.JoinInterval, () =>
@@ -358,7 +364,7 @@ namespace JetStream.Controller
                     int delay = 0;
                     foreach (Device d in devices)
                     {
-                        if (!d.Joined)
+                        if (!d.Joined || d.Reports)
                             continue;
                         Device device = d;
                         link.After(delay += spacing, () =>
@@ -375,10 +381,59 @@ namespace JetStream.Controller
                 case 0:
                     log.Line("(end of discovery, project device count " + Device.U16(body, 4) + ")");
                     break;
+                case 38:
+                    FindDevice();
+                    break;
                 default:
                     log.Line("(broadcast " + cluster + ": nothing to answer)");
                     break;
             }
+        }
+
+        /// <summary>
+        /// The find-device broadcast: a second later a person presses a button (--press, else
+        /// button 1 of the first device with buttons), and the device answers with command 39
+        /// and the button, counted from 0.
+        /// </summary>
+        private void FindDevice()
+        {
+            Device pressed;
+            int button = 0;
+            if (options.Press != null)
+            {
+                pressed = options.Press[0] >= 0 && options.Press[0] < devices.Count ? devices[options.Press[0]] : null;
+                button = options.Press[1];
+            }
+            else
+            {
+                pressed = devices.Find(d => d.Joined && d.Buttons > 0);
+            }
+            if (pressed == null || !pressed.Joined || button < 0 || button >= pressed.Buttons)
+            {
+                log.Line("(find device: no such device button on the network)");
+                return;
+            }
+            link.After(1000, () =>
+            {
+                if (!pressed.Joined || network == null)
+                    return;
+                log.Line(pressed.Label + " button " + (button + 1) + " pressed");
+                link.Send(pressed.Frame(39, new[] { (byte)button }));
+            });
+        }
+
+        /// <summary>Each remote and sensor on the network reports its settings, then again after the interval.</summary>
+        private void SendReports()
+        {
+            foreach (Device d in devices)
+            {
+                if (!d.Reports || !d.Joined || network == null)
+                    continue;
+                KeyValuePair<int, byte[]> report = d.Report();
+                log.Line(d.Label + " reports");
+                link.Send(d.Frame(report.Key, report.Value));
+            }
+            link.After(options.ReportInterval, SendReports);
         }
 
         // ---- bootloader ----

@@ -18,11 +18,15 @@ namespace JetStream.Controller
             "Controller.exe [options]  (a plain stand-in for the lighting gateway and its devices)\n" +
             "  --devices LIST       simulated devices, by name or type number, NAME:COUNT for several;\n" +
             "                       names: dimmer dimmer3 keypad keypad3 relay relay3 lamp appliance\n" +
-            "                       tabletop usbbridge rs232 ethernet\n" +
+            "                       tabletop usbbridge rs232 ethernet remote sensor\n" +
             "                       (default dimmer,dimmer3,keypad,keypad3,tabletop,rs232)\n" +
             "  --joined             the devices start on the gateway's network (no discovery needed)\n" +
             "  --no-network         the gateway starts on no network\n" +
             "  --join-interval MS   time between two devices' join messages (default 1500)\n" +
+            "  --press N:B          the device that answers the find-device broadcast: button B of\n" +
+            "                       device N, both counted from 1 (default the first joined dimmer,\n" +
+            "                       keypad, relay, module or table top, button 1)\n" +
+            "  --report-interval MS time between two reports of each remote and sensor (default 4000)\n" +
             "  --firmware AA.BB.CC  gateway firmware, hex pairs (default 01.04.02)\n" +
             "  --mac HEX16          gateway EUI (default 000D6F0000A1B2C3)\n" +
             "  --log FILE           log of the bytes received and sent (default standard error)\n" +
@@ -32,7 +36,7 @@ namespace JetStream.Controller
         {
             { "dimmer", 0 }, { "dimmer3", 1 }, { "keypad", 2 }, { "keypad3", 3 }, { "relay", 4 },
             { "relay3", 5 }, { "lamp", 6 }, { "appliance", 7 }, { "tabletop", 8 }, { "usbbridge", 41 },
-            { "rs232", 42 }, { "ethernet", 43 },
+            { "rs232", 42 }, { "ethernet", 43 }, { "remote", 9 }, { "sensor", 62 },
         };
 
         private static int Main(string[] args)
@@ -48,6 +52,8 @@ namespace JetStream.Controller
                         case "--joined": options.Joined = true; break;
                         case "--no-network": options.OnNetwork = false; break;
                         case "--join-interval": options.JoinInterval = int.Parse(args[++i], CultureInfo.InvariantCulture); break;
+                        case "--press": options.Press = ParsePress(args[++i]); break;
+                        case "--report-interval": options.ReportInterval = int.Parse(args[++i], CultureInfo.InvariantCulture); break;
                         case "--firmware": options.Firmware = args[++i]; break;
                         case "--mac": options.Mac = args[++i]; break;
                         case "--log": options.LogFile = args[++i]; break;
@@ -95,6 +101,15 @@ namespace JetStream.Controller
             }
             return types;
         }
+
+        /// <summary>N:B, both counted from 1, as device index and button index from 0.</summary>
+        private static int[] ParsePress(string text)
+        {
+            string[] parts = text.Split(':');
+            if (parts.Length != 2)
+                throw new ArgumentException("--press takes DEVICE:BUTTON");
+            return new[] { int.Parse(parts[0], CultureInfo.InvariantCulture) - 1, int.Parse(parts[1], CultureInfo.InvariantCulture) - 1 };
+        }
     }
 
     internal sealed class Options
@@ -103,6 +118,8 @@ namespace JetStream.Controller
         public bool Joined;
         public bool OnNetwork = true;
         public int JoinInterval = 1500;
+        public int[] Press;               // device and button index, or null for the first device with buttons
+        public int ReportInterval = 4000;
         public string Firmware = "01.04.02";
         public string Mac = "000D6F0000A1B2C3";
         public string LogFile;

@@ -135,7 +135,11 @@ Public Class MainWindowTests
                 Assert.Equal("8 Of 8", update.PacketTB.Text)
                 Assert.True(update.closebtn.Enabled)
                 Assert.NotNull(LogLine(gateway, "image for the gateway received: 1024 bytes in 8 blocks"))
+                ' The gateway's closing "BL >" ends the transfer; closing before it would ask first.
+                Dim ended As Boolean = window.WaitFor(Function() Not GlobalData.filetransfer, 10000)
+                GlobalData.filetransfer = False
                 update.Close()
+                Assert.True(ended, "the transfer was not ended by the gateway's prompt")
             End Using
         End Using
         Directory.Delete(folder, True)
