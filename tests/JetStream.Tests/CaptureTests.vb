@@ -1,6 +1,4 @@
-Imports System.IO
 Imports System.Linq
-Imports System.Threading
 Imports System.Windows.Forms
 Imports JetStream
 
@@ -45,7 +43,7 @@ Public Class CaptureTests
                                                       form.button2CB.SelectedIndex = 3
                                                   End Sub))
                     Dim scene As Integer = GlobalData.gulfstreamcl.SceneList(2).ID
-                    Assert.NotNull(LogLine(gateway, "sendUnicast 0x1001 1 1 0x0204 {" & ToHex("My car".PadRight(32)) & "0000" & scene.ToString("X4") & "0000}"))
+                    Assert.NotNull(gateway.LogLine("sendUnicast 0x1001 1 1 0x0204 {" & ToHex("My car".PadRight(32)) & "0000" & scene.ToString("X4") & "0000}"))
                 Finally
                     CloseReportForms(window)
                 End Try
@@ -68,7 +66,7 @@ Public Class CaptureTests
                                                       form.timeoutNUD.Value = 2
                                                   End Sub))
                     ' 01, contact type 1, master ID 10, the sensor's ID, 2 x 240 seconds.
-                    Assert.NotNull(LogLine(gateway, "sendUnicast 0x1002 1 1 0x020C {0101000A000D6F00004A530201E0} 14"))
+                    Assert.NotNull(gateway.LogLine("sendUnicast 0x1002 1 1 0x020C {0101000A000D6F00004A530201E0} 14"))
                 Finally
                     CloseReportForms(window)
                 End Try
@@ -109,21 +107,6 @@ Public Class CaptureTests
 
     Private Shared Function ToHex(ByVal text As String) As String
         Return String.Concat(text.Select(Function(c) AscW(c).ToString("X2")))
-    End Function
-
-    ''' <summary>The first line of the stand-in's log holding text, waiting up to 5 s for it.</summary>
-    Private Shared Function LogLine(ByVal gateway As ConnectionTests.StandIn, ByVal text As String) As String
-        For i As Integer = 1 To 50
-            Using reader As New StreamReader(New FileStream(Path.Combine(gateway.folder, "controller.log"), FileMode.Open, FileAccess.Read, FileShare.ReadWrite))
-                Dim line As String = reader.ReadLine()
-                While line IsNot Nothing
-                    If line.Contains(text) Then Return line
-                    line = reader.ReadLine()
-                End While
-            End Using
-            Thread.Sleep(100)
-        Next
-        Return Nothing
     End Function
 
 End Class

@@ -1,5 +1,3 @@
-Imports System.IO
-Imports System.Threading
 Imports JetStream_Lib
 
 ''' <summary>
@@ -30,19 +28,9 @@ Public Class CommandTests
             ' preset 100, minimum 10, dim rate 300, soft rates 2 and 2, no timeout, flags dimmer +
             ' soft on + soft off, no floor or room, the six LED levels, DeviceID 1, one device.
             Dim expected As String = "sendUnicast 0x1001 1 1 0x0005 {640A012C000200020000000700000A020501080000010001} 24 "
-            Assert.True(WaitForLog(gateway, expected), File.ReadAllText(Path.Combine(gateway.folder, "controller.log")))
+            Assert.True(gateway.WaitForLog(expected), gateway.ReadLog())
             gulfstream.Dispose()
         End Using
     End Sub
-
-    Private Shared Function WaitForLog(ByVal gateway As ConnectionTests.StandIn, ByVal text As String) As Boolean
-        For i As Integer = 1 To 50
-            Using reader As New StreamReader(New FileStream(Path.Combine(gateway.folder, "controller.log"), FileMode.Open, FileAccess.Read, FileShare.ReadWrite))
-                If reader.ReadToEnd().Contains(text) Then Return True
-            End Using
-            Thread.Sleep(100)
-        Next
-        Return False
-    End Function
 
 End Class

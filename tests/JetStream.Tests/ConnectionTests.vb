@@ -95,6 +95,45 @@ Public Class ConnectionTests
             Directory.Delete(folder, True)
         End Sub
 
+        ''' <summary>What the stand-in has received and sent so far.</summary>
+        Public Function ReadLog() As String
+            Using reader As New StreamReader(New FileStream(Path.Combine(folder, "controller.log"), FileMode.Open, FileAccess.Read, FileShare.ReadWrite))
+                Return reader.ReadToEnd()
+            End Using
+        End Function
+
+        ''' <summary>Whether the log holds text within 5 s.</summary>
+        Public Function WaitForLog(ByVal text As String) As Boolean
+            For i As Integer = 1 To 50
+                If ReadLog().Contains(text) Then Return True
+                Thread.Sleep(100)
+            Next
+            Return False
+        End Function
+
+        ''' <summary>The lines of the log holding text.</summary>
+        Public Function LogLines(ByVal text As String) As List(Of String)
+            Dim found As New List(Of String)
+            Using reader As New StringReader(ReadLog())
+                Dim line As String = reader.ReadLine()
+                While line IsNot Nothing
+                    If line.Contains(text) Then found.Add(line)
+                    line = reader.ReadLine()
+                End While
+            End Using
+            Return found
+        End Function
+
+        ''' <summary>The first line of the log holding text, waiting up to 5 s for it.</summary>
+        Public Function LogLine(ByVal text As String) As String
+            For i As Integer = 1 To 50
+                Dim found As List(Of String) = LogLines(text)
+                If found.Count > 0 Then Return found(0)
+                Thread.Sleep(100)
+            Next
+            Return Nothing
+        End Function
+
         Private Shared Function Script(ByVal arguments As String) As String
             Dim directory As New DirectoryInfo(AppDomain.CurrentDomain.BaseDirectory)
             While Not File.Exists(Path.Combine(directory.FullName, "stubs", "controller", "start.sh"))

@@ -64,9 +64,9 @@ Public Class MainWindowTests
 
                 Assert.Equal(room, GlobalData.gulfstreamcl.DeviceList(device).RoomID)
                 Assert.Equal("ROOM00", window.Form.DeviceTree.GetNodeByKey("DEVICE000").Parent.Key)
-                Assert.True(LogLine(gateway, "sendUnicast 0x1001 1 1 0x000B") IsNot Nothing, "no room record sent")
+                Assert.True(gateway.LogLine("sendUnicast 0x1001 1 1 0x000B") IsNot Nothing, "no room record sent")
                 ' The configuration's room byte (body bytes 12-13: floor, room) is the room's ID, 1.
-                Dim configuration As String = LogLine(gateway, "sendUnicast 0x1001 1 1 0x0005")
+                Dim configuration As String = gateway.LogLine("sendUnicast 0x1001 1 1 0x0005")
                 Assert.NotNull(configuration)
                 Assert.Equal("0001", configuration.Substring(configuration.IndexOf("{") + 1 + 24, 4))
             End Using
@@ -114,7 +114,7 @@ Public Class MainWindowTests
                 window.Form.Close()
                 Assert.False(window.Form.IsDisposed, "closed with commands waiting")
                 Assert.True(window.WaitFor(Function() window.Form.IsDisposed, 10000), "the deferred exit never came")
-                Assert.True(window.WaitFor(Function() LogLines(gateway, "sendUnicast 0x1001 1 1 0x0007").Count = 10, 3000))
+                Assert.True(window.WaitFor(Function() gateway.LogLines("sendUnicast 0x1001 1 1 0x0007").Count = 10, 3000))
             End Using
         End Using
     End Sub
@@ -134,7 +134,7 @@ Public Class MainWindowTests
                 window.WaitFor(Function() update.closebtn.Enabled, 2000)
                 Assert.Equal("8 Of 8", update.PacketTB.Text)
                 Assert.True(update.closebtn.Enabled)
-                Assert.NotNull(LogLine(gateway, "image for the gateway received: 1024 bytes in 8 blocks"))
+                Assert.NotNull(gateway.LogLine("image for the gateway received: 1024 bytes in 8 blocks"))
                 ' The gateway's closing "BL >" ends the transfer; closing before it would ask first.
                 Dim ended As Boolean = window.WaitFor(Function() Not GlobalData.filetransfer, 10000)
                 GlobalData.filetransfer = False
@@ -170,28 +170,6 @@ Public Class MainWindowTests
             text.Append(New String(" "c, 2 * node.Level)).Append(node.Key).Append("=").Append(node.Text).Append(vbLf)
         Next
         Return text.ToString()
-    End Function
-
-    Private Shared Function LogLines(ByVal gateway As ConnectionTests.StandIn, ByVal text As String) As List(Of String)
-        Dim found As New List(Of String)
-        Using reader As New StreamReader(New FileStream(Path.Combine(gateway.folder, "controller.log"), FileMode.Open, FileAccess.Read, FileShare.ReadWrite))
-            Dim line As String = reader.ReadLine()
-            While line IsNot Nothing
-                If line.Contains(text) Then found.Add(line)
-                line = reader.ReadLine()
-            End While
-        End Using
-        Return found
-    End Function
-
-    ''' <summary>The first line of the stand-in's log holding text, waiting up to 5 s for it.</summary>
-    Private Shared Function LogLine(ByVal gateway As ConnectionTests.StandIn, ByVal text As String) As String
-        For i As Integer = 1 To 50
-            Dim found As List(Of String) = LogLines(gateway, text)
-            If found.Count > 0 Then Return found(0)
-            Thread.Sleep(100)
-        Next
-        Return Nothing
     End Function
 
     ''' <summary>

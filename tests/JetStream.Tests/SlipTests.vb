@@ -22,7 +22,7 @@ Public Class SlipTests
             ProgramData.remoraForm = New RemoraFrm()
             ' Thursday (0-based 4) 16 January 2025, 2:05:09 PM (no daylight saving), as TestEventFrm passes them.
             gulfstream.SetTime(bridge, "02:05:09", "01/16/2025", 4, True)
-            Assert.True(WaitForLog(gateway, "clock set to 2025-01-16 14:05:09"), ReadLog(gateway))
+            Assert.True(gateway.WaitForLog("clock set to 2025-01-16 14:05:09"), gateway.ReadLog())
             gulfstream.GetTime(bridge)
             ' What the bridge's editor shows of the clock read back.
             Dim shown As Func(Of String) = Function() gulfstream.DayOfWeek & " " & gulfstream.MonthStr & " " & gulfstream.MonthDate & ", " &
@@ -42,13 +42,13 @@ Public Class SlipTests
             Dim device As Integer = gulfstream.AddDevice("0x1001", "000D6F00004A5301", 0, True, "1.4", True)
             ProgramParser.parseData("^f 0x1001 0x2001 0x3001" & vbCrLf)
             gulfstream.IdentifyDevice(device)
-            Assert.True(WaitForLog(gateway, "<< App 0x1001 0x2001 0x3001 \r"), ReadLog(gateway))
-            Assert.True(WaitForLog(gateway, ">> ^\x0C 0x1001 0001  0002  00FFFF"), ReadLog(gateway))
+            Assert.True(gateway.WaitForLog("<< App 0x1001 0x2001 0x3001 \r"), gateway.ReadLog())
+            Assert.True(gateway.WaitForLog(">> ^\x0C 0x1001 0001  0002  00FFFF"), gateway.ReadLog())
             Thread.Sleep(200)
             ProgramParser.parseData("^d 0x1001" & vbCrLf)
             gulfstream.IdentifyDevice(device)
-            Assert.True(WaitFor(Function() Count(ReadLog(gateway), "sendUnicast 0x1001 1 1 0x0025") = 2), ReadLog(gateway))
-            Assert.Equal(1, Count(ReadLog(gateway), "<< App "))
+            Assert.True(WaitFor(Function() Count(gateway.ReadLog(), "sendUnicast 0x1001 1 1 0x0025") = 2), gateway.ReadLog())
+            Assert.Equal(1, Count(gateway.ReadLog(), "<< App "))
             gulfstream.Dispose()
         End Using
     End Sub
@@ -60,12 +60,12 @@ Public Class SlipTests
             Dim gulfstream As GulfStreamCL = ConnectProgram(gateway)
             Dim device As Integer = gulfstream.AddDevice("0x1001", "000D6F00004A5301", 0, True, "1.4", True)
             gulfstream.IdentifyDevice(device)
-            Assert.True(WaitForLog(gateway, "sendUnicast 0x1001 1 1 0x0025"), ReadLog(gateway))
+            Assert.True(gateway.WaitForLog("sendUnicast 0x1001 1 1 0x0025"), gateway.ReadLog())
             ' Status 0 (sent) of the unicast on cluster 37 to 0x1001.
             ProgramParser.parseData("^" & Chr(14) & " 000008 0x1001 0000 0025 0000" & vbCrLf)
             ' Unanswered, it would go out again after the device ack delay (1000 ms).
             Thread.Sleep(2500)
-            Assert.Equal(1, Count(ReadLog(gateway), "sendUnicast 0x1001 1 1 0x0025"))
+            Assert.Equal(1, Count(gateway.ReadLog(), "sendUnicast 0x1001 1 1 0x0025"))
             gulfstream.Dispose()
         End Using
     End Sub
@@ -114,15 +114,15 @@ Public Class SlipTests
             Dim gulfstream As GulfStreamCL = ConnectionTests.Connect(gateway.Port)
             gulfstream.ActiveScan(True)
             gulfstream.StopScan()
-            Assert.True(WaitForLog(gateway, "stopScan\r"), ReadLog(gateway))
+            Assert.True(gateway.WaitForLog("stopScan\r"), gateway.ReadLog())
             gulfstream.CreateNetwork("0x4D5E", "JETSTRM3", 5, "0x0C")
-            Assert.True(WaitForLog(gateway, "<< formNetwork 0x0C 0x4D5E ""JETSTRM3"" 5\r"), ReadLog(gateway))
+            Assert.True(gateway.WaitForLog("<< formNetwork 0x0C 0x4D5E ""JETSTRM3"" 5\r"), gateway.ReadLog())
             ' The network of PAN 0x2B3C on channel 15, as an active scan lists it.
             gulfstream.AddPAN("0x2B3C", 1, "&H0F")
             gulfstream.PanList(0).extPanID = "JETSTRM2"
             gulfstream.JoinNetwork(2, 0, 4, True)
-            Assert.True(WaitForLog(gateway, "<< joinNetwork 0x0F 0x2B3C ""4A45545354524D32"" 4\r"), ReadLog(gateway))
-            Assert.True(WaitForLog(gateway, "now on channel 15 PAN 0x2B3C"), ReadLog(gateway))
+            Assert.True(gateway.WaitForLog("<< joinNetwork 0x0F 0x2B3C ""4A45545354524D32"" 4\r"), gateway.ReadLog())
+            Assert.True(gateway.WaitForLog("now on channel 15 PAN 0x2B3C"), gateway.ReadLog())
             gulfstream.Dispose()
         End Using
     End Sub
@@ -167,7 +167,7 @@ Public Class SlipTests
             Dim done As New ManualResetEvent(False)
             comm.SendCmd("beginBootloader 0 ""000D6F00004A5301""" & vbCr)
             comm.StartDeviceBootload(image, Sub(s, e) done.Set(), Nothing, Nothing, Nothing)
-            Assert.True(done.WaitOne(15000), ReadLog(gateway))
+            Assert.True(done.WaitOne(15000), gateway.ReadLog())
             ' 'C', then an ACK for each of the 3 blocks and for the EOT, with no byte added.
             SyncLock received
                 Assert.Equal(New Byte() {67, 6, 6, 6, 6}, received.GetRange(0, 5).ToArray())
@@ -193,16 +193,6 @@ Public Class SlipTests
             text &= Chr(value)
         Next
         Return text
-    End Function
-
-    Private Shared Function ReadLog(ByVal gateway As ConnectionTests.StandIn) As String
-        Using reader As New StreamReader(New FileStream(Path.Combine(gateway.folder, "controller.log"), FileMode.Open, FileAccess.Read, FileShare.ReadWrite))
-            Return reader.ReadToEnd()
-        End Using
-    End Function
-
-    Private Shared Function WaitForLog(ByVal gateway As ConnectionTests.StandIn, ByVal text As String) As Boolean
-        Return WaitFor(Function() ReadLog(gateway).Contains(text))
     End Function
 
     Private Shared Function WaitFor(ByVal condition As Func(Of Boolean)) As Boolean
