@@ -1,9 +1,8 @@
 // A plain stand-in for one lighting device behind the gateway (dimmer, keypad, table top, bridge
 // ...). It keeps what the program writes to it, per cluster (and per button, scene or event
 // where a cluster holds several), acknowledges each write, and answers each read from what it
-// keeps, in the layouts JetStream's parser reads. Level unicasts, button taps and scene
-// broadcasts change its level. A car remote or a sensor sends reports of its settings instead,
-// and takes new ones.
+// keeps, in the layouts JetStream's parser reads. Level unicasts and scene broadcasts change its
+// level. A car remote or a sensor sends reports of its settings instead, and takes new ones.
 
 using System;
 using System.Collections.Generic;
@@ -19,7 +18,7 @@ namespace JetStream.Controller
         private const int ThirdPartyTableSize = 3;
 
         private static readonly HashSet<int> ReadClusters = new HashSet<int>
-            { 6, 10, 12, 16, 20, 24, 27, 35, 44, 47, 51, 258, 260, 264, 268, 270, 274 };
+            { 6, 10, 12, 16, 20, 24, 27, 35, 44, 47, 51, 258, 264, 268, 270, 274 };
 
         public readonly int Index;
         public readonly int Type;
@@ -29,7 +28,6 @@ namespace JetStream.Controller
         public bool Captured;             // the program acknowledged its join (capture ack 0001)
         public int Level;
 
-        private readonly List<Device> all;
         private readonly Log log;
         private readonly byte fwMajor;
         private readonly byte fwMinor;
@@ -42,11 +40,10 @@ namespace JetStream.Controller
         private DateTime clock = DateTime.Now;
         private DateTime clockSetAt = DateTime.Now;
 
-        public Device(int index, int type, List<Device> all, Log log)
+        public Device(int index, int type, Log log)
         {
             Index = index;
             Type = type;
-            this.all = all;
             this.log = log;
             MakoId = "0x" + (0x1001 + index).ToString("X4");
             Eui = new byte[] { 0x00, 0x0D, 0x6F, 0x00, 0x00, 0x4A, 0x53, (byte)(index + 1) };
@@ -187,11 +184,6 @@ namespace JetStream.Controller
                 SetLevel(U16(body, 0));
                 return replies;
             }
-            if (!reliable && cluster == 15)
-            {
-                Tap(body.Length > 0 ? body[0] : 0, body.Length > 1 ? body[1] : 0);
-                return replies;
-            }
             int refused = Write(cluster, body);
             if (reliable)
                 replies.Add(refused == 0
@@ -311,10 +303,6 @@ namespace JetStream.Controller
                     return Reply(52, EuiList(thirdParties, 0, ThirdPartyTableSize));
                 case 258:
                     return Reply(258, Clock());
-                case 260:
-                    if (!Table(262).TryGetValue(key, out record))
-                        record = new byte[0];
-                    return Reply(261, Fit(record, 24, 0));
                 case 264:
                     return Reply(265, Continued(Table(262).Values.ToList(), key, 24));
                 case 268:
@@ -441,51 +429,12 @@ namespace JetStream.Controller
             return (byte)(((value / 10) << 4) | (value % 10));
         }
 
-        // ---- levels: level unicasts, button taps, scenes ----
+        // ---- levels: level unicasts, scenes ----
 
         private void SetLevel(int level)
         {
             Level = level;
             log.Line(Label + " level " + level);
-        }
-
-        private int PresetLevel
-        {
-            get
-            {
-                byte[] settings = Get(5);
-                return settings != null && settings.Length > 0 && !IsBridge ? settings[0] : 100;
-            }
-        }
-
-        /// <summary>A virtual tap (2 2 on cluster 15): runs the button's tap (0), hold (1) or double-tap (2) action.</summary>
-        private void Tap(int button, int press)
-        {
-            byte[] program;
-            if (!Table(15).TryGetValue(button, out program))
-            {
-                log.Line(Label + " button " + button + " has no program");
-                return;
-            }
-            program = Fit(program, 28, 0);
-            int action = program[1 + Math.Min(press, 2)];
-            byte[] p = program.Skip(press == 2 ? 16 : 4).Take(12).ToArray();
-            int scene = U16(p, 0) & 0x3FFF;
-            Device remote = all.Find(d => d.Eui.SequenceEqual(p.Take(8)));
-            log.Line(Label + " button " + button + " action " + action);
-            switch (action)
-            {
-                case 1: SetLevel(Level > 0 ? 0 : PresetLevel); break;
-                case 3: SetLevel(U16(p, 0)); break;
-                case 4: if (remote != null) remote.SetLevel(remote.Level > 0 ? 0 : remote.PresetLevel); break;
-                case 6: if (remote != null) remote.SetLevel(U16(p, 8)); break;
-                case 7: ApplyScene(all, scene, !all.Any(d => d.Joined && d.Level > 0 && d.Table(22).ContainsKey(scene))); break;
-                case 9:
-                    foreach (Device d in all.Where(d => d.Joined && d.Table(22).ContainsKey(scene)))
-                        d.SetLevel(U16(p, 2));
-                    break;
-                case 10: ApplyScene(all, scene, true); break;
-            }
         }
 
         /// <summary>Scene on: each device that holds the scene goes to its level for it; off: to 0.</summary>

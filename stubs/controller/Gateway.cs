@@ -15,6 +15,8 @@ namespace JetStream.Controller
     internal sealed class Gateway
     {
         private const string Name = "STANDIN";
+        private const string Firmware = "01.04.02";   // hex pairs
+        private const string Mac = "000D6F0000A1B2C3";
 
         private static readonly Regex UnicastPattern = new Regex(
             @"^(?:sendUnicast|s)\s+(\S+)\s+(\d+)\s+(\d+)\s+0x([0-9A-Fa-f]{1,4})\s+(?:\{([0-9A-Fa-f]*)\}|""([^""]*)"")");
@@ -50,7 +52,7 @@ namespace JetStream.Controller
             this.link = link;
             this.log = log;
             for (int i = 0; i < options.DeviceTypes.Count; i++)
-                devices.Add(new Device(i, options.DeviceTypes[i], devices, log) { Joined = options.Joined, Captured = options.Joined });
+                devices.Add(new Device(i, options.DeviceTypes[i], log) { Joined = options.Joined, Captured = options.Joined });
             // Remotes and sensors are on the network from the start; they report every interval.
             foreach (Device d in devices.FindAll(d => d.Reports))
                 d.Joined = options.OnNetwork;
@@ -60,7 +62,7 @@ namespace JetStream.Controller
                 network = new Network(11, 0x1A2B, Hex(Link.Bytes("JETSTRM1")), 0, 40);
             neighbours.Add(new Network(15, 0x2B3C, Hex(Link.Bytes("JETSTRM2")), 1, 45));
             neighbours.Add(new Network(20, 0x3C4D, Hex(Link.Bytes("NEIGHBOR")), 0, 70));
-            log.Line(string.Format("gateway {0} {1}, {2}, {3} device(s){4}", options.Firmware, options.Mac,
+            log.Line(string.Format("gateway {0} {1}, {2}, {3} device(s){4}", Firmware, Mac,
                 network == null ? "on no network" : "on " + network, devices.Count, options.Joined ? ", all joined" : ""));
             foreach (Device d in devices)
                 log.Line("  " + d);
@@ -119,7 +121,7 @@ namespace JetStream.Controller
             switch (word)
             {
                 case "getHardwareInfo":
-                    link.Send("^\x02 " + options.Firmware + " " + options.Mac + " " + Name + "\r\n");
+                    link.Send("^\x02 " + Firmware + " " + Mac + " " + Name + "\r\n");
                     break;
                 case "getNetworkState":
                     if (network == null)
@@ -127,9 +129,6 @@ namespace JetStream.Controller
                     else
                         link.Send(string.Format("^\x03 {0} 0x{1:X2} 0x{2:X4} {3} 0 {4}\r\n",
                             nodeFunction, network.Channel, network.PanId, power, network.ExtPanId));
-                    break;
-                case "ping":
-                    link.Send("^\x01\r\n");
                     break;
                 case "startScan":
                     Scan(text);

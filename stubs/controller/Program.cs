@@ -27,8 +27,6 @@ namespace JetStream.Controller
             "                       device N, both counted from 1 (default the first joined dimmer,\n" +
             "                       keypad, relay, module or table top, button 1)\n" +
             "  --report-interval MS time between two reports of each remote and sensor (default 4000)\n" +
-            "  --firmware AA.BB.CC  gateway firmware, hex pairs (default 01.04.02)\n" +
-            "  --mac HEX16          gateway EUI (default 000D6F0000A1B2C3)\n" +
             "  --log FILE           log of the bytes received and sent (default standard error)\n" +
             "  --save-port PORT     save PORT as the program's CommPort setting and exit\n";
 
@@ -54,8 +52,6 @@ namespace JetStream.Controller
                         case "--join-interval": options.JoinInterval = int.Parse(args[++i], CultureInfo.InvariantCulture); break;
                         case "--press": options.Press = ParsePress(args[++i]); break;
                         case "--report-interval": options.ReportInterval = int.Parse(args[++i], CultureInfo.InvariantCulture); break;
-                        case "--firmware": options.Firmware = args[++i]; break;
-                        case "--mac": options.Mac = args[++i]; break;
                         case "--log": options.LogFile = args[++i]; break;
                         case "--save-port": options.SavePort = args[++i]; break;
                         case "--help": Console.Error.Write(Usage); return 0;
@@ -120,8 +116,6 @@ namespace JetStream.Controller
         public int JoinInterval = 1500;
         public int[] Press;               // device and button index, or null for the first device with buttons
         public int ReportInterval = 4000;
-        public string Firmware = "01.04.02";
-        public string Mac = "000D6F0000A1B2C3";
         public string LogFile;
         public string SavePort;
     }

@@ -1,7 +1,7 @@
 // A plain stand-in for the receiving side of the gateway's bootloader (and of a device's): an
 // XModem-CRC receiver. It asks for CRC mode with 'C', checks each block's number, its
 // complement and its CRC-16, answers ACK or NAK, gives up after ten errors in a row (CAN CAN),
-// and ends on EOT, which it acknowledges. 1024-byte blocks (STX) are taken too.
+// and ends on EOT, which it acknowledges.
 
 using System;
 using System.IO;
@@ -10,7 +10,7 @@ namespace JetStream.Controller
 {
     internal sealed class XModemReceiver
     {
-        private const byte Soh = 0x01, Stx = 0x02, Eot = 0x04, AckByte = 0x06, NakByte = 0x15, Can = 0x18, CrcRequest = 0x43;
+        private const byte Soh = 0x01, Eot = 0x04, AckByte = 0x06, NakByte = 0x15, Can = 0x18, CrcRequest = 0x43;
         private const int MaxErrors = 10;
         private const int MaxStartRequests = 20;
 
@@ -80,9 +80,9 @@ namespace JetStream.Controller
                     CheckBlock();
                 return;
             }
-            if (b == Soh || b == Stx)
+            if (b == Soh)
             {
-                block = new byte[(b == Soh ? 128 : 1024) + 4];
+                block = new byte[128 + 4];
                 have = 0;
                 state = State.InBlock;
                 deadline = DateTime.UtcNow.AddSeconds(1);

@@ -12,7 +12,7 @@
 #   --stop        stop the stand-in started with the same --dir
 #   --lib         print the library's path (for LD_PRELOAD) and exit
 # Stand-in options (--devices LIST, --joined, --no-network, --join-interval MS, --press N:B,
-# --report-interval MS, --firmware, --mac) go to the program: see
+# --report-interval MS) go to the program: see
 # `mono stubs/controller/bin/Debug/Controller.exe --help`.
 # A program that opens the port under Mono needs LD_PRELOAD=<the library> to set RTS/DTR on it.
 set -euo pipefail
