@@ -145,13 +145,13 @@ Public Class AvailableNetworks
                     ' to decide whether to show the press-and-hold tool tip.
                     If gulfstreamcl.PanList(i).permitJoin Then
                         perm = "joins allowed"
-                        port = CInt("&H" & gulfstreamcl.PanList(i).Channel.Substring(2))
+                        port = gulfstreamcl.PanList(i).Channel
                         networklist.Value = "Connect: Channel " + port.ToString + ": network ID " + gulfstreamcl.PanList(i).ID
                         networklist.Value += " Extended ID " + gulfstreamcl.PanList(i).extPanID.Trim
                         networklist.Appearance.ForeColor = Color.Green
                     Else
                         perm = "joins not allowed"
-                        port = CInt("&H" & gulfstreamcl.PanList(i).Channel.Substring(2))
+                        port = gulfstreamcl.PanList(i).Channel
                         networklist.Value = "Channel " + port.ToString + ": network ID " + gulfstreamcl.PanList(i).ID
                         networklist.Value += " Extended ID " + gulfstreamcl.PanList(i).extPanID.Trim + " - " + perm
                         networklist.Appearance.ForeColor = Color.Red

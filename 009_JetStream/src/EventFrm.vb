@@ -215,14 +215,28 @@ Partial Public Class EventFrm
 
     Private Sub ShowStatus()
         Dim status As String = HourBox.Text & ":" & Minutebox.Text
+        Dim active As String = "Inactive"
+        Dim onoff As String = " Off"
         If astroCB.Checked Then
-            status = HourBox.Text & " h " & Minutebox.Text & " min " & If(beforeRB.Checked, "before ", "after ") & If(sunriseRB.Checked, "sunrise", "sunset")
+            status = HourBox.Text & " h " & Minutebox.Text & " min "
+            If beforeRB.Checked Then
+                status &= "before "
+            Else
+                status &= "after "
+            End If
+            If sunriseRB.Checked Then
+                status &= "sunrise"
+            Else
+                status &= "sunset"
+            End If
         ElseIf amRB.Checked Then
             status &= " AM"
         Else
             status &= " PM"
         End If
-        lblStatus.Text = "Event Status: " & If(activeCB.Checked, "Active", "Inactive") & " - " & status & " - Scene " & sceneBox.Text & If(OnRB.Checked, " On", " Off")
+        If activeCB.Checked Then active = "Active"
+        If OnRB.Checked Then onoff = " On"
+        lblStatus.Text = "Event Status: " & active & " - " & status & " - Scene " & sceneBox.Text & onoff
     End Sub
 
     Private Sub CheckAllCB_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles CheckAllCB.CheckedChanged
@@ -265,11 +279,19 @@ Partial Public Class EventFrm
         ev.BeforeAstro = beforeRB.Checked
         ev.Days = ""
         For i = 0 To 6
-            ev.Days &= If(DayBoxes(i).Checked, "1", "0")
+            If DayBoxes(i).Checked Then
+                ev.Days &= "1"
+            Else
+                ev.Days &= "0"
+            End If
         Next
         ev.Months = ""
         For i = 0 To 11
-            ev.Months &= If(MonthBoxes(i).Checked, "1", "0")
+            If MonthBoxes(i).Checked Then
+                ev.Months &= "1"
+            Else
+                ev.Months &= "0"
+            End If
         Next
         Dim node As Infragistics.Win.UltraWinTree.UltraTreeNode = mainForm.DeviceTree.GetNodeByKey("EVENT" & AddZeroes(eventid, 2) & AddZeroes(deviceid, 3))
         If node IsNot Nothing Then

@@ -9,7 +9,6 @@ Public Class LogFrm
 
     ''' <summary>Adds one received chunk; safe to call from the serial thread.</summary>
     Public Sub UpdateListBox(ByVal text As String)
-        If Me.IsDisposed Then Exit Sub
         If Me.InvokeRequired Then
             Me.BeginInvoke(New ListBoxUpdate(AddressOf UpdateListBox), text)
         Else

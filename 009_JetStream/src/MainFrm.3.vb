@@ -410,14 +410,6 @@ Partial Public Class MainFrm
         RefreshDevices()
     End Sub
 
-    Private Sub ToolStripButton2_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles ToolStripButton2.Click
-        gulfstreamcl.Announce()
-    End Sub
-
-    Private Sub SendAllDevBtn_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles SendAllDevBtn.Click
-        SendAllDevices()
-    End Sub
-
 #End Region
 
 End Class

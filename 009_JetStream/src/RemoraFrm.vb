@@ -27,7 +27,6 @@ Public Class RemoraFrm
     ''' bridge on the form.
     ''' </summary>
     Public Sub UpdateDeviceMetrics(ByVal dev As Integer, ByVal signal As Integer, ByVal battery As Double, ByVal temperature As Integer)
-        If Me.IsDisposed Then Exit Sub
         If Me.InvokeRequired Then
             Me.Invoke(New MetricsUpdate(AddressOf UpdateDeviceMetrics), dev, signal, battery, temperature)
         ElseIf dev = id() Then
@@ -38,7 +37,6 @@ Public Class RemoraFrm
 
     ''' <summary>Called by the parser once DecodeTime has read the bridge's clock (cluster 258).</summary>
     Public Sub UpdateTime()
-        If Me.IsDisposed Then Exit Sub
         If Me.InvokeRequired Then
             Me.Invoke(New TimeUpdate(AddressOf UpdateTime))
         Else

@@ -2,7 +2,7 @@ Imports System.Media
 
 ''' <summary>
 ''' Plays the program's sounds: a wave file embedded in the program, found by its file name, or
-''' one of the system sounds. Where no sound can be played nothing happens.
+''' the system's exclamation sound. Where no sound can be played nothing happens.
 ''' </summary>
 Public Module Sound
 
@@ -21,24 +21,10 @@ Public Module Sound
         End Try
     End Sub
 
-    ''' <summary>
-    ''' name is a Windows sound event name such as "SystemAsterisk", "SystemExclamation",
-    ''' "SystemHand" or "SystemQuestion"; any other name gives the default beep.
-    ''' </summary>
+    ''' <summary>The exclamation sound, the one its caller (AboutFrm) asks for by name.</summary>
     Public Sub PlayWaveSystem(ByVal name As String)
         Try
-            Dim lower As String = name.ToLower
-            If lower.Contains("asterisk") Then
-                SystemSounds.Asterisk.Play()
-            ElseIf lower.Contains("excla") Then
-                SystemSounds.Exclamation.Play()
-            ElseIf lower.Contains("hand") Then
-                SystemSounds.Hand.Play()
-            ElseIf lower.Contains("question") Then
-                SystemSounds.Question.Play()
-            Else
-                SystemSounds.Beep.Play()
-            End If
+            SystemSounds.Exclamation.Play()
         Catch ex As Exception
             If DebugMode Then MsgBox("An error occurred while attempting to play " & name & ": " & ex.Message, MsgBoxStyle.Critical)
         End Try

@@ -1100,12 +1100,12 @@ Public Class GulfStreamCL
 
         lbits = cluster Mod 256
 
-        ' The cluster is written as 0x plus four hexstr digits, high byte first: cluster 266 becomes
+        ' The cluster is written as 0x plus four hex digits, high byte first: cluster 266 becomes
         ' 0x010A.
         Dim strclusterbits As String = AddZeroes(Hex(mbits), 2) & AddZeroes(Hex(lbits), 2)
         strclusterbits = "0x" & strclusterbits
-        ' The length is counted in bytes at two hexstr digits each, so every field appended to body
-        ' must be whole hexstr bytes.
+        ' The length is counted in bytes at two hex digits each, so every field appended to body
+        ' must be whole hex bytes.
         bodylength = body.Length / 2
         Dim routestr As String
         tempsend.Command = "sendUnicast " & tempid & " 1 1 " & strclusterbits & " {" & body & "} " & bodylength.ToString & " " & vbCr
