@@ -5,16 +5,13 @@ Namespace Global.xmodem
     ''' <summary>
     ''' Synchronous XMODEM sender that the parser uses to upload a firmware file over the gateway's
     ''' own serial port once the bootloader says "begin upload". It waits for the receiver to ask
-    ''' for the file ("C" asks for 16-bit CRC blocks, NAK for checksum blocks), sends 128-byte
-    ''' blocks padded with Ctrl-Z, resends a block the receiver refuses, and ends with EOT.
+    ''' for the file with "C" (16-bit CRC blocks), sends 128-byte blocks padded with Ctrl-Z (001's
+    ''' Block), resends a block the receiver refuses, and ends with EOT.
     ''' </summary>
     Public Class XModem
-        Private Const SOH As Byte = &H1
         Private Const EOT As Byte = &H4
         Private Const ACK As Byte = &H6
-        Private Const NAK As Byte = &H15
         Private Const CAN As Byte = &H18
-        Private Const CTRLZ As Byte = &H1A
         Private Const BlockSize As Integer = 128
         Private Const MaxRetries As Integer = 25
 
@@ -30,19 +27,13 @@ Namespace Global.xmodem
         ''' too often and -5 when the end of the transfer was not acknowledged.
         ''' </summary>
         Public Function XmodemTransmit(ByVal src() As Byte, ByVal srcsz As Integer) As Integer
-            Dim useCrc As Boolean
             Dim c As Integer
             Dim retry As Integer
             Dim sent As Integer = 0
-            Dim blockno As Integer = 1
 
             For retry = 1 To 16
                 c = ReadByte(1000)
                 If c = AscW("C"c) Then
-                    useCrc = True
-                    Exit For
-                ElseIf c = NAK Then
-                    useCrc = False
                     Exit For
                 ElseIf c = CAN Then
                     If ReadByte(1000) = CAN Then
@@ -58,16 +49,20 @@ Namespace Global.xmodem
 
             Dim totalblocks As Integer = (srcsz + BlockSize - 1) \ BlockSize
             Dim totalretries As Integer = 0
-            Show(Sub(frm As JetStream.XmodemFrm)
-                     frm.StartTimer()
-                     frm.UpdateStatus("Transferring")
-                 End Sub)
+            Try
+                JetStream.GlobalData.xmodemform.StartTimer()
+                JetStream.GlobalData.xmodemform.UpdateStatus("Transferring")
+            Catch ex As Exception
+            End Try
             While sent < srcsz
-                Dim packet() As Byte = MakeBlock(src, sent, srcsz, blockno, useCrc)
+                Dim packet() As Byte = MakeBlock(src, sent, srcsz)
                 For retry = 0 To MaxRetries
                     If retry > 0 Then
                         totalretries += 1
-                        Show(Sub(frm As JetStream.XmodemFrm) frm.UpdateRetries(retry, totalretries))
+                        Try
+                            JetStream.GlobalData.xmodemform.UpdateRetries(retry, totalretries)
+                        Catch ex As Exception
+                        End Try
                     End If
                     port.Write(packet, 0, packet.Length)
                     c = ReadByte(10000)
@@ -82,8 +77,10 @@ Namespace Global.xmodem
                     Return Finished(-4)
                 End If
                 sent += BlockSize
-                blockno = (blockno + 1) Mod 256
-                Show(Sub(frm As JetStream.XmodemFrm) frm.UpdateProgress(sent \ BlockSize, totalblocks))
+                Try
+                    JetStream.GlobalData.xmodemform.UpdateProgress(sent \ BlockSize, totalblocks)
+                Catch ex As Exception
+                End Try
             End While
 
             For retry = 0 To 10
@@ -93,67 +90,28 @@ Namespace Global.xmodem
             Return Finished(-5)
         End Function
 
-        ''' <summary>Ends the transfer form's display: the result, the timer stopped, its buttons back.</summary>
+        ''' <summary>
+        ''' Ends the transfer form's display: the result, the timer stopped, its buttons back. A form
+        ''' that has been closed is left alone, as the parser does.
+        ''' </summary>
         Private Shared Function Finished(ByVal result As Integer) As Integer
-            Show(Sub(frm As JetStream.XmodemFrm)
-                     frm.UpdateStatus(If(result >= 0, "Transfer complete", "Transfer Failed"))
-                     frm.StopTimer()
-                 End Sub)
+            Try
+                If result >= 0 Then
+                    JetStream.GlobalData.xmodemform.UpdateStatus("Transfer complete")
+                Else
+                    JetStream.GlobalData.xmodemform.UpdateStatus("Transfer Failed")
+                End If
+                JetStream.GlobalData.xmodemform.StopTimer()
+            Catch ex As Exception
+            End Try
             Return result
         End Function
 
-        ''' <summary>
-        ''' Shows the transfer on the firmware update form (XmodemFrm), which marshals the calls to
-        ''' its own thread; a form that has been closed is left alone, as the parser does.
-        ''' </summary>
-        Private Shared Sub Show(ByVal update As Action(Of JetStream.XmodemFrm))
-            Try
-                update(JetStream.GlobalData.xmodemform)
-            Catch ex As Exception
-            End Try
-        End Sub
-
-        ''' <summary>SOH, block number and its complement, 128 data bytes, then CRC or checksum.</summary>
-        Private Shared Function MakeBlock(ByVal src() As Byte, ByVal offset As Integer, ByVal srcsz As Integer, ByVal blockno As Integer, ByVal useCrc As Boolean) As Byte()
-            Dim packet(BlockSize + 3 + If(useCrc, 2, 1) - 1) As Byte
-            Dim i As Integer
-            Dim sum As Integer = 0
-            packet(0) = SOH
-            packet(1) = CByte(blockno)
-            packet(2) = CByte(255 - blockno)
-            For i = 0 To BlockSize - 1
-                If offset + i < srcsz Then
-                    packet(3 + i) = src(offset + i)
-                Else
-                    packet(3 + i) = CTRLZ
-                End If
-                sum = (sum + packet(3 + i)) And &HFF
-            Next
-            If useCrc Then
-                Dim crc As Integer = Crc16(packet, 3, BlockSize)
-                packet(3 + BlockSize) = CByte(crc >> 8)
-                packet(4 + BlockSize) = CByte(crc And &HFF)
-            Else
-                packet(3 + BlockSize) = CByte(sum)
-            End If
-            Return packet
-        End Function
-
-        ''' <summary>CRC-16 with polynomial &amp;H1021 and start value 0, as XMODEM-CRC uses.</summary>
-        Private Shared Function Crc16(ByVal data() As Byte, ByVal offset As Integer, ByVal count As Integer) As Integer
-            Dim crc As Integer = 0
-            Dim i, b As Integer
-            For i = offset To offset + count - 1
-                crc = crc Xor (CInt(data(i)) << 8)
-                For b = 1 To 8
-                    If (crc And &H8000) <> 0 Then
-                        crc = ((crc << 1) Xor &H1021) And &HFFFF
-                    Else
-                        crc = (crc << 1) And &HFFFF
-                    End If
-                Next
-            Next
-            Return crc
+        ''' <summary>The block at offset: SOH, number, complement, the data padded with Ctrl-Z, CRC-16.</summary>
+        Private Shared Function MakeBlock(ByVal src() As Byte, ByVal offset As Integer, ByVal srcsz As Integer) As Byte()
+            Dim data(Math.Min(BlockSize, srcsz - offset) - 1) As Byte
+            Array.Copy(src, offset, data, 0, data.Length)
+            Return New JalreLix.Communications.FileTransfer.Block(data, offset \ BlockSize).BlockData
         End Function
 
         ''' <summary>One byte from the port, or -1 when none comes within timeout milliseconds.</summary>
