@@ -239,8 +239,7 @@ Public Class Comm
                     If serlPort.IsOpen Then
                         Select Case SysType
                             Case 0
-                                ' Makes the next received chunk clear globalstr after it has been
-                                ' read.
+                                ' Makes the next received chunk clear globalstr before it is read.
                                 ResetStr = True
                                 strtest = "getHardwareInfo" & ControlChars.Cr
                                 SendCmd(strtest)
@@ -600,6 +599,10 @@ Public Class Comm
                 ' acks. After it, every chunk is passed on as it arrives, unframed.
                 If SysConnect = False Then
 
+                    If resetglobal = True Then
+                        strGlobal = ""
+                        resetglobal = False
+                    End If
                     ' Starts from globalstr so text kept from earlier chunks is matched together
                     ' with the new bytes.
                     strtemp = strGlobal
@@ -614,10 +617,6 @@ Public Class Comm
                             Exit Sub
                         End If
                     End While
-                    If resetglobal = True Then
-                        strGlobal = ""
-                        resetglobal = False
-                    End If
                     ' Kept, so an answer split over several reads is matched whole.
                     strGlobal = strtemp
 
