@@ -39,9 +39,7 @@ namespace Infragistics.Win.UltraWinSchedule
         private bool visible = true;
         private Owner owner;
         private string ownerKey;
-        private object dataKey;
         private Appearance appearance;
-        private readonly int listIndex = -1;
         private readonly object listObject;
 
         public Appointment(DateTime startDateTime, DateTime endDateTime, string subject)
@@ -55,7 +53,6 @@ namespace Infragistics.Win.UltraWinSchedule
         public Appointment(UltraCalendarInfo calendarInfo, int listIndex, object listObject)
         {
             this.calendarInfo = calendarInfo;
-            this.listIndex = listIndex;
             this.listObject = listObject;
         }
 
@@ -144,22 +141,6 @@ namespace Infragistics.Win.UltraWinSchedule
                 return owner;
             }
             set { owner = value; ownerKey = value != null ? value.Key : null; Changed(PropertyIds.Appointment); }
-        }
-
-        // The data source's key of the appointment's row.
-        public object DataKey
-        {
-            get { return dataKey; }
-        }
-
-        public int BindingListIndex
-        {
-            get { return listIndex; }
-        }
-
-        public object BindingListObject
-        {
-            get { return listObject; }
         }
 
         // True when it ends on a later day than it starts (an all-day event's end at midnight is its last day's end).
@@ -265,7 +246,6 @@ namespace Infragistics.Win.UltraWinSchedule
                 object key = binding.GetBoundValue((int)AppointmentsDataBindingPropertyId.OwnerKeyMember, listObject);
                 ownerKey = key != null ? Convert.ToString(key) : null;
                 owner = null;
-                dataKey = binding.GetBoundValue((int)AppointmentsDataBindingPropertyId.DataKeyMember, listObject);
                 return true;
             }
             catch (Exception e)

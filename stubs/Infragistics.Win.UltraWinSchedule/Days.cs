@@ -250,11 +250,6 @@ namespace Infragistics.Win.UltraWinSchedule
             get { return DateTime.DaysInMonth(year.YearNumber, monthNumber); }
         }
 
-        public Day FirstDay
-        {
-            get { return calendarInfo.GetDay(new DateTime(year.YearNumber, monthNumber, 1), true); }
-        }
-
         // A month counts as selected when all its days are.
         public bool IsSelected
         {
@@ -307,8 +302,6 @@ namespace Infragistics.Win.UltraWinSchedule
         private readonly DayOfWeekEnum dayOfTheWeek;
         private bool visible = true;
         private bool enabled = true;
-        private string longDescription;
-        private string shortDescription;
 
         internal DayOfWeek(DaysOfWeekCollection owner, DayOfWeekEnum dayOfTheWeek)
         {
@@ -345,27 +338,15 @@ namespace Infragistics.Win.UltraWinSchedule
             }
         }
 
-        public string LongDescription
-        {
-            get { return longDescription; }
-            set { longDescription = value; owner.Changed(); }
-        }
-
-        public string ShortDescription
-        {
-            get { return shortDescription; }
-            set { shortDescription = value; owner.Changed(); }
-        }
-
-        // The description set, else the culture's day name.
+        // The culture's day name.
         public string LongDescriptionResolved
         {
-            get { return longDescription ?? CultureInfo.CurrentCulture.DateTimeFormat.GetDayName((System.DayOfWeek)dayOfTheWeek); }
+            get { return CultureInfo.CurrentCulture.DateTimeFormat.GetDayName((System.DayOfWeek)dayOfTheWeek); }
         }
 
         public string ShortDescriptionResolved
         {
-            get { return shortDescription ?? CultureInfo.CurrentCulture.DateTimeFormat.GetAbbreviatedDayName((System.DayOfWeek)dayOfTheWeek); }
+            get { return CultureInfo.CurrentCulture.DateTimeFormat.GetAbbreviatedDayName((System.DayOfWeek)dayOfTheWeek); }
         }
 
         public override string ToString()

@@ -1,8 +1,8 @@
 // Plain stand-in for part of the Infragistics.Win.UltraWinSchedule library, which can't be had: the
-// calendar look component, which keeps the appearances the schedule controls share (days, selected
-// and active days, headers, appointments, holidays, all-day events), and resolves them: the most
-// particular appearance first (selected, active, today), then the general one, the style's role, then
-// the control's defaults. A change of an appearance is told to the controls through CalendarLookChanged.
+// calendar look component, which keeps the appearances the schedule controls share (days, headers,
+// appointments, holidays, all-day events), and resolves them: the most particular appearance first
+// (selected, today), then the general one, the style's role, then the control's defaults. A change of
+// an appearance is told to the controls through CalendarLookChanged.
 
 using System;
 using System.ComponentModel;
@@ -15,12 +15,8 @@ namespace Infragistics.Win.UltraWinSchedule
     public class UltraCalendarLook : Component
     {
         private Appearance dayAppearance;
-        private Appearance selectedDayAppearance;
-        private Appearance activeDayAppearance;
         private Appearance dayHeaderAppearance;
         private Appearance todayHeaderAppearance;
-        private Appearance dayOfWeekHeaderAppearance;
-        private Appearance weekHeaderAppearance;
         private Appearance appointmentAppearance;
         private Appearance selectedAppointmentAppearance;
         private Appearance holidayAppearance;
@@ -59,12 +55,8 @@ namespace Infragistics.Win.UltraWinSchedule
         }
 
         public Appearance DayAppearance { get { return Get(ref dayAppearance); } }
-        public Appearance SelectedDayAppearance { get { return Get(ref selectedDayAppearance); } }
-        public Appearance ActiveDayAppearance { get { return Get(ref activeDayAppearance); } }
         public Appearance DayHeaderAppearance { get { return Get(ref dayHeaderAppearance); } }
         public Appearance TodayHeaderAppearance { get { return Get(ref todayHeaderAppearance); } }
-        public Appearance DayOfWeekHeaderAppearance { get { return Get(ref dayOfWeekHeaderAppearance); } }
-        public Appearance WeekHeaderAppearance { get { return Get(ref weekHeaderAppearance); } }
         public Appearance AppointmentAppearance { get { return Get(ref appointmentAppearance); } }
         public Appearance SelectedAppointmentAppearance { get { return Get(ref selectedAppointmentAppearance); } }
         public Appearance HolidayAppearance { get { return Get(ref holidayAppearance); } }
@@ -97,7 +89,6 @@ namespace Infragistics.Win.UltraWinSchedule
         public void ResolveDayOfWeekHeaderAppearance(UltraScheduleControlRoleBase role, DayOfWeekEnum dayOfWeek, ref AppearanceData appData,
             ref AppearancePropFlags requestedProps, ref AppearanceData defaultAppData)
         {
-            Merge(dayOfWeekHeaderAppearance, ref appData, ref requestedProps);
             Apply(role != null ? role.GetRole(ScheduleControlBaseApplicationStylingRole.ScheduleDayOfWeekHeader) : null, RoleState.Normal, ref appData, ref requestedProps);
             AppearanceData.Merge(ref appData, ref defaultAppData, ref requestedProps);
         }
@@ -109,14 +100,10 @@ namespace Infragistics.Win.UltraWinSchedule
             ResolveDayAppearance(role, date, ref appData, ref requestedProps, isSelected, isActive, isWeekend, isAlternateMonth, calendarInfo, ref none, null);
         }
 
-        // Selected, then active, then the day appearance, the style's day role, then the defaults.
+        // The day appearance, the style's day role, then the defaults.
         public void ResolveDayAppearance(UltraScheduleControlRoleBase role, DateTime date, ref AppearanceData appData, ref AppearancePropFlags requestedProps,
             bool isSelected, bool isActive, bool isWeekend, bool isAlternateMonth, UltraCalendarInfo calendarInfo, ref AppearanceData defaultAppData, Owner owner)
         {
-            if (isSelected)
-                Merge(selectedDayAppearance, ref appData, ref requestedProps);
-            if (isActive)
-                Merge(activeDayAppearance, ref appData, ref requestedProps);
             Merge(dayAppearance, ref appData, ref requestedProps);
             if (role != null)
             {
@@ -146,7 +133,6 @@ namespace Infragistics.Win.UltraWinSchedule
         public void ResolveWeekHeaderAppearance(UltraScheduleControlRoleBase role, int weekNumber, int year, ref AppearanceData appData,
             ref AppearancePropFlags requestedProps, ref AppearanceData defaultAppData)
         {
-            Merge(weekHeaderAppearance, ref appData, ref requestedProps);
             Apply(role != null ? role.GetRole(ScheduleControlBaseApplicationStylingRole.ScheduleWeekHeader) : null, RoleState.Normal, ref appData, ref requestedProps);
             AppearanceData.Merge(ref appData, ref defaultAppData, ref requestedProps);
         }

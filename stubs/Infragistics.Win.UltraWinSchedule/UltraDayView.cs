@@ -65,12 +65,6 @@ namespace Infragistics.Win.UltraWinSchedule
             return new UltraDayViewRole(this);
         }
 
-        public DayViewGroupingStyle GroupingStyle
-        {
-            get { return groupingStyle; }
-            set { groupingStyle = value; mainElement.DirtyChildElements(true); }
-        }
-
         // The hour shown at the top of the time slots.
         public int FirstVisibleHour
         {

@@ -98,7 +98,6 @@ namespace Infragistics.Win
         private ValueListItemMetrics itemMetrics;
         private readonly Appearance appearance = new Appearance();
         private ValueListDisplayStyle displayStyle = ValueListDisplayStyle.Default;
-        private int selectedIndex = -1;
 
         public event EventHandler SelectedIndexChanged;
         public event EventHandler SelectionChangeCommitted;
@@ -167,12 +166,6 @@ namespace Infragistics.Win
         public DrawMode DrawMode { get; set; }
         public IMRUListProvider MRUListProvider { get; set; }
 
-        // The index of the item last selected in the drop-down list; -1 for none.
-        public int SelectedItemIndex
-        {
-            get { return selectedIndex; }
-        }
-
         internal ValueListItemMetrics ItemMetrics
         {
             get
@@ -198,27 +191,10 @@ namespace Infragistics.Win
             }
         }
 
-        public bool IsDroppedDown
-        {
-            get { return dropDown != null && dropDown.IsDroppedDown; }
-        }
-
-        // Drops the list down below editRect (in screen coordinates) with the item at index selected.
-        public bool ShowDropDown(Rectangle editRect, int index)
-        {
-            return DropDown.DoDropDown(editRect, index);
-        }
-
         public void CloseUp()
         {
             if (dropDown != null)
                 dropDown.DoCloseUp(true);
-        }
-
-        // Performs a key action (next item, page down, commit, close ...) on the dropped-down list.
-        public bool PerformAction(ValueListDropDownAction action)
-        {
-            return dropDown != null && dropDown.PerformAction(action);
         }
 
         // The appearance of an item (or of the list, for a null item): the item's own settings, then the
@@ -243,7 +219,6 @@ namespace Infragistics.Win
 
         internal void ProcessSelectedIndexChanged(int index, bool fromCode)
         {
-            selectedIndex = index;
             EventHandler handler = SelectedIndexChanged;
             if (handler != null)
                 handler(this, EventArgs.Empty);

@@ -451,7 +451,6 @@ namespace Infragistics.Win.AppStyling
             this.definition = definition;
         }
 
-        public string Name { get { return definition.Name; } }
         public UIRoleDefinition Definition { get { return definition; } }
         public RoleNodeCollection ChildRoles { get { return childRoles; } }
     }
@@ -459,7 +458,6 @@ namespace Infragistics.Win.AppStyling
     public class RoleNodeCollection : ReadOnlyCollectionBase
     {
         internal void Add(RoleNode node) { InnerList.Add(node); }
-        public RoleNode this[int index] { get { return (RoleNode)InnerList[index]; } }
     }
 
     public class ComponentRoleInfoCollection : ReadOnlyCollectionBase

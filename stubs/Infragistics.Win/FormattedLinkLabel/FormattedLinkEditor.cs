@@ -91,30 +91,16 @@ namespace Infragistics.Win.FormattedLinkLabel
         CanNavigateDown = 256
     }
 
-    // A click on a link: which link, and whether it is then opened and remembered as visited.
+    // A click on a link: whether the link is then opened and remembered as visited.
     public class LinkClickedEventArgs : EventArgs
     {
-        private readonly string linkRef;
-        private readonly string linkText;
         private readonly object context;
 
         public LinkClickedEventArgs(string linkRef, string linkText, object context)
         {
-            this.linkRef = linkRef;
-            this.linkText = linkText;
             this.context = context;
             OpenLink = true;
             AddToVisitedLinks = true;
-        }
-
-        public string LinkRef
-        {
-            get { return linkRef; }
-        }
-
-        public string LinkText
-        {
-            get { return linkText; }
         }
 
         public object Context
