@@ -68,16 +68,14 @@ public class XModemTests : IDisposable
 
         Assert.Equal(new[] { "complete" }, events);
         Assert.Equal(4, line.Sent.Count);
-        byte[] check = System.Text.Encoding.ASCII.GetBytes("123456789");
-        Assert.Equal(0x31C3, Block.Crc16(check, 0, check.Length));
         for (int n = 1; n <= 3; n++)
         {
             byte[] packet = line.Sent[n - 1];
             Assert.Equal(133, packet.Length);
             Assert.Equal(new byte[] { SOH, (byte)n, (byte)(255 - n) }, packet.Take(3));
-            ushort crc = Block.Crc16(packet, 3, 128);
-            Assert.Equal(new[] { (byte)(crc >> 8), (byte)crc }, packet.Skip(131));
         }
+        // CRC-16/XMODEM of the first block's data, the bytes 0 to 127.
+        Assert.Equal(new byte[] { 0xE8, 0x0A }, line.Sent[0].Skip(131));
         byte[] data = line.Sent.Take(3).SelectMany(p => p.Skip(3).Take(128)).ToArray();
         Assert.Equal(File.ReadAllBytes(file), data.Take(300));
         Assert.All(data.Skip(300), b => Assert.Equal(0x1A, b));

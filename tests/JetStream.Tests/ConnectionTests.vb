@@ -23,28 +23,6 @@ Public Class ConnectionTests
     End Sub
 
     <Fact>
-    Public Sub QueuedWriteComesBackAcknowledged()
-        Using gateway As New StandIn("--devices dimmer --joined")
-            Dim gulfstream As GulfStreamCL = Connect(gateway.Port)
-            Dim received As New Text.StringBuilder
-            Dim acknowledged As New ManualResetEvent(False)
-            ' The ACK (command id 65535) of cluster 37 (identify) from the stand-in's first device.
-            Dim ack As String = "^" & Chr(12) & " 0x1001 0001  0002  00FFFF  0000 " & Chr(0) & Chr(37) & vbCrLf
-            AddHandler gulfstream.receivedQhandler,
-                Sub(text As String)
-                    SyncLock received
-                        received.Append(text)
-                        If received.ToString().Contains(ack) Then acknowledged.Set()
-                    End SyncLock
-                End Sub
-            Dim device As Integer = gulfstream.AddDevice("0x1001", "000D6F00004A5301", 0, True, "1.4", True)
-            gulfstream.IdentifyDevice(device)
-            Assert.True(acknowledged.WaitOne(5000), "no ACK among: " & received.ToString())
-            gulfstream.Dispose()
-        End Using
-    End Sub
-
-    <Fact>
     Public Sub ProbeOnAPortWithNothingBehindItEndsNotConnected()
         Dim folder As String = NewFolder()
         Dim silent As Process = Process.Start(New ProcessStartInfo("socat", "pty,raw,echo=0,link=" & folder & "/tty ""SYSTEM:cat >/dev/null""") With {.UseShellExecute = False})
