@@ -31,6 +31,14 @@ namespace JalreLix.Communications.Serial
 
         private Queue<string> Ports2Try = new Queue<string>();
 
+        /// <summary>
+        /// True under Mono, whose SerialPort has no DiscardNull and never raises DataReceived;
+        /// there PollPort reads the port instead.
+        /// </summary>
+        private static readonly bool OnMono = Type.GetType("Mono.Runtime") != null;
+
+        private bool disposed;
+
         public SerialConnection()
         {
             this.Init(new SerialSettings());
@@ -64,6 +72,7 @@ namespace JalreLix.Communications.Serial
         /// </summary>
         public void Dispose()
         {
+            this.disposed = true;
             try
             {
                 this.port.Close();
@@ -81,6 +90,7 @@ namespace JalreLix.Communications.Serial
             this._comSettings.ComSettingsChange += new SerialSettings.ComSettingsChanged(this._comSettings_ComSettingsChange);
             this.SetPort();
             this.port.DataReceived += new SerialDataReceivedEventHandler(this.port_DataReceived);
+            if (OnMono) new System.Threading.Thread(this.PollPort) { IsBackground = true }.Start();
             this.Mode = Mode.Normal;
         }
 
@@ -94,6 +104,25 @@ namespace JalreLix.Communications.Serial
             buffer = new byte[this.port.BytesToRead];
             port.Read(buffer, 0, buffer.Length);
             OnStringReceived(buffer);
+        }
+
+        /// <summary>
+        /// Started by Init under Mono only: hands what arrives to port_DataReceived, as the
+        /// DataReceived event does on Windows, until Dispose.
+        /// </summary>
+        private void PollPort()
+        {
+            while (!this.disposed)
+            {
+                try
+                {
+                    if (this.port.IsOpen && this.port.BytesToRead > 0) this.port_DataReceived(this.port, null);
+                }
+                catch
+                {
+                }
+                System.Threading.Thread.Sleep(10);
+            }
         }
 
         private void _comSettings_ComSettingsChange(object sender, EventArgs e)
@@ -110,7 +139,7 @@ namespace JalreLix.Communications.Serial
             try
             {
                 this.port.Close();
-                this.port.DiscardNull = false;
+                if (!OnMono) this.port.DiscardNull = false;
                 this.port.BaudRate = this._comSettings.BaudRate;
                 this.port.DataBits = ((int)this._comSettings.DataBits);
                 this.port.Handshake = this._comSettings.Handshake;
