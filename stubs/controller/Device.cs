@@ -320,7 +320,7 @@ namespace JetStream.Controller
                 case 268:
                     return Reply(269, Fit(Get(267) ?? Link.Bytes("        "), 9, 0));
                 case 270:
-                    return Reply(271, Continued(Table(266).Values.ToList(), Math.Max(key, 1) - 1, 46));
+                    return Reply(271, Continued(Table(266).Values.Prepend(new byte[0]).ToList(), key, 46)); // records count from 1
                 default: // 274
                     return Reply(275, Fit(Get(273), 4, 0));
             }
