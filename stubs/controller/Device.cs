@@ -28,6 +28,7 @@ namespace JetStream.Controller
         public bool Joined;
         public bool Captured;             // the program acknowledged its join (capture ack 0001)
         public int Level;
+        public string[] Location;         // a bridge's latitude, longitude and time zone (--location)
 
         private readonly List<Device> all;
         private readonly Log log;
@@ -332,8 +333,10 @@ namespace JetStream.Controller
             byte[] settings = Get(5);
             if (settings == null)
             {
-                settings = IsBridge ? Link.Bytes("000000000000") : new byte[] { 100 };
+                settings = IsBridge ? Link.Bytes(Location[0] + Location[1]) : new byte[] { 100 };
                 settings = Fit(settings, 24, 0);
+                if (IsBridge)
+                    settings[15] = byte.Parse(Location[2]);
                 settings[IsBridge ? 18 : 20] = (byte)(deviceId >> 8);
                 settings[IsBridge ? 19 : 21] = (byte)deviceId;
             }

@@ -50,7 +50,7 @@ namespace JetStream.Controller
             this.link = link;
             this.log = log;
             for (int i = 0; i < options.DeviceTypes.Count; i++)
-                devices.Add(new Device(i, options.DeviceTypes[i], devices, log) { Joined = options.Joined, Captured = options.Joined });
+                devices.Add(new Device(i, options.DeviceTypes[i], devices, log) { Joined = options.Joined, Captured = options.Joined, Location = options.Location });
             // Remotes and sensors are on the network from the start; they report every interval.
             foreach (Device d in devices.FindAll(d => d.Reports))
                 d.Joined = options.OnNetwork;

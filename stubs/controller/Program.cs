@@ -23,6 +23,9 @@ namespace JetStream.Controller
             "  --joined             the devices start on the gateway's network (no discovery needed)\n" +
             "  --no-network         the gateway starts on no network\n" +
             "  --join-interval MS   time between two devices' join messages (default 1500)\n" +
+            "  --location LAT,LON,ZONE  where the bridges are: latitude and longitude, N/S or E/W,\n" +
+            "                       degrees in 3 digits and minutes in 2, and the time zone's number\n" +
+            "                       (default N04045,W07359,12: New York, zone 12 = GMT -05:00)\n" +
             "  --press N:B          the device that answers the find-device broadcast: button B of\n" +
             "                       device N, both counted from 1 (default the first joined dimmer,\n" +
             "                       keypad, relay, module or table top, button 1)\n" +
@@ -52,6 +55,7 @@ namespace JetStream.Controller
                         case "--joined": options.Joined = true; break;
                         case "--no-network": options.OnNetwork = false; break;
                         case "--join-interval": options.JoinInterval = int.Parse(args[++i], CultureInfo.InvariantCulture); break;
+                        case "--location": options.Location = ParseLocation(args[++i]); break;
                         case "--press": options.Press = ParsePress(args[++i]); break;
                         case "--report-interval": options.ReportInterval = int.Parse(args[++i], CultureInfo.InvariantCulture); break;
                         case "--firmware": options.Firmware = args[++i]; break;
@@ -110,6 +114,16 @@ namespace JetStream.Controller
                 throw new ArgumentException("--press takes DEVICE:BUTTON");
             return new[] { int.Parse(parts[0], CultureInfo.InvariantCulture) - 1, int.Parse(parts[1], CultureInfo.InvariantCulture) - 1 };
         }
+
+        /// <summary>LAT,LON,ZONE as a bridge keeps them: 6 characters each of latitude and longitude, the time zone byte.</summary>
+        private static string[] ParseLocation(string text)
+        {
+            string[] parts = text.Split(',');
+            if (parts.Length != 3 || parts[0].Length != 6 || parts[1].Length != 6)
+                throw new ArgumentException("--location takes LAT,LON,ZONE, e.g. N04045,W07359,12");
+            byte.Parse(parts[2], CultureInfo.InvariantCulture);
+            return parts;
+        }
     }
 
     internal sealed class Options
@@ -118,6 +132,7 @@ namespace JetStream.Controller
         public bool Joined;
         public bool OnNetwork = true;
         public int JoinInterval = 1500;
+        public string[] Location = { "N04045", "W07359", "12" }; // the bridges' latitude, longitude, time zone
         public int[] Press;               // device and button index, or null for the first device with buttons
         public int ReportInterval = 4000;
         public string Firmware = "01.04.02";
