@@ -53,6 +53,7 @@ namespace Infragistics.Win.UltraWinTree
         private readonly Dictionary<Image, int> imageIndexes = new Dictionary<Image, int>();
         private NodeEventHandler afterCheck;
         private UltraTreeNode pendingSingleSelection;
+        private UltraTreeNode pressedNode;        // the node last pressed on: the one a drag starts from
 
         // Raised after a node's check box changed, by the user or by setting CheckedState.
         // While a handler is attached the nodes show check boxes.
@@ -233,9 +234,10 @@ namespace Infragistics.Win.UltraWinTree
         protected override void OnMouseDown(MouseEventArgs e)
         {
             pendingSingleSelection = null;
+            pressedNode = GetNodeFromPoint(e.Location);
             if (e.Button == MouseButtons.Left)
             {
-                UltraTreeNode node = GetNodeFromPoint(e.Location);
+                UltraTreeNode node = pressedNode;
                 if (node != null)
                 {
                     if ((ModifierKeys & Keys.Control) != 0)
@@ -288,7 +290,8 @@ namespace Infragistics.Win.UltraWinTree
         protected override void OnItemDrag(ItemDragEventArgs e)
         {
             pendingSingleSelection = null;
-            UltraTreeNode node = e.Item as UltraTreeNode;
+            // Under Mono e.Item is the node under the pointer by now, not the one pressed.
+            UltraTreeNode node = pressedNode ?? e.Item as UltraTreeNode;
             if (node != null && !IsNodeSelected(node))
                 SelectOnly(node);
             base.OnItemDrag(e);
