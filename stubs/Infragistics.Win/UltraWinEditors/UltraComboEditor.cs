@@ -105,11 +105,14 @@ namespace Infragistics.Win.UltraWinEditors
         {
         }
 
-        // Items can only be added or all cleared, so the list is brought level by adding the new ones or clearing.
+        // Items can only be added or all cleared, so the list is brought level by adding the new ones or clearing it and the text.
         private void OnItemsChanged(object sender, EventArgs e)
         {
             if (items.Count < base.Items.Count)
+            {
                 base.Items.Clear();
+                Text = string.Empty;
+            }
             for (int i = base.Items.Count; i < items.Count; i++)
                 base.Items.Add(items[i]);
             ShowNullText();
