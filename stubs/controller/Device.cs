@@ -27,6 +27,7 @@ namespace JetStream.Controller
         public bool Joined;
         public bool Captured;             // the program acknowledged its join (capture ack 0001)
         public int Level;
+        public string[] Location;         // a bridge's latitude, longitude and time zone (--location)
 
         private readonly Log log;
         private readonly byte fwMajor;
@@ -308,7 +309,7 @@ namespace JetStream.Controller
                 case 268:
                     return Reply(269, Fit(Get(267) ?? Link.Bytes("        "), 9, 0));
                 case 270:
-                    return Reply(271, Continued(Table(266).Values.ToList(), Math.Max(key, 1) - 1, 46));
+                    return Reply(271, Continued(Table(266).Values.Prepend(new byte[0]).ToList(), key, 46)); // records count from 1
                 default: // 274
                     return Reply(275, Fit(Get(273), 4, 0));
             }
@@ -320,8 +321,10 @@ namespace JetStream.Controller
             byte[] settings = Get(5);
             if (settings == null)
             {
-                settings = IsBridge ? Link.Bytes("000000000000") : new byte[] { 100 };
+                settings = IsBridge ? Link.Bytes(Location[0] + Location[1]) : new byte[] { 100 };
                 settings = Fit(settings, 24, 0);
+                if (IsBridge)
+                    settings[15] = byte.Parse(Location[2]);
                 settings[IsBridge ? 18 : 20] = (byte)(deviceId >> 8);
                 settings[IsBridge ? 19 : 21] = (byte)deviceId;
             }
