@@ -230,9 +230,9 @@ Public Class TestEventFrm
                     DateTest = DateTest
                 End If
 
-                ' This converts DateTest to a 12-hour value for the device. Hours above 12 drop by
-                ' 12 with PM set, and midnight shows as 12.
-                If DateTest.Hour > 12 Then
+                ' This converts DateTest to a 12-hour value for the device. Hours from 12 on drop by
+                ' 12 with PM set (SetTime reads 0 PM as noon), and midnight shows as 12.
+                If DateTest.Hour >= 12 Then
                     Hours = DateTest.Hour - 12
                     PM = True
                 ElseIf DateTest.Hour = 0 Then
@@ -332,13 +332,14 @@ Public Class TestEventFrm
                 DateInDST = Month & "/" & Day & "/" & Year
                 TestDate = AddZeroes(Hours, 2) & ":" & AddZeroes(Minutes, 2) & ":" & "55"
 
-                ' PM keeps its default of False for AM events and for 12 o'clock PM events.
+                ' PM keeps its default of False for AM events and for PM events that fall before noon
+                ' (12:00 PM is tested from 11:59:55).
                 If testevent.AM Then
                     If testevent.Hour < 12 Then
                         PM = False
                     End If
                 Else
-                    If testevent.Hour < 12 Then
+                    If Hours >= 12 Then
                         PM = True
                     End If
                 End If
