@@ -1,4 +1,5 @@
 Imports System.IO
+Imports System.Linq
 Imports System.Threading
 Imports System.Windows.Forms
 Imports Infragistics.Win.UltraWinTree
@@ -144,6 +145,103 @@ Public Class MainWindowTests
         End Using
         Directory.Delete(folder, True)
     End Sub
+
+    <Fact>
+    Public Sub DisconnectClosesThePortAndChoosingItUnderPortsClearsTheProjectAndConnects()
+        ' On no network, so that no report-in follows the connect.
+        Using gateway As New ConnectionTests.StandIn("--no-network")
+            Using window As New Window(gateway.Port)
+                Assert.True(window.WaitFor(Function() GlobalData.gulfstreamcl.Connected, 5000), "not connected")
+                GlobalData.gulfstreamcl.AddDevice("0x1001", "000D6F00004A5301", 0, True, "1.4", True)
+                GlobalSubs.GenerateDevTree()
+                window.Form.DisconnectToolStripMenuItem.PerformClick()
+                Assert.Equal("Not Connected", window.Form.StatusBar1.Panels(0).Text)
+                Assert.False(PortOpen(gateway.Port), "the port is still open")
+
+                window.Form.PortsToolStripMenuItem.ShowDropDown()
+                Dim item As ToolStripItem = window.Form.PortsToolStripMenuItem.DropDownItems.Cast(Of ToolStripItem)().First(Function(entry) entry.Text = gateway.Port)
+                window.Form.PortsToolStripMenuItem.HideDropDown()
+                item.PerformClick()
+                Assert.True(window.WaitFor(Function() window.Form.StatusBar1.Panels(0).Text = "Connected to STANDIN v01.04.02", 5000), window.Form.StatusBar1.Panels(0).Text)
+                Assert.Equal(2, gateway.LogLines("<< getHardwareInfo").Count)
+                Assert.True(PortOpen(gateway.Port), "the port is not open")
+                Assert.Equal(0, GlobalData.gulfstreamcl.DeviceList.Count)
+                Assert.Equal("ROOT=JetStream(0)" & vbLf, Tree(window.Form))
+            End Using
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub RefreshFillsTheDeviceTreeWithTheDevicesThatReportIn()
+        Using gateway As New ConnectionTests.StandIn("--devices dimmer,keypad3 --joined")
+            Using window As New Window(gateway.Port)
+                Assert.True(window.WaitFor(Function() GlobalData.gulfstreamcl.netSettObj.JoinedNetwork, 5000), "not on the gateway's network")
+                window.Form.ToolStripButton1.PerformClick()
+                Assert.True(GlobalData.ReportIn, "no report-in started")
+                Assert.True(window.WaitFor(Function() Not GlobalData.ReportIn, 25000), "the report-in did not end")
+                Assert.Equal({"Dimmer 1", "3-button keypad 2"}, DeviceNodes(window.Form).ConvertAll(Function(node) node.Text).ToArray())
+                Assert.Equal({0, 3}, GlobalData.gulfstreamcl.DeviceList.ConvertAll(Function(device) device.Type).ToArray())
+                Assert.Equal("JetStream(2)", window.Form.DeviceTree.GetNodeByKey("ROOT").Text)
+            End Using
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub DimmerTileSwitchesItsLoadOnAndKeypadTileProgramsItsButtonWithAScene()
+        Using gateway As New ConnectionTests.StandIn("--devices dimmer,keypad3 --joined")
+            Using window As New Window(gateway.Port)
+                Assert.True(window.WaitFor(Function() GlobalData.gulfstreamcl.netSettObj.JoinedNetwork, 5000), "not on the gateway's network")
+                GlobalData.gulfstreamcl.AddDevice("0x1001", "000D6F00004A5301", 0, True, "1.4", True)
+                GlobalData.gulfstreamcl.AddDevice("0x1002", "000D6F00004A5302", 3, False, "1.4", True)
+                GlobalData.gulfstreamcl.DeviceList(0).PresetLevel = 60
+                GlobalSubs.showMCS()
+
+                window.Form.PnlFrm.Controls.OfType(Of DeviceCtrl)().First().onBtn.PerformClick()
+                ' Level 60 at the soft-on rate 2.
+                Assert.NotNull(gateway.LogLine("<< sendUnicast 0x1001 2 2 0x0002 {003C0002} 4"))
+                Assert.NotNull(gateway.LogLine("Dimmer 1 (0x1001) level 60"))
+
+                ' The user picks Scene, then the scene Alarm Flash (ID 2) for the first button.
+                Dim keypad As KeypadCtrl = window.Form.PnlFrm.Controls.OfType(Of KeypadCtrl)().First()
+                keypad.sceneRadio.Tag = "TRUE"
+                keypad.sceneRadio.Checked = True
+                keypad.inputBox.Tag = "TRUE"
+                keypad.inputBox.SelectedIndex = 1
+                ' Button 0 recalls (action 0x0A) scene 2.
+                Assert.NotNull(gateway.LogLine("<< sendUnicast 0x1002 1 1 0x000F {000A0200000200000000000000000000000000000000000000000000} 28"))
+            End Using
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub LogShowsEachChunkTheGatewaySendsOnALineOfItsOwn()
+        Using gateway As New ConnectionTests.StandIn("--devices dimmer --joined")
+            Using window As New Window(gateway.Port)
+                Assert.True(window.WaitFor(Function() GlobalData.gulfstreamcl.netSettObj.JoinedNetwork, 5000), "not on the gateway's network")
+                window.Form.LogToolStripMenuItem.PerformClick()
+                ' Disconnect, then Connect: the gateway answers the probe and the network query.
+                window.Form.DisconnectToolStripMenuItem.PerformClick()
+                window.Form.DisconnectToolStripMenuItem.PerformClick()
+                Dim lines As Func(Of String()) = Function() GlobalData.LogForm.LogListBox.Items.Cast(Of Object)().Select(Function(line) line.ToString().Substring(14)).ToArray()
+                window.WaitFor(Function() lines().Length >= 2, 5000)
+                Assert.Equal({"^{2} 01.04.02 000D6F0000A1B2C3 STANDIN{13}{10}", "^{3} coordinator 0x0B 0x1A2B 3 0 4A45545354524D31{13}{10}"}, lines())
+            End Using
+        End Using
+    End Sub
+
+    ''' <summary>Whether this process holds port open (a descriptor on the same terminal).</summary>
+    Private Shared Function PortOpen(ByVal port As String) As Boolean
+        Dim start As New Diagnostics.ProcessStartInfo("find", "-L /proc/" & Diagnostics.Process.GetCurrentProcess().Id & "/fd -samefile " & port)
+        start.UseShellExecute = False
+        start.RedirectStandardOutput = True
+        start.RedirectStandardError = True
+        Using find As Diagnostics.Process = Diagnostics.Process.Start(start)
+            Dim found As String = find.StandardOutput.ReadToEnd()
+            find.StandardError.ReadToEnd()
+            find.WaitForExit()
+            Return found <> ""
+        End Using
+    End Function
 
     ''' <summary>The device nodes of the device tree, in tree order.</summary>
     Private Shared Function DeviceNodes(ByVal form As MainFrm) As List(Of UltraTreeNode)
