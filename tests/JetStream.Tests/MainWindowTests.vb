@@ -332,6 +332,64 @@ Public Class MainWindowTests
             WaitFor(Function() False, 200)
         End Sub
 
+        ''' <summary>Clicks the tool of the form's toolbars whose key is key, as its button on the tool strip does.</summary>
+        Public Sub ClickTool(ByVal owner As Control, ByVal key As String)
+            For Each child As Control In owner.Controls
+                If TypeOf child Is ToolStrip Then
+                    For Each item As ToolStripItem In CType(child, ToolStrip).Items
+                        If TypeOf item.Tag Is Infragistics.Win.UltraWinToolbars.ToolBase AndAlso CType(item.Tag, Infragistics.Win.UltraWinToolbars.ToolBase).Key = key Then item.PerformClick()
+                    Next
+                End If
+                ClickTool(child, key)
+            Next
+        End Sub
+
+        ''' <summary>
+        ''' Does open, which shows a modal dialog (of type T, or its own message box for T = Form),
+        ''' on the window's thread, while answer gets the dialog on a thread of its own once it
+        ''' shows and ends it, through OnItsThread. Dialogs still open 20 s later are closed, and
+        ''' the test fails.
+        ''' </summary>
+        Public Sub Dialog(Of T As Form)(ByVal open As Action, ByVal answer As Action(Of T))
+            Dim failure As Exception = Nothing
+            Dim driver As New Thread(
+                Sub()
+                    Try
+                        Dim shown As T = Nothing
+                        Dim watch As Diagnostics.Stopwatch = Diagnostics.Stopwatch.StartNew()
+                        While shown Is Nothing And watch.ElapsedMilliseconds < 20000
+                            Thread.Sleep(50)
+                            shown = OnItsThread(Form, Function() Modals().OfType(Of T)().LastOrDefault())
+                        End While
+                        If shown Is Nothing Then Throw New Xunit.Sdk.XunitException("no " & GetType(T).Name & " shown")
+                        answer(shown)
+                        watch.Restart()
+                        While OnItsThread(Form, Function() Modals().Length) > 0 And watch.ElapsedMilliseconds < 20000
+                            Thread.Sleep(50)
+                        End While
+                    Catch ex As Exception
+                        failure = ex
+                    End Try
+                    For Each left As Form In OnItsThread(Form, Function() Modals())
+                        If failure Is Nothing Then failure = New Xunit.Sdk.XunitException("left open: " & left.Text)
+                        left.Invoke(New MethodInvoker(AddressOf left.Close))
+                    Next
+                End Sub)
+            driver.Start()
+            open()
+            WaitFor(Function() Not driver.IsAlive, 60000)
+            If failure IsNot Nothing Then Throw failure
+        End Sub
+
+        Private Shared Function Modals() As Form()
+            Return Application.OpenForms.Cast(Of Form)().Where(Function(shown) shown.Modal And shown.Visible).ToArray()
+        End Function
+
+        ''' <summary>The value of value, read on form's thread.</summary>
+        Public Shared Function OnItsThread(Of R)(ByVal form As Form, ByVal value As Func(Of R)) As R
+            Return CType(form.Invoke(value), R)
+        End Function
+
         Public Sub Dispose() Implements IDisposable.Dispose
             Try
                 If Not Form.IsDisposed Then Form.Close()

@@ -1,0 +1,47 @@
+Imports System.Linq
+Imports System.Windows.Forms
+Imports Infragistics.Win.UltraWinTree
+Imports JetStream
+
+''' <summary>
+''' The scenes: made in the scene editor and its device list (AddDeviceFrm), recalled from the
+''' main window's tools, against the gateway stand-in.
+''' </summary>
+Public Class SceneTests
+
+    <Fact>
+    Public Sub DevicesTickedIntoANewSceneAreSentItAndAllOnRecallsTheAllOnScene()
+        Using gateway As New ConnectionTests.StandIn("--devices dimmer:2 --join-interval 300")
+            Using window As New MainWindowTests.Window(gateway.Port)
+                Assert.True(window.WaitFor(Function() GlobalData.gulfstreamcl.netSettObj.JoinedNetwork, 5000), "not on the gateway's network")
+                ' Discovery captures both dimmers and puts each in the All On scene (ID 1, "All On" in hex).
+                window.Form.discoveryBtn.PerformClick()
+                window.WaitFor(Function() GlobalData.gulfstreamcl.DeviceList.Count = 2, 15000)
+                GlobalData.gulfstreamcl.EndDiscovery()
+                Assert.True(window.WaitFor(Function() gateway.LogLines("0x0016 {416C6C204F6E").Count = 2, 10000), "not both captured")
+
+                window.Form.AddScnBtn.PerformClick()
+                GlobalData.nodeRenameForm.Close()
+                window.Dialog(Of AddDeviceFrm)(Sub() window.ClickTool(GlobalData.sceneForm, "Add Devices"),
+                    Sub(form) form.Invoke(New MethodInvoker(
+                        Sub()
+                            form.SceneDevTree.GetNodeByKey("DEVICE000").CheckedState = CheckState.Checked
+                            form.SceneDevTree.GetNodeByKey("DEVICE001").CheckedState = CheckState.Checked
+                            form.SceneDevTree.GetNodeByKey("DEVICE001").CheckedState = CheckState.Unchecked
+                            form.submitBtn.PerformClick()
+                        End Sub)))
+                ' "Scene 4", ID 4, level 100, fade rate 2, no delay; then scene 4 taken off the second.
+                Dim record As String = "1 1 0x0016 {5363656E652034202020202020202020202020200004006400020000} 28"
+                Assert.NotNull(gateway.LogLine("<< sendUnicast 0x1001 " & record))
+                Assert.NotNull(gateway.LogLine("<< sendUnicast 0x1002 " & record))
+                Assert.NotNull(gateway.LogLine("<< sendUnicast 0x1002 1 1 0x0017 {0004} 2"))
+
+                window.Form.allonBtn.PerformClick()
+                Assert.NotNull(gateway.LogLine("<< sendBroadcast 2 2 0x0005 {0001} 2"))
+                Assert.NotNull(gateway.LogLine("Dimmer 1 (0x1001) level 100"))
+                Assert.NotNull(gateway.LogLine("Dimmer 2 (0x1002) level 100"))
+            End Using
+        End Using
+    End Sub
+
+End Class
