@@ -367,17 +367,21 @@ Public Class MainWindowTests
                         While OnItsThread(Form, Function() Modals().Length) > 0 And watch.ElapsedMilliseconds < 20000
                             Thread.Sleep(50)
                         End While
+                        If OnItsThread(Form, Function() Modals().Length) > 0 Then Throw New Xunit.Sdk.XunitException("a dialog was left open")
                     Catch ex As Exception
                         failure = ex
+                        Try
+                            Form.Invoke(New MethodInvoker(Sub() Array.ForEach(Modals(), Sub(left) left.Close())))
+                        Catch
+                        End Try
                     End Try
-                    For Each left As Form In OnItsThread(Form, Function() Modals())
-                        If failure Is Nothing Then failure = New Xunit.Sdk.XunitException("left open: " & left.Text)
-                        left.Invoke(New MethodInvoker(AddressOf left.Close))
-                    Next
                 End Sub)
             driver.Start()
-            open()
-            WaitFor(Function() Not driver.IsAlive, 60000)
+            Try
+                open()
+            Finally
+                WaitFor(Function() Not driver.IsAlive, 60000)
+            End Try
             If failure IsNot Nothing Then Throw failure
         End Sub
 

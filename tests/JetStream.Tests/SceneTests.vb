@@ -44,4 +44,43 @@ Public Class SceneTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub SceneNamedOtherwiseOnASecondDeviceShowsInTheErrorReportUntilCleared()
+        Using gateway As New ConnectionTests.StandIn("--devices dimmer:2 --joined")
+            Using window As New MainWindowTests.Window(gateway.Port)
+                Assert.True(window.WaitFor(Function() GlobalData.gulfstreamcl.netSettObj.JoinedNetwork, 5000), "not on the gateway's network")
+                ' Scene 4 goes to the two dimmers under two names.
+                Dim gulfstream As JetStream_Lib.GulfStreamCL = GlobalData.gulfstreamcl
+                Dim scene As Integer = gulfstream.AddScene(True, -1)
+                For device As Integer = 0 To 1
+                    gulfstream.AddDevice("0x100" & (device + 1), "000D6F00004A530" & (device + 1), 0, True, "1.4", True)
+                    gulfstream.SceneList(scene).Name = "Scene 4 of " & (device + 1)
+                    gulfstream.SendScene(gulfstream.SceneList(scene).AddDevice(device, gulfstream.DeviceList(device), 100, 2, 0), scene, 22)
+                Next
+                Assert.True(window.WaitFor(Function() gateway.LogLines("0x0016 {").Count = 2, 5000), "the scene was not sent")
+
+                window.Form.ToolStripButton1.PerformClick()
+                Assert.True(window.WaitFor(Function() Not GlobalData.ReportIn, 25000), "the report-in did not end")
+                Dim shown As New List(Of String)
+                window.Dialog(Of ErrorReportFrm)(Sub() window.Form.ErrorReportToolStripMenuItem.PerformClick(),
+                    Sub(form) form.Invoke(New MethodInvoker(
+                        Sub()
+                            shown.Add(form.UltraGrid1(0, 0) & " " & form.UltraGrid1(0, 1))
+                            form.UltraGrid1.NavigateTo(0, "parent2Child")
+                            shown.Add(form.UltraGrid1(0, 0) & " " & form.UltraGrid1(0, 1))
+                            form.UltraButton1.PerformClick()
+                        End Sub)))
+                Assert.Equal({"0x1002 ""Dimmer 2"" has 1 configuration error.", "0x1002 There are scene name inconsistencies with scene ""Scene 4 of 1"""}, shown.ToArray())
+
+                window.Dialog(Of ErrorReportFrm)(Sub() window.Form.ErrorReportToolStripMenuItem.PerformClick(),
+                    Sub(form) form.Invoke(New MethodInvoker(
+                        Sub()
+                            shown.Add(form.UltraGrid1.BindingContext(form.UltraGrid1.DataSource, form.UltraGrid1.DataMember).Count.ToString)
+                            form.Close()
+                        End Sub)))
+                Assert.Equal("0", shown(2))
+            End Using
+        End Using
+    End Sub
+
 End Class
