@@ -198,8 +198,8 @@ Public Class MainWindowTests
 
                 window.Form.PnlFrm.Controls.OfType(Of DeviceCtrl)().First().onBtn.PerformClick()
                 ' Level 60 at the soft-on rate 2.
-                Assert.NotNull(gateway.LogLine("<< sendUnicast 0x1001 2 2 0x0002 {003C0002} 4"))
-                Assert.NotNull(gateway.LogLine("Dimmer 1 (0x1001) level 60"))
+                Assert.True(window.Logged(gateway, "<< sendUnicast 0x1001 2 2 0x0002 {003C0002} 4"), gateway.ReadLog())
+                Assert.True(window.Logged(gateway, "Dimmer 1 (0x1001) level 60"), gateway.ReadLog())
 
                 ' The user picks Scene, then the scene Alarm Flash (ID 2) for the first button.
                 Dim keypad As KeypadCtrl = window.Form.PnlFrm.Controls.OfType(Of KeypadCtrl)().First()
@@ -208,7 +208,7 @@ Public Class MainWindowTests
                 keypad.inputBox.Tag = "TRUE"
                 keypad.inputBox.SelectedIndex = 1
                 ' Button 0 recalls (action 0x0A) scene 2.
-                Assert.NotNull(gateway.LogLine("<< sendUnicast 0x1002 1 1 0x000F {000A0200000200000000000000000000000000000000000000000000} 28"))
+                Assert.True(window.Logged(gateway, "<< sendUnicast 0x1002 1 1 0x000F {000A0200000200000000000000000000000000000000000000000000} 28"), gateway.ReadLog())
             End Using
         End Using
     End Sub
@@ -332,6 +332,14 @@ Public Class MainWindowTests
             WaitFor(Function() False, 200)
         End Sub
 
+        ''' <summary>
+        ''' Whether the stand-in's log holds text within 5 s. The window's messages run meanwhile, so
+        ''' that no reply the parser hands to a form on the window's thread waits past the test.
+        ''' </summary>
+        Public Function Logged(ByVal gateway As ConnectionTests.StandIn, ByVal text As String) As Boolean
+            Return WaitFor(Function() gateway.LogLines(text).Count > 0, 5000)
+        End Function
+
         ''' <summary>Clicks the tool of the form's toolbars whose key is key, as its button on the tool strip does.</summary>
         Public Sub ClickTool(ByVal owner As Control, ByVal key As String)
             For Each child As Control In owner.Controls
@@ -345,25 +353,17 @@ Public Class MainWindowTests
         End Sub
 
         ''' <summary>
-        ''' Does open, which shows a modal dialog (of type T, or its own message box for T = Form),
-        ''' on the window's thread, while answer gets the dialog on a thread of its own once it
-        ''' shows and ends it, through OnItsThread. Dialogs still open 20 s later are closed, and
-        ''' the test fails.
+        ''' Does open on the window's thread, where it shows modal dialogs, while answer runs on a
+        ''' thread of its own: it takes each dialog from Shown and ends it. Dialogs still open 20 s
+        ''' after answer are closed, and the test fails.
         ''' </summary>
-        Public Sub Dialog(Of T As Form)(ByVal open As Action, ByVal answer As Action(Of T))
+        Public Sub Dialog(ByVal open As Action, ByVal answer As Action)
             Dim failure As Exception = Nothing
             Dim driver As New Thread(
                 Sub()
                     Try
-                        Dim shown As T = Nothing
+                        answer()
                         Dim watch As Diagnostics.Stopwatch = Diagnostics.Stopwatch.StartNew()
-                        While shown Is Nothing And watch.ElapsedMilliseconds < 20000
-                            Thread.Sleep(50)
-                            shown = OnItsThread(Form, Function() Modals().OfType(Of T)().LastOrDefault())
-                        End While
-                        If shown Is Nothing Then Throw New Xunit.Sdk.XunitException("no " & GetType(T).Name & " shown")
-                        answer(shown)
-                        watch.Restart()
                         While OnItsThread(Form, Function() Modals().Length) > 0 And watch.ElapsedMilliseconds < 20000
                             Thread.Sleep(50)
                         End While
@@ -384,6 +384,20 @@ Public Class MainWindowTests
             End Try
             If failure IsNot Nothing Then Throw failure
         End Sub
+
+        ''' <summary>
+        ''' The dialog shown last, once it is a T (for T = Form: a message box, a form of Windows
+        ''' Forms itself), waiting up to 20 s; called from Dialog's answer.
+        ''' </summary>
+        Public Function Shown(Of T As Form)() As T
+            Dim watch As Diagnostics.Stopwatch = Diagnostics.Stopwatch.StartNew()
+            Do
+                Dim last As Form = OnItsThread(Form, Function() Modals().LastOrDefault())
+                If TypeOf last Is T AndAlso (GetType(T) IsNot GetType(Form) OrElse last.GetType().Assembly Is GetType(Form).Assembly) Then Return CType(last, T)
+                Thread.Sleep(50)
+            Loop While watch.ElapsedMilliseconds < 20000
+            Throw New Xunit.Sdk.XunitException("no " & GetType(T).Name & " shown")
+        End Function
 
         Private Shared Function Modals() As Form()
             Return Application.OpenForms.Cast(Of Form)().Where(Function(shown) shown.Modal And shown.Visible).ToArray()

@@ -22,24 +22,27 @@ Public Class SceneTests
 
                 window.Form.AddScnBtn.PerformClick()
                 GlobalData.nodeRenameForm.Close()
-                window.Dialog(Of AddDeviceFrm)(Sub() window.ClickTool(GlobalData.sceneForm, "Add Devices"),
-                    Sub(form) form.Invoke(New MethodInvoker(
+                window.Dialog(Sub() window.ClickTool(GlobalData.sceneForm, "Add Devices"),
+                    Sub()
+                        Dim form As AddDeviceFrm = window.Shown(Of AddDeviceFrm)()
+                        form.Invoke(New MethodInvoker(
                         Sub()
                             form.SceneDevTree.GetNodeByKey("DEVICE000").CheckedState = CheckState.Checked
                             form.SceneDevTree.GetNodeByKey("DEVICE001").CheckedState = CheckState.Checked
                             form.SceneDevTree.GetNodeByKey("DEVICE001").CheckedState = CheckState.Unchecked
                             form.submitBtn.PerformClick()
-                        End Sub)))
+                        End Sub))
+                    End Sub)
                 ' "Scene 4", ID 4, level 100, fade rate 2, no delay; then scene 4 taken off the second.
                 Dim record As String = "1 1 0x0016 {5363656E652034202020202020202020202020200004006400020000} 28"
-                Assert.NotNull(gateway.LogLine("<< sendUnicast 0x1001 " & record))
-                Assert.NotNull(gateway.LogLine("<< sendUnicast 0x1002 " & record))
-                Assert.NotNull(gateway.LogLine("<< sendUnicast 0x1002 1 1 0x0017 {0004} 2"))
+                Assert.True(window.Logged(gateway, "<< sendUnicast 0x1001 " & record), gateway.ReadLog())
+                Assert.True(window.Logged(gateway, "<< sendUnicast 0x1002 " & record), gateway.ReadLog())
+                Assert.True(window.Logged(gateway, "<< sendUnicast 0x1002 1 1 0x0017 {0004} 2"), gateway.ReadLog())
 
                 window.Form.allonBtn.PerformClick()
-                Assert.NotNull(gateway.LogLine("<< sendBroadcast 2 2 0x0005 {0001} 2"))
-                Assert.NotNull(gateway.LogLine("Dimmer 1 (0x1001) level 100"))
-                Assert.NotNull(gateway.LogLine("Dimmer 2 (0x1002) level 100"))
+                Assert.True(window.Logged(gateway, "<< sendBroadcast 2 2 0x0005 {0001} 2"), gateway.ReadLog())
+                Assert.True(window.Logged(gateway, "Dimmer 1 (0x1001) level 100"), gateway.ReadLog())
+                Assert.True(window.Logged(gateway, "Dimmer 2 (0x1002) level 100"), gateway.ReadLog())
             End Using
         End Using
     End Sub
@@ -62,22 +65,28 @@ Public Class SceneTests
                 window.Form.ToolStripButton1.PerformClick()
                 Assert.True(window.WaitFor(Function() Not GlobalData.ReportIn, 25000), "the report-in did not end")
                 Dim shown As New List(Of String)
-                window.Dialog(Of ErrorReportFrm)(Sub() window.Form.ErrorReportToolStripMenuItem.PerformClick(),
-                    Sub(form) form.Invoke(New MethodInvoker(
+                window.Dialog(Sub() window.Form.ErrorReportToolStripMenuItem.PerformClick(),
+                    Sub()
+                        Dim form As ErrorReportFrm = window.Shown(Of ErrorReportFrm)()
+                        form.Invoke(New MethodInvoker(
                         Sub()
                             shown.Add(form.UltraGrid1(0, 0) & " " & form.UltraGrid1(0, 1))
                             form.UltraGrid1.NavigateTo(0, "parent2Child")
                             shown.Add(form.UltraGrid1(0, 0) & " " & form.UltraGrid1(0, 1))
                             form.UltraButton1.PerformClick()
-                        End Sub)))
+                        End Sub))
+                    End Sub)
                 Assert.Equal({"0x1002 ""Dimmer 2"" has 1 configuration error.", "0x1002 There are scene name inconsistencies with scene ""Scene 4 of 1"""}, shown.ToArray())
 
-                window.Dialog(Of ErrorReportFrm)(Sub() window.Form.ErrorReportToolStripMenuItem.PerformClick(),
-                    Sub(form) form.Invoke(New MethodInvoker(
+                window.Dialog(Sub() window.Form.ErrorReportToolStripMenuItem.PerformClick(),
+                    Sub()
+                        Dim form As ErrorReportFrm = window.Shown(Of ErrorReportFrm)()
+                        form.Invoke(New MethodInvoker(
                         Sub()
                             shown.Add(form.UltraGrid1.BindingContext(form.UltraGrid1.DataSource, form.UltraGrid1.DataMember).Count.ToString)
                             form.Close()
-                        End Sub)))
+                        End Sub))
+                    End Sub)
                 Assert.Equal("0", shown(2))
             End Using
         End Using
