@@ -26,12 +26,12 @@ Public Class SceneTests
                     Sub()
                         Dim form As AddDeviceFrm = window.Shown(Of AddDeviceFrm)()
                         form.Invoke(New MethodInvoker(
-                        Sub()
-                            form.SceneDevTree.GetNodeByKey("DEVICE000").CheckedState = CheckState.Checked
-                            form.SceneDevTree.GetNodeByKey("DEVICE001").CheckedState = CheckState.Checked
-                            form.SceneDevTree.GetNodeByKey("DEVICE001").CheckedState = CheckState.Unchecked
-                            form.submitBtn.PerformClick()
-                        End Sub))
+                            Sub()
+                                form.SceneDevTree.GetNodeByKey("DEVICE000").CheckedState = CheckState.Checked
+                                form.SceneDevTree.GetNodeByKey("DEVICE001").CheckedState = CheckState.Checked
+                                form.SceneDevTree.GetNodeByKey("DEVICE001").CheckedState = CheckState.Unchecked
+                                form.submitBtn.PerformClick()
+                            End Sub))
                     End Sub)
                 ' "Scene 4", ID 4, level 100, fade rate 2, no delay; then scene 4 taken off the second.
                 Dim record As String = "1 1 0x0016 {5363656E652034202020202020202020202020200004006400020000} 28"
@@ -69,12 +69,12 @@ Public Class SceneTests
                     Sub()
                         Dim form As ErrorReportFrm = window.Shown(Of ErrorReportFrm)()
                         form.Invoke(New MethodInvoker(
-                        Sub()
-                            shown.Add(form.UltraGrid1(0, 0) & " " & form.UltraGrid1(0, 1))
-                            form.UltraGrid1.NavigateTo(0, "parent2Child")
-                            shown.Add(form.UltraGrid1(0, 0) & " " & form.UltraGrid1(0, 1))
-                            form.UltraButton1.PerformClick()
-                        End Sub))
+                            Sub()
+                                shown.Add(form.UltraGrid1(0, 0) & " " & form.UltraGrid1(0, 1))
+                                form.UltraGrid1.NavigateTo(0, "parent2Child")
+                                shown.Add(form.UltraGrid1(0, 0) & " " & form.UltraGrid1(0, 1))
+                                form.UltraButton1.PerformClick()
+                            End Sub))
                     End Sub)
                 Assert.Equal({"0x1002 ""Dimmer 2"" has 1 configuration error.", "0x1002 There are scene name inconsistencies with scene ""Scene 4 of 1"""}, shown.ToArray())
 
@@ -82,10 +82,10 @@ Public Class SceneTests
                     Sub()
                         Dim form As ErrorReportFrm = window.Shown(Of ErrorReportFrm)()
                         form.Invoke(New MethodInvoker(
-                        Sub()
-                            shown.Add(form.UltraGrid1.BindingContext(form.UltraGrid1.DataSource, form.UltraGrid1.DataMember).Count.ToString)
-                            form.Close()
-                        End Sub))
+                            Sub()
+                                shown.Add(form.UltraGrid1.BindingContext(form.UltraGrid1.DataSource, form.UltraGrid1.DataMember).Count.ToString)
+                                form.Close()
+                            End Sub))
                     End Sub)
                 Assert.Equal("0", shown(2))
             End Using
