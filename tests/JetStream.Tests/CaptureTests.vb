@@ -22,7 +22,7 @@ Public Class CaptureTests
 
                 Dim capture As ButtonCaptureFrm = Nothing
                 Assert.True(window.WaitFor(Function() Shown(capture, Application.OpenForms.OfType(Of ButtonCaptureFrm)().FirstOrDefault()), 5000), "no button capture form")
-                Assert.True(window.WaitFor(Function() OnItsThread(capture, Function() capture.Label1.Text) = "Device ""Device 2"" button 3 pressed", 3000), "not the pressed button")
+                Assert.True(window.WaitFor(Function() MainWindowTests.Window.OnItsThread(capture, Function() capture.Label1.Text) = "Device ""Device 2"" button 3 pressed", 3000), "not the pressed button")
                 capture.BeginInvoke(New MethodInvoker(AddressOf capture.showBtn.PerformClick))
                 Assert.True(window.WaitFor(Function() GlobalData.deviceForm.id = 1, 5000), "the editor does not show the keypad")
                 Assert.Equal(2, GlobalData.deviceForm.CurrentButton)
@@ -37,7 +37,7 @@ Public Class CaptureTests
                 Try
                     Dim form As remoteFrm = Nothing
                     Assert.True(window.WaitFor(Function() Shown(form, GlobalData.remoteform), 8000), "no remote form")
-                    Assert.True(window.WaitFor(Function() OnItsThread(form, Function() form.nameTB.Text) = "Car remote 1", 3000), "not filled from the remote")
+                    Assert.True(window.WaitFor(Function() MainWindowTests.Window.OnItsThread(form, Function() form.nameTB.Text) = "Car remote 1", 3000), "not filled from the remote")
                     form.Invoke(New MethodInvoker(Sub()
                                                       form.nameTB.Text = "My car"
                                                       form.button2CB.SelectedIndex = 3
@@ -59,7 +59,7 @@ Public Class CaptureTests
                     Dim remote As remoteFrm = Nothing
                     Dim form As SensorFrm = Nothing
                     Assert.True(window.WaitFor(Function() Shown(remote, GlobalData.remoteform) And Shown(form, GlobalData.sensorform), 8000), "not both forms open")
-                    Assert.True(window.WaitFor(Function() OnItsThread(form, Function() form.typeTB.Text & " " & form.nameTB.Text & " " & form.timeoutNUD.Value) = "62 000D6F00004A5302 1", 3000), "not filled from the sensor")
+                    Assert.True(window.WaitFor(Function() MainWindowTests.Window.OnItsThread(form, Function() form.typeTB.Text & " " & form.nameTB.Text & " " & form.timeoutNUD.Value) = "62 000D6F00004A5302 1", 3000), "not filled from the sensor")
                     form.Invoke(New MethodInvoker(Sub()
                                                       form.contactNUD.Value = 1
                                                       form.masterNUD.Value = 10
@@ -79,10 +79,6 @@ Public Class CaptureTests
         If candidate Is Nothing OrElse Not candidate.IsHandleCreated OrElse Not candidate.Visible Then Return False
         form = candidate
         Return True
-    End Function
-
-    Private Shared Function OnItsThread(Of T)(ByVal form As Form, ByVal value As Func(Of T)) As T
-        Return CType(form.Invoke(value), T)
     End Function
 
     ''' <summary>
