@@ -383,6 +383,12 @@ Partial Public Class DeviceFrm
         StartReplace(id)
     End Sub
 
+    ''' <summary>The firmware update, hidden in the designer, is offered while connected.</summary>
+    Private Sub DeviceFrm_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
+        updatebtn.Visible = gulfstreamcl.Connected
+        updatebtn.Enabled = gulfstreamcl.Connected
+    End Sub
+
     ''' <summary>Opens the firmware update form for this device.</summary>
     Private Sub updatebtn_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles updatebtn.Click
         CurrentDevice = id
@@ -603,7 +609,7 @@ Partial Public Class DeviceFrm
         End If
     End Sub
 
-    Private Sub toggleBtn_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles toggleBtn.CheckedChanged, activateBtn.CheckedChanged
+    Private Sub toggleBtn_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles toggleBtn.Click, activateBtn.Click
         If sender.Tag <> "TRUE" Or Not sender.Checked Then Exit Sub
         sender.Tag = "FALSE"
         If sceneRB.Checked And inputBox.SelectedIndex >= 0 Then

@@ -38,8 +38,8 @@ Public Module GlobalData
     Public CurrentNode As UltraTreeNode
     Public RootNode As UltraTreeNode
     Public CurrentForm As Form
-    ' "ROOTVIEW", or the key of the shown tree node: "FLOORnn", "ROOMnn", "DEVICEnnn".
-    Public pnlView As String = "ROOTVIEW"
+    ' "" while the panel is empty, "ROOTVIEW", or the key of the shown tree node: "FLOORnn", "ROOMnn", "DEVICEnnn".
+    Public pnlView As String = ""
     Public TVPoint As Point 'where the mouse last went down on a tree
     Public DisplayMode As Integer '0 devices, 1 scenes
     Public HorizontalThreshold As Integer
@@ -74,7 +74,7 @@ Public Module GlobalData
     Public condomode As Boolean
     Public ReplaceMode As Boolean
     Public ReplaceDevice As Boolean
-    Public DebugMode As Boolean
+    Public DebugMode As Boolean = True
     Public AdvancedDebugMode As Boolean
     Public ErrorAlert As Boolean
     Public AnnounceThyself As Boolean

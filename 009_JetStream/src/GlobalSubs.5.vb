@@ -213,6 +213,7 @@ Partial Module GlobalSubs
             deviceForm.GroupBox2.Enabled = True
             deviceForm.KeypadBox.Enabled = True
             deviceForm.BtnSetGB.Enabled = True
+            deviceForm.TextBox1.Enabled = True
             deviceForm.UltraToolbarsManager1.Toolbars(0).Tools(5).SharedProps.Visible = True
 
             If gulfstreamcl.DeviceList(intDeviceNum).KeypadEmulation Then

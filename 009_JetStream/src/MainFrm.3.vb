@@ -100,12 +100,12 @@ Partial Public Class MainFrm
         AutoConnectToolStripMenuItem.Checked = gulfstreamcl.AutoConnect
         GenerateDevTree()
         GenerateSceneTree()
-        pnlView = "ROOTVIEW"
+        pnlView = ""
         GetPorts()
         If gulfstreamcl.AutoConnect Then
             gulfstreamcl.SystemConnect()
-            ShowConnection()
         End If
+        ShowConnection()
     End Sub
 
     ''' <summary>

@@ -6,6 +6,8 @@ Public Class NetworkNameFrm
 
     Public channel As Integer
     Public hexchannel As String
+    ' The network settings as they were before the scan filled in the new network's.
+    Public found As JetStream_Lib.NetworkSettings
 
     Private Sub NetworkNameFrm_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         channelLbl.Text = "Channel " & channel.ToString & " (" & hexchannel & "), PAN ID " & gulfstreamcl.netSettObj.PANID
@@ -25,9 +27,9 @@ Public Class NetworkNameFrm
         Me.Close()
     End Sub
 
-    ''' <summary>Without a name no network is formed, so the settings no longer claim one.</summary>
+    ''' <summary>Without a name no network is formed, so the settings go back to what they were.</summary>
     Private Sub cancelBtn_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cancelBtn.Click
-        gulfstreamcl.netSettObj.JoinedNetwork = False
+        gulfstreamcl.netSettObj = found
         Me.Close()
     End Sub
 End Class

@@ -214,6 +214,7 @@ Partial Module Parser
 
                         xmodem = New XModem.XModem(gulfstreamcl.port)
                         Dim result As Integer = xmodem.XmodemTransmit(b, size)
+                        filetransfer = False
 
                         fs.Close()
                     Else
@@ -331,6 +332,7 @@ Partial Module Parser
                                     gulfstreamcl.DeviceList(i).Firmware = version
                                     mainForm.UpdateDiscovery("Replaced Device " & gulfstreamcl.DeviceList(i).DeviceID.ToString, False, False, False)
                                     gulfstreamcl.EndDiscovery()
+                                    ProgressForm.Invoke(ProgClose)
                                     Thread.Sleep(100)
                                     If type < 7 Then
                                         If gulfstreamcl.DeviceList(i).Type = 1 Or gulfstreamcl.DeviceList(i).Type = 3 Then
@@ -675,6 +677,7 @@ Partial Module Parser
                                                 End If
 
                                             Next
+                                            ProgressForm.Invoke(ProgClose)
                                             msgboxtext = "All devices have been captured for this file"
                                             displayMsgThread = New Thread(oThread2)
                                             displayMsgThread.Start()
@@ -737,6 +740,7 @@ Partial Module Parser
 
                                                     End If
                                                 Next
+                                                ProgressForm.Invoke(ProgClose)
                                                 msgboxtext = "All devices have been captured for this file"
                                                 displayMsgThread = New Thread(oThread2)
                                                 displayMsgThread.Start()

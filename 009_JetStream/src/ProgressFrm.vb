@@ -262,6 +262,8 @@ Public Class ProgressFrm
                     ' and handed to the naming dialog.
                     converted = Hex(gulfstreamcl.Channel(optimalChannel).ChannelID)
                     converted = "0x" & converted
+                    Dim found As JetStream_Lib.NetworkSettings = gulfstreamcl.netSettObj
+                    gulfstreamcl.netSettObj = New JetStream_Lib.NetworkSettings
                     gulfstreamcl.netSettObj.PANID = getpanid()
                     gulfstreamcl.netSettObj.JoinedNetwork = True
                     gulfstreamcl.netSettObj.NetworkChannel = converted
@@ -272,6 +274,7 @@ Public Class ProgressFrm
                     ' naming dialog.
                     Me.Hide()
                     networkNameForm = New NetworkNameFrm
+                    networkNameForm.found = found
                     networkNameForm.channel = gulfstreamcl.Channel(optimalChannel).ChannelID
                     networkNameForm.hexchannel = converted
                     networkNameForm.ShowDialog()
@@ -303,6 +306,8 @@ Public Class ProgressFrm
                 Dim converted As String
                 converted = Hex(gulfstreamcl.Channel(optimalChannel).ChannelID)
                 converted = "0x" & converted
+                Dim found As JetStream_Lib.NetworkSettings = gulfstreamcl.netSettObj
+                gulfstreamcl.netSettObj = New JetStream_Lib.NetworkSettings
                 gulfstreamcl.netSettObj.PANID = getpanid()
                 gulfstreamcl.netSettObj.JoinedNetwork = True
                 gulfstreamcl.netSettObj.NetworkChannel = converted
@@ -313,6 +318,7 @@ Public Class ProgressFrm
                 If boolcreatingnetwork = True Then
                     Me.Hide()
                     networkNameForm = New NetworkNameFrm
+                    networkNameForm.found = found
                     networkNameForm.channel = gulfstreamcl.Channel(optimalChannel).ChannelID
                     networkNameForm.hexchannel = converted
                     networkNameForm.ShowDialog()

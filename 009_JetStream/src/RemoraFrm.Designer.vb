@@ -275,7 +275,7 @@ Partial Class RemoraFrm
         Me.clockLbl.BorderStyle = System.Windows.Forms.BorderStyle.Fixed3D
         Me.clockLbl.Location = New System.Drawing.Point(8, 116)
         Me.clockLbl.Name = "clockLbl"
-        Me.clockLbl.Size = New System.Drawing.Size(120, 36)
+        Me.clockLbl.Size = New System.Drawing.Size(120, 44)
         Me.clockLbl.TextAlign = System.Drawing.ContentAlignment.MiddleCenter
         '
         'refreshbtn

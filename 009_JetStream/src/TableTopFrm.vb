@@ -123,7 +123,7 @@ Public Class TableTopFrm
         DeviceFrm.ProgramButton(id, CurrentButton, sceneRB.Checked, CInt(inputBox.SelectedItem.DataValue), toggleBtn.Checked)
     End Sub
 
-    Private Sub toggleBtn_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles toggleBtn.CheckedChanged, activateBtn.CheckedChanged
+    Private Sub toggleBtn_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles toggleBtn.Click, activateBtn.Click
         If sender.Tag <> "TRUE" Or Not sender.Checked Then Exit Sub
         sender.Tag = "FALSE"
         If sceneRB.Checked And inputBox.SelectedIndex >= 0 Then
