@@ -282,14 +282,15 @@ Public Class TestEventFrm
 
                 eventHours = Hours
                 ' This converts to 24-hour form for the Date built below. 12 AM becomes 0, and PM
-                ' adds 12 unless the event's own hour is 12. Example: 3:30 PM becomes 15:29:55.
+                ' adds 12 unless the event's own hour or the hour borrowed above is 12. Examples: 3:30 PM
+                ' becomes 15:29:55, 1:00 PM becomes 12:59:55.
                 If testevent.AM Then
                     If Hours = 12 Then
                         Hours = 0
                     End If
                 Else
                     'If PM hours are > 12, then add 12 to get hours
-                    If testevent.Hour <> 12 Then
+                    If testevent.Hour <> 12 And Hours <> 12 Then
                         Hours = Hours + 12
                     End If
                 End If
