@@ -23,6 +23,14 @@ Public Class NetworkTests
                 Assert.Equal({"Connect: Channel 15: network ID 0x2B3C Extended ID JETSTRM2 Green", "Channel 20: network ID 0x3C4D Extended ID NEIGHBOR - joins not allowed Red"},
                              rows.Cast(Of ListViewItem)().Select(Function(row) row.Text & " " & row.ForeColor.Name).ToArray())
 
+                ' Cancel in the naming dialog leaves no PAN ID behind, so the list can be scanned again.
+                window.Dialog(Sub() Task(networks, "Set up a new network").PerformClick(),
+                    Sub()
+                        Dim naming As NetworkNameFrm = window.Shown(Of NetworkNameFrm)()
+                        naming.Invoke(New MethodInvoker(AddressOf naming.cancelBtn.PerformClick))
+                    End Sub)
+                Assert.Equal("", GlobalData.gulfstreamcl.netSettObj.PANID)
+
                 ' Create without a name is refused with a message; then the network is named HOME.
                 window.Dialog(Sub() Task(networks, "Set up a new network").PerformClick(),
                     Sub()
