@@ -254,12 +254,6 @@ namespace Infragistics.Excel
 
     public class WorkbookUserDefinedStyle : WorkbookStyle
     {
-        public WorkbookUserDefinedStyle(Workbook workbook, string name)
-        {
-            this.Name = name;
-            this.StyleFormat = new WorksheetCellFormatProxy(workbook.CellFormats.DefaultElement);
-        }
-
         public WorksheetCellFormatProxy StyleFormat { get; private set; }
     }
 

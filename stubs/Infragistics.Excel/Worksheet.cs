@@ -228,16 +228,6 @@ namespace Infragistics.Excel
         private readonly Worksheet worksheet;
         private readonly WorksheetCellFormatProxy cellFormat;
 
-        public WorksheetMergedCellsRegion(Worksheet worksheet, int firstRow, int firstColumn, int lastRow, int lastColumn)
-        {
-            this.worksheet = worksheet;
-            this.FirstRow = firstRow;
-            this.FirstColumn = firstColumn;
-            this.LastRow = lastRow;
-            this.LastColumn = lastColumn;
-            this.cellFormat = worksheet.NewCellFormat();
-        }
-
         public int FirstRow { get; private set; }
 
         public int FirstColumn { get; private set; }
@@ -245,8 +235,6 @@ namespace Infragistics.Excel
         public int LastRow { get; private set; }
 
         public int LastColumn { get; private set; }
-
-        public WorksheetCellFormatProxy CellFormat { get { return this.cellFormat; } }
 
         // The region's own format, then the row's, then the column's.
         public WorksheetCellFormatData ResolvedCellFormat(int row, int column)

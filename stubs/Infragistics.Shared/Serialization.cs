@@ -41,11 +41,6 @@ namespace Infragistics.Shared.Serialization
             get { return dictionary; }
         }
 
-        public string AssemblyName
-        {
-            get { return assemblyName; }
-        }
-
         public int Version
         {
             get { return version; }

@@ -111,11 +111,6 @@ namespace Infragistics.Shared
             Tag = null;
         }
 
-        protected bool HasListeners
-        {
-            get { return SubObjectPropChanged != null; }
-        }
-
         protected virtual void NotifyPropChange(object propId, PropChangeInfo trigger)
         {
             SubObjectPropChangeEventHandler handler = SubObjectPropChanged;

@@ -90,12 +90,6 @@ namespace Infragistics.Win.UltraWinSchedule
             set { subject = value ?? string.Empty; Changed(PropertyIds.Appointment); }
         }
 
-        public string Description
-        {
-            get { return description; }
-            set { description = value ?? string.Empty; Changed(PropertyIds.Appointment); }
-        }
-
         public string Location
         {
             get { return location; }
@@ -190,16 +184,6 @@ namespace Infragistics.Win.UltraWinSchedule
         public bool HasAppearance
         {
             get { return appearance != null; }
-        }
-
-        public Appearance Appearance
-        {
-            get
-            {
-                if (appearance == null)
-                    appearance = new Appearance();
-                return appearance;
-            }
         }
 
         // Copies the appearance's settings that are still requested.
@@ -683,16 +667,6 @@ namespace Infragistics.Win.UltraWinSchedule
             get { return version; }
         }
 
-        public bool Contains(object item)
-        {
-            return list.Contains(item);
-        }
-
-        public int IndexOf(object item)
-        {
-            return list.IndexOf(item);
-        }
-
         public IEnumerator GetEnumerator()
         {
             return ((ArrayList)list.Clone()).GetEnumerator();
@@ -842,14 +816,6 @@ namespace Infragistics.Win.UltraWinSchedule
         public Holiday this[int index]
         {
             get { return (Holiday)List[index]; }
-        }
-
-        public Holiday Add(DateTime startDate, DateTime endDate, string subject)
-        {
-            Holiday holiday = new Holiday(startDate, endDate, subject);
-            holiday.CalendarInfo = CalendarInfo;
-            AddHelper(holiday, true);
-            return holiday;
         }
     }
 

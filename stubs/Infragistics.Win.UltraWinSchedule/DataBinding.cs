@@ -74,18 +74,6 @@ namespace Infragistics.Win.UltraWinSchedule
             set { bindingContextControl = value; }
         }
 
-        public object DataSource
-        {
-            get { return dataSource; }
-            set { SetDataBinding(value, dataMember); }
-        }
-
-        public string DataMember
-        {
-            get { return dataMember; }
-            set { SetDataBinding(dataSource, value); }
-        }
-
         // Binds to the list of the data source and member, and fills the calendar's collection from it.
         public void SetDataBinding(object dataSource, string dataMember)
         {
@@ -172,18 +160,6 @@ namespace Infragistics.Win.UltraWinSchedule
         internal OwnersDataBinding(UltraCalendarInfo ownerCalendarInfo) : base(ownerCalendarInfo, 2)
         {
             adapter = new OwnersAdapter(ownerCalendarInfo.Owners);
-        }
-
-        public string KeyMember
-        {
-            get { return PropertyNames[0]; }
-            set { PropertyNames[0] = value; InitializePropertyDescriptors(); }
-        }
-
-        public string NameMember
-        {
-            get { return PropertyNames[1]; }
-            set { PropertyNames[1] = value; InitializePropertyDescriptors(); }
         }
 
         internal override DataBoundItemsBase ItemList

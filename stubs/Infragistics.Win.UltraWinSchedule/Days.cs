@@ -37,11 +37,6 @@ namespace Infragistics.Win.UltraWinSchedule
             get { return calendarInfo.DaysOfWeek[date.DayOfWeek]; }
         }
 
-        public Week Week
-        {
-            get { return calendarInfo.GetWeek(date); }
-        }
-
         public Month Month
         {
             get { return new Month(calendarInfo, date.Year, date.Month); }
@@ -366,11 +361,6 @@ namespace Infragistics.Win.UltraWinSchedule
             this.calendarInfo = calendarInfo;
             for (int i = 0; i < 7; i++)
                 days[i] = new DayOfWeek(this, (DayOfWeekEnum)i);
-        }
-
-        public int Count
-        {
-            get { return days.Length; }
         }
 
         public DayOfWeek this[DayOfWeekEnum day]

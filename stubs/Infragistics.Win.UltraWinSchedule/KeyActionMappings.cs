@@ -29,7 +29,6 @@ namespace Infragistics.Win.UltraWinSchedule
             this.requiredSpecialKeys = requiredSpecialKeys;
         }
 
-        public Keys KeyCode { get { return keyCode; } }
         public UltraMonthViewSingleAction ActionCode { get { return actionCode; } }
 
         // True when the control's state has every required bit and no disallowed one.
@@ -78,21 +77,6 @@ namespace Infragistics.Win.UltraWinSchedule
             Add(Keys.Delete, UltraMonthViewSingleAction.RemoveSelectedActivities, editing | UltraMonthViewSingleState.HasLockedActivitySelected, UltraMonthViewSingleState.ActivitySelected, SpecialKeys.All, SpecialKeys.None);
             Add(Keys.Enter, UltraMonthViewSingleAction.DisplayAppointmentDialog, editing, UltraMonthViewSingleState.AppointmentSelected | UltraMonthViewSingleState.AutoAppointmentDialog, SpecialKeys.All, SpecialKeys.None);
             Add(Keys.N, UltraMonthViewSingleAction.AddNewAppointment, editing, UltraMonthViewSingleState.DaySelected, SpecialKeys.AltShift, SpecialKeys.Ctrl);
-        }
-
-        public int Count
-        {
-            get { return mappings.Count; }
-        }
-
-        public KeyActionMapping this[int index]
-        {
-            get { return (KeyActionMapping)mappings[index]; }
-        }
-
-        public void Add(KeyActionMapping mapping)
-        {
-            mappings.Add(mapping);
         }
 
         private void Add(Keys key, UltraMonthViewSingleAction action, UltraMonthViewSingleState disallowed, UltraMonthViewSingleState required,

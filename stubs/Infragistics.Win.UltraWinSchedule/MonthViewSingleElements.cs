@@ -117,11 +117,6 @@ namespace Infragistics.Win.UltraWinSchedule
             this.control = control;
         }
 
-        public UltraMonthViewSingleBase Control
-        {
-            get { return control; }
-        }
-
         public DateTime StartDragDate { get; set; }
         public DateTime LastDragDate { get; set; }
         public DateTime StartDateTime { get; set; }
@@ -202,11 +197,6 @@ namespace Infragistics.Win.UltraWinSchedule
         public DayOfWeekHeaderClickedEventArgs(DayOfWeek dayOfWeek)
         {
             this.dayOfWeek = dayOfWeek;
-        }
-
-        public DayOfWeek DayOfWeek
-        {
-            get { return dayOfWeek; }
         }
     }
 
@@ -838,11 +828,6 @@ namespace Infragistics.Win.UltraWinSchedule.MonthViewSingle
             this.weekNumber = weekNumber;
             this.firstVisibleDayInWeek = firstVisibleDayInWeek;
             this.index = index;
-        }
-
-        public int WeekNumber
-        {
-            get { return weekNumber; }
         }
 
         public DateTime FirstVisibleDayInWeek

@@ -391,11 +391,6 @@ namespace Infragistics.Win.UltraWinSchedule
             return list.Add(button);
         }
 
-        public void Remove(DateButton button)
-        {
-            list.Remove(button);
-        }
-
         public IEnumerator GetEnumerator()
         {
             return list.GetEnumerator();

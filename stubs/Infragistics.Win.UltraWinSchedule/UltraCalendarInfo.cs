@@ -53,12 +53,6 @@ namespace Infragistics.Win.UltraWinSchedule
             selectedHolidays = new SelectedHolidaysCollection(this);
         }
 
-        public UltraCalendarInfo(IContainer container) : this()
-        {
-            if (container != null)
-                container.Add(this);
-        }
-
         public AppointmentsCollection Appointments
         {
             get { return appointments; }

@@ -317,11 +317,6 @@ namespace Infragistics.Win.UltraWinSchedule.DayView
             PrimaryContext = allDayEvent;
         }
 
-        public object AllDayEvent
-        {
-            get { return PrimaryContext; }
-        }
-
         public string Text
         {
             get

@@ -40,19 +40,6 @@ namespace Infragistics.Win.UltraWinSchedule
             }
         }
 
-        // How many months are shown across and down.
-        public Size MonthDimensions
-        {
-            get { return monthDimensions; }
-            set
-            {
-                monthDimensions = new Size(Math.Max(1, value.Width), Math.Max(1, value.Height));
-                metricsVersion++;
-                visibleMonths = null;
-                DirtyControlChildElements(true);
-            }
-        }
-
         public Size MonthDimensionsResolved
         {
             get { return monthDimensions; }
@@ -401,12 +388,6 @@ namespace Infragistics.Win.UltraWinSchedule
     {
         private readonly UltraMonthViewMultiBase monthViewMulti;
         private readonly DateTime firstMonth;
-
-        public UltraMonthPopupControl(UltraMonthViewMultiBase monthViewMulti, DateTime firstMonth)
-        {
-            this.monthViewMulti = monthViewMulti;
-            this.firstMonth = firstMonth;
-        }
 
         public UltraMonthViewMultiBase MonthViewMulti
         {

@@ -123,12 +123,6 @@ namespace Infragistics.Win.UltraWinSchedule
             set { borderStyle = value; DirtyControlChildElements(true); }
         }
 
-        public UIElementBorderStyle BorderStyleDay
-        {
-            get { return borderStyleDay; }
-            set { borderStyleDay = value; DirtyControlChildElements(true); }
-        }
-
         // The days' border: the property, else solid lines.
         public UIElementBorderStyle BorderStyleDayResolved
         {
@@ -420,13 +414,6 @@ namespace Infragistics.Win.UltraWinSchedule
         {
             get { return ownerNavigationStyle; }
             set { ownerNavigationStyle = value; DirtyControlChildElements(true); }
-        }
-
-        // How many owners are shown side by side at most.
-        public int VisibleOwnerCount
-        {
-            get { return visibleOwnerCount; }
-            set { visibleOwnerCount = Math.Max(1, value); DirtyControlChildElements(true); }
         }
 
         // The owners shown at once: VisibleOwnerCount, or fewer when the calendar has fewer.
@@ -871,16 +858,6 @@ namespace Infragistics.Win.UltraWinSchedule
             this.control = control;
             this.scrollType = scrollType;
         }
-
-        public UltraScheduleControlBase Control
-        {
-            get { return control; }
-        }
-
-        public ScrollEventType ScrollType
-        {
-            get { return scrollType; }
-        }
     }
 
     public class AfterScrollEventArgs : EventArgs
@@ -892,16 +869,6 @@ namespace Infragistics.Win.UltraWinSchedule
         {
             this.control = control;
             this.scrollType = scrollType;
-        }
-
-        public UltraScheduleControlBase Control
-        {
-            get { return control; }
-        }
-
-        public ScrollEventType ScrollType
-        {
-            get { return scrollType; }
         }
     }
 
@@ -923,16 +890,6 @@ namespace Infragistics.Win.UltraWinSchedule
         public bool CanFireEvent(UltraMonthViewSingleEventIds eventId)
         {
             return IsEnabled((int)eventId);
-        }
-
-        public bool InProgress(UltraMonthViewSingleEventIds eventId)
-        {
-            return InProgress((int)eventId);
-        }
-
-        public void SetEnabled(UltraMonthViewSingleEventIds eventId, bool enabled)
-        {
-            SetEnabled((int)eventId, enabled);
         }
 
         internal void IncrementInProgress(UltraMonthViewSingleEventIds eventId)

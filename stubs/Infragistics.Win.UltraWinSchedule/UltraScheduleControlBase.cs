@@ -610,18 +610,6 @@ namespace Infragistics.Win.UltraWinSchedule
             return this;
         }
 
-        public SelectType SelectTypeDay
-        {
-            get { return selectTypeDay; }
-            set { selectTypeDay = value; ResetSelectionStrategyDay(); }
-        }
-
-        public SelectType SelectTypeActivity
-        {
-            get { return selectTypeActivity; }
-            set { selectTypeActivity = value; ResetSelectionStrategyActivity(); }
-        }
-
         protected void ResetSelectionStrategyDay()
         {
             dayStrategy = null;
@@ -768,11 +756,6 @@ namespace Infragistics.Win.UltraWinSchedule
         public UltraScheduleControlRoleBase(UltraScheduleControlBase control, string name) : base(name)
         {
             this.control = control;
-        }
-
-        public UltraScheduleControlBase Control
-        {
-            get { return control; }
         }
 
         // The element role of the name in the control's style set.

@@ -127,11 +127,6 @@ namespace Infragistics.Win.UltraWinSchedule.WeekView
             PrimaryContext = week;
         }
 
-        public Week Week
-        {
-            get { return week; }
-        }
-
         public int GetNumberOfColumns()
         {
             return 2;
@@ -202,11 +197,6 @@ namespace Infragistics.Win.UltraWinSchedule.WeekView
         public DayNumberUIElement(UIElement parent, string text) : base(parent)
         {
             this.text = text;
-        }
-
-        public string Text
-        {
-            get { return text; }
         }
 
         internal void ReInitializeElement(string text)

@@ -232,11 +232,6 @@ namespace Infragistics.Win.UltraWinToolbars
             this.tool = tool;
         }
 
-        internal ToolMenuItem(ToolBase tool, MenuAgentBase menuAgent) : base(menuAgent)
-        {
-            this.tool = tool;
-        }
-
         public override UltraToolbarsManager ToolbarsManager
         {
             get { return base.ToolbarsManager ?? (this.tool != null ? this.tool.ToolbarsManager : null); }

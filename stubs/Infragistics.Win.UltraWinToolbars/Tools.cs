@@ -182,11 +182,6 @@ namespace Infragistics.Win.UltraWinToolbars
             this.parentCollection = parentCollection;
         }
 
-        internal ToolsCollectionBase ParentCollection
-        {
-            get { return this.parentCollection; }
-        }
-
         private object Owner
         {
             get { return this.parentCollection != null && this.parentCollection.Owner != null ? this.parentCollection.Owner.Object : null; }
@@ -927,19 +922,6 @@ namespace Infragistics.Win.UltraWinToolbars
         {
             foreach (ToolBase tool in tools)
                 this.Add(tool);
-        }
-
-        public void Remove(ToolBase tool)
-        {
-            int index = this.IndexOf(tool);
-            if (index < 0)
-                return;
-            if (this.owner != null)
-                this.owner.OnBeforeToolRemovedFromCollection(tool, this);
-            this.List.RemoveAt(index);
-            if (this.owner != null)
-                this.owner.OnToolRemovedFromCollection(tool, this);
-            this.OnChanged();
         }
 
         // Lets each tool take this collection as its parent (after deserializing).

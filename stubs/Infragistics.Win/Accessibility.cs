@@ -26,11 +26,6 @@ namespace Infragistics.Win
             set { name = value; }
         }
 
-        public UIElement UIElement
-        {
-            get { return element; }
-        }
-
         public override Rectangle Bounds
         {
             get

@@ -431,21 +431,11 @@ namespace Infragistics.Win
             this.displayText = displayText;
         }
 
-        public ValueListItem(object dataValue) : this(dataValue, null)
-        {
-        }
-
         // The value behind the item; changing it leaves the shown text as it was.
         public object DataValue
         {
             get { return dataValue; }
             set { dataValue = value; }
-        }
-
-        public string DisplayText
-        {
-            get { return displayText; }
-            set { displayText = value; }
         }
 
         // The text shown: DisplayText, or the value's text when none is set.
@@ -527,26 +517,12 @@ namespace Infragistics.Win
             return Add(new ValueListItem(dataValue, dataValue == null ? string.Empty : dataValue.ToString()));
         }
 
-        public ValueListItem Add(object dataValue, string displayText)
-        {
-            return Add(new ValueListItem(dataValue, displayText));
-        }
-
         public ValueListItem Add(ValueListItem item)
         {
             items.Add(item);
             item.SetValueList(owner);
             OnChanged(ValueListChangeType.ItemAdded, item);
             return item;
-        }
-
-        public void Remove(ValueListItem item)
-        {
-            if (items.Remove(item))
-            {
-                item.SetValueList(null);
-                OnChanged(ValueListChangeType.ItemRemoved, item);
-            }
         }
 
         public void Clear()

@@ -19,11 +19,6 @@ namespace Infragistics.Win
             get { return new DefaultableInteger(); }
         }
 
-        public bool IsDefault
-        {
-            get { return !isSet; }
-        }
-
         public int Value
         {
             get { return value; }

@@ -129,11 +129,6 @@ namespace Infragistics.Win
             this.elementType = elementType;
         }
 
-        public EmbeddableUIElementBase Element
-        {
-            get { return element; }
-        }
-
         public EmbeddableElementType ElementType
         {
             get { return elementType; }
@@ -193,11 +188,6 @@ namespace Infragistics.Win
         public virtual Size GetSize(EmbeddableEditorOwnerBase owner, object ownerContext, int maxWidth)
         {
             return Size.Empty;
-        }
-
-        public bool Disposed
-        {
-            get { return disposed; }
         }
 
         public void Dispose()

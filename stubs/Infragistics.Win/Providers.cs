@@ -65,13 +65,5 @@ namespace Infragistics.Win
 
     public class BeforeExitEditModeEventArgs : System.ComponentModel.CancelEventArgs
     {
-        public BeforeExitEditModeEventArgs(bool forceExit, bool applyChanges)
-        {
-            ForceExit = forceExit;
-            ApplyChanges = applyChanges;
-        }
-
-        public bool ForceExit { get; private set; }
-        public bool ApplyChanges { get; set; }
     }
 }

@@ -313,11 +313,6 @@ namespace Infragistics.Win
             }
         }
 
-        internal void VerifyAll()
-        {
-            VerifyChildElements(ControlElement, true);
-        }
-
         protected virtual void PositionChildElements()
         {
         }
@@ -629,11 +624,6 @@ namespace Infragistics.Win
             this.invalidRect = invalidRect;
             this.AppearanceData = appearanceData;
             this.resources = new ArrayList();
-        }
-
-        public UIElement Element
-        {
-            get { return element; }
         }
 
         public Graphics Graphics

@@ -134,11 +134,6 @@ namespace Infragistics.Win
             get { return valueListItems; }
         }
 
-        public Appearance Appearance
-        {
-            get { return appearance; }
-        }
-
         public ValueListDisplayStyle DisplayStyle
         {
             get { return displayStyle; }
@@ -189,12 +184,6 @@ namespace Infragistics.Win
                     dropDown = new ValueListDropDownUnsafe(this);
                 return dropDown;
             }
-        }
-
-        public void CloseUp()
-        {
-            if (dropDown != null)
-                dropDown.DoCloseUp(true);
         }
 
         // The appearance of an item (or of the list, for a null item): the item's own settings, then the

@@ -407,11 +407,6 @@ namespace Infragistics.Win.AppStyling
             this.owner = owner;
         }
 
-        internal StyleLibraryInfo Owner
-        {
-            get { return owner; }
-        }
-
         // A resource is read whole when its library is read.
         internal void EnsureParsed(string name)
         {
@@ -741,12 +736,6 @@ namespace Infragistics.Win.AppStyling
             if (ViewStyle == ViewStyle.Default) ViewStyle = styleSet.ViewStyle;
             if (UseFlatMode == DefaultableBoolean.Default) UseFlatMode = styleSet.UseFlatMode;
             if (UseOsThemes == DefaultableBoolean.Default) UseOsThemes = styleSet.UseOsThemes;
-        }
-
-        internal ComponentStyleInfo Clone()
-        {
-            ComponentStyleInfo copy = (ComponentStyleInfo)MemberwiseClone();
-            return copy;
         }
 
         internal ComponentStyleInfo DeepClone()

@@ -463,13 +463,11 @@ namespace Infragistics.Win.AppStyling
     public class ComponentRoleInfoCollection : ReadOnlyCollectionBase
     {
         internal ComponentRoleInfoCollection(IEnumerable<ComponentRoleDefinition> items) { foreach (ComponentRoleDefinition item in items) InnerList.Add(item); }
-        public ComponentRoleDefinition this[int index] { get { return (ComponentRoleDefinition)InnerList[index]; } }
     }
 
     public class SharedObjectInfoCollection : ReadOnlyCollectionBase
     {
         internal SharedObjectInfoCollection(IEnumerable<SharedObjectDefinition> items) { foreach (SharedObjectDefinition item in items) InnerList.Add(item); }
-        public SharedObjectDefinition this[int index] { get { return (SharedObjectDefinition)InnerList[index]; } }
     }
 }
 
@@ -502,13 +500,6 @@ namespace Infragistics.Win.AppStyling.Definitions
 
     public class ComponentRoleDefinition
     {
-        public ComponentRoleDefinition(string name, SupportedComponentProperties supportedProperties, AppStyleProperty[] customProperties)
-        {
-            Name = name;
-            SupportedProperties = supportedProperties;
-            CustomProperties = customProperties ?? new AppStyleProperty[0];
-        }
-
         public string Name { get; private set; }
         public SupportedComponentProperties SupportedProperties { get; private set; }
         public AppStyleProperty[] CustomProperties { get; private set; }
@@ -516,12 +507,6 @@ namespace Infragistics.Win.AppStyling.Definitions
 
     public class SharedObjectDefinition
     {
-        public SharedObjectDefinition(string name, AppStyleProperty[] customProperties)
-        {
-            Name = name;
-            CustomProperties = customProperties ?? new AppStyleProperty[0];
-        }
-
         public string Name { get; private set; }
         public AppStyleProperty[] CustomProperties { get; private set; }
     }
@@ -542,7 +527,6 @@ namespace Infragistics.Win.AppStyling.Definitions
 
         public string PropertyName { get { return propertyName; } }
         public Type PropertyType { get { return propertyType; } }
-        public AppStylePropertyConverter Converter { get { return converter; } }
         public object DefaultValue { get; set; }
         public string Description { get; set; }
 

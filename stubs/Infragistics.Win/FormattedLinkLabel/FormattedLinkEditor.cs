@@ -103,11 +103,6 @@ namespace Infragistics.Win.FormattedLinkLabel
             AddToVisitedLinks = true;
         }
 
-        public object Context
-        {
-            get { return context; }
-        }
-
         public bool OpenLink { get; set; }
         public bool AddToVisitedLinks { get; set; }
     }
@@ -260,10 +255,6 @@ namespace Infragistics.Win
     public class Margins : ICloneable
     {
         private int left, top, right, bottom;
-
-        public Margins(int left, int top, int right, int bottom) : this(left, top, right, bottom, false)
-        {
-        }
 
         // The last argument says whether the margins were left at their default.
         public Margins(int left, int top, int right, int bottom, bool isDefault)

@@ -27,14 +27,6 @@ namespace Infragistics.Win.IGControls
         {
         }
 
-        public IGMenuItem(string text) : base(text)
-        {
-        }
-
-        public IGMenuItem(string text, EventHandler onClick) : base(text, onClick)
-        {
-        }
-
         // Owner-drawn items (as the menu makes them) measure and draw their text, or a separator line for "-".
         protected override void OnMeasureItem(MeasureItemEventArgs e)
         {
@@ -106,14 +98,6 @@ namespace Infragistics.Win.IGControls
         internal IntPtr Handle
         {
             get { return handle; }
-        }
-
-        // Raised when the menu window goes away.
-        internal void OnDestroyWindow()
-        {
-            EventHandler handler = DestroyWindow;
-            if (handler != null)
-                handler(this, EventArgs.Empty);
         }
     }
 }

@@ -261,16 +261,6 @@ namespace Infragistics.Win.UltraWinExplorerBar
             this.bar = bar;
         }
 
-        public int Count
-        {
-            get { return groups.Count; }
-        }
-
-        public UltraExplorerBarGroup this[int index]
-        {
-            get { return groups[index]; }
-        }
-
         public void AddRange(UltraExplorerBarGroup[] groupsToAdd)
         {
             foreach (UltraExplorerBarGroup group in groupsToAdd)
@@ -306,16 +296,6 @@ namespace Infragistics.Win.UltraWinExplorerBar
         internal ItemsCollection(UltraExplorerBarGroup group)
         {
             this.group = group;
-        }
-
-        public int Count
-        {
-            get { return items.Count; }
-        }
-
-        public UltraExplorerBarItem this[int index]
-        {
-            get { return items[index]; }
         }
 
         public void AddRange(UltraExplorerBarItem[] itemsToAdd)

@@ -32,7 +32,6 @@ namespace Infragistics.Win.UltraWinScrollBar
             this.orientation = orientation;
         }
 
-        public Control Control { get { return control; } }
         public Orientation Orientation { get { return orientation; } }
         public int Minimum { get { return minimum; } set { minimum = value; } }
         public int Maximum { get { return maximum; } set { maximum = value; } }
@@ -78,11 +77,6 @@ namespace Infragistics.Win.UltraWinScrollBar
         {
             this.info = info;
             PrimaryContext = info;
-        }
-
-        public ScrollBarInfo ScrollBarInfo
-        {
-            get { return info; }
         }
 
         private bool Vertical

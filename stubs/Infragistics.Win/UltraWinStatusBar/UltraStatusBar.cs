@@ -59,11 +59,6 @@ namespace Infragistics.Win.UltraWinStatusBar
             this.bar = bar;
         }
 
-        public int Count
-        {
-            get { return panels.Count; }
-        }
-
         public UltraStatusPanel this[int index]
         {
             get { return panels[index]; }

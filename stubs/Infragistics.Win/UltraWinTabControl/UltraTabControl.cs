@@ -62,16 +62,6 @@ namespace Infragistics.Win.UltraWinTabControl
             this.strip = strip;
         }
 
-        public int Count
-        {
-            get { return tabs.Count; }
-        }
-
-        public UltraTab this[int index]
-        {
-            get { return tabs[index]; }
-        }
-
         public void AddRange(UltraTab[] tabsToAdd)
         {
             foreach (UltraTab tab in tabsToAdd)
