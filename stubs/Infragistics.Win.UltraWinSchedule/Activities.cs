@@ -32,7 +32,6 @@ namespace Infragistics.Win.UltraWinSchedule
         private DateTime startDateTime;
         private DateTime endDateTime;
         private string subject = string.Empty;
-        private string description = string.Empty;
         private string location = string.Empty;
         private bool allDayEvent;
         private bool locked;
@@ -224,7 +223,6 @@ namespace Infragistics.Win.UltraWinSchedule
                 if (endDateTime < startDateTime)
                     return false;
                 subject = Convert.ToString(binding.GetBoundValue((int)AppointmentsDataBindingPropertyId.SubjectMember, listObject)) ?? string.Empty;
-                description = Convert.ToString(binding.GetBoundValue((int)AppointmentsDataBindingPropertyId.DescriptionMember, listObject)) ?? string.Empty;
                 object allDay = binding.GetBoundValue((int)AppointmentsDataBindingPropertyId.AllDayEventMember, listObject);
                 allDayEvent = allDay != null && Convert.ToBoolean(allDay);
                 object key = binding.GetBoundValue((int)AppointmentsDataBindingPropertyId.OwnerKeyMember, listObject);
@@ -495,12 +493,6 @@ namespace Infragistics.Win.UltraWinSchedule
             this.startDate = startDate.Date;
             this.endDate = endDate.Date < startDate.Date ? startDate.Date : endDate.Date;
             this.subject = subject ?? string.Empty;
-        }
-
-        internal UltraCalendarInfo CalendarInfo
-        {
-            get { return calendarInfo; }
-            set { calendarInfo = value; }
         }
 
         public DateTime StartDate

@@ -22,11 +22,6 @@ namespace Infragistics.Win.UltraWinSchedule
             this.date = date.Date;
         }
 
-        public UltraCalendarInfo CalendarInfo
-        {
-            get { return calendarInfo; }
-        }
-
         public DateTime Date
         {
             get { return date; }
@@ -35,11 +30,6 @@ namespace Infragistics.Win.UltraWinSchedule
         public DayOfWeek DayOfWeek
         {
             get { return calendarInfo.DaysOfWeek[date.DayOfWeek]; }
-        }
-
-        public Month Month
-        {
-            get { return new Month(calendarInfo, date.Year, date.Month); }
         }
 
         public bool Enabled

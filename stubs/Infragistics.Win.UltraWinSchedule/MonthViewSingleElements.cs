@@ -110,11 +110,8 @@ namespace Infragistics.Win.UltraWinSchedule
     /// <summary>What a move or resize of an activity by the mouse started from and has reached.</summary>
     public class ActivityDragInfo
     {
-        private readonly UltraMonthViewSingleBase control;
-
         public ActivityDragInfo(UltraMonthViewSingleBase control)
         {
-            this.control = control;
         }
 
         public DateTime StartDragDate { get; set; }
@@ -192,11 +189,8 @@ namespace Infragistics.Win.UltraWinSchedule
 
     public class DayOfWeekHeaderClickedEventArgs : EventArgs
     {
-        private readonly DayOfWeek dayOfWeek;
-
         public DayOfWeekHeaderClickedEventArgs(DayOfWeek dayOfWeek)
         {
-            this.dayOfWeek = dayOfWeek;
         }
     }
 
@@ -210,11 +204,6 @@ namespace Infragistics.Win.UltraWinSchedule
         {
             this.action = action;
         }
-
-        public UltraMonthViewSingleAction Action
-        {
-            get { return action; }
-        }
     }
 
     public delegate void BeforeMonthViewSinglePerformActionEventHandler(object sender, BeforeMonthViewSinglePerformActionEventArgs e);
@@ -226,11 +215,6 @@ namespace Infragistics.Win.UltraWinSchedule
         public AfterMonthViewSinglePerformActionEventArgs(UltraMonthViewSingleAction action)
         {
             this.action = action;
-        }
-
-        public UltraMonthViewSingleAction Action
-        {
-            get { return action; }
         }
     }
 
@@ -1275,14 +1259,10 @@ namespace Infragistics.Win.UltraWinSchedule.MonthViewSingle
     public class ActivitiesArrayList : ArrayList, IComparer
     {
         private readonly UltraCalendarInfo calendarInfo;
-        private readonly DateTime startDate;
-        private readonly DateTime endDate;
 
         public ActivitiesArrayList(int capacity, UltraCalendarInfo calendarInfo, DateTime startDate, DateTime endDate) : base(capacity)
         {
             this.calendarInfo = calendarInfo;
-            this.startDate = startDate;
-            this.endDate = endDate;
         }
 
         public void AddAppointments(AppointmentsSubsetCollection appointments)

@@ -260,11 +260,6 @@ namespace Infragistics.Win.UltraWinSchedule.DayView
             PrimaryContext = date;
         }
 
-        public DateTime Date
-        {
-            get { return date; }
-        }
-
         public string Text
         {
             get { return date.ToString("dddd d", CultureInfo.CurrentCulture); }

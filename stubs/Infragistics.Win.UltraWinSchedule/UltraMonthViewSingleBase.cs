@@ -711,7 +711,6 @@ namespace Infragistics.Win.UltraWinSchedule
         // The border styles worked out once (Default: not yet).
         internal class MonthViewSingleBaseBorderStyleCache
         {
-            internal UIElementBorderStyle borderStyleDay = UIElementBorderStyle.Default;
         }
     }
 
@@ -850,25 +849,15 @@ namespace Infragistics.Win.UltraWinSchedule
 
     public class BeforeScrollEventArgs : CancelEventArgs
     {
-        private readonly UltraScheduleControlBase control;
-        private readonly ScrollEventType scrollType;
-
         public BeforeScrollEventArgs(UltraScheduleControlBase control, ScrollEventType scrollType)
         {
-            this.control = control;
-            this.scrollType = scrollType;
         }
     }
 
     public class AfterScrollEventArgs : EventArgs
     {
-        private readonly UltraScheduleControlBase control;
-        private readonly ScrollEventType scrollType;
-
         public AfterScrollEventArgs(UltraScheduleControlBase control, ScrollEventType scrollType)
         {
-            this.control = control;
-            this.scrollType = scrollType;
         }
     }
 
@@ -879,12 +868,9 @@ namespace Infragistics.Win.UltraWinSchedule
     // The month view's events by id: whether each may be raised and whether it is being raised.
     public class UltraMonthViewSingleEventManager : EventManagerBase
     {
-        private readonly UltraMonthViewSingleBase control;
-
         public UltraMonthViewSingleEventManager(UltraMonthViewSingleBase control)
             : base(Enum.GetValues(typeof(UltraMonthViewSingleEventIds)).Length)
         {
-            this.control = control;
         }
 
         public bool CanFireEvent(UltraMonthViewSingleEventIds eventId)

@@ -751,11 +751,8 @@ namespace Infragistics.Win.UltraWinSchedule
     /// <summary>The role of a schedule control in the application style, which gives its elements' roles.</summary>
     public class UltraScheduleControlRoleBase : ComponentRole
     {
-        private readonly UltraScheduleControlBase control;
-
         public UltraScheduleControlRoleBase(UltraScheduleControlBase control, string name) : base(name)
         {
-            this.control = control;
         }
 
         // The element role of the name in the control's style set.

@@ -120,12 +120,10 @@ namespace Infragistics.Win
             DropDownButton
         }
 
-        private readonly EmbeddableUIElementBase element;
         private readonly EmbeddableElementType elementType;
 
         public EmbeddableClickEventArgs(EmbeddableUIElementBase element, EmbeddableElementType elementType)
         {
-            this.element = element;
             this.elementType = elementType;
         }
 

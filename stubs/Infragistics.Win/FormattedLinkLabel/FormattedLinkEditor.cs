@@ -94,11 +94,8 @@ namespace Infragistics.Win.FormattedLinkLabel
     // A click on a link: whether the link is then opened and remembered as visited.
     public class LinkClickedEventArgs : EventArgs
     {
-        private readonly object context;
-
         public LinkClickedEventArgs(string linkRef, string linkText, object context)
         {
-            this.context = context;
             OpenLink = true;
             AddToVisitedLinks = true;
         }

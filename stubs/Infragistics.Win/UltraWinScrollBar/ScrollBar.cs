@@ -16,7 +16,6 @@ namespace Infragistics.Win.UltraWinScrollBar
 
     public class ScrollBarInfo : IDisposable
     {
-        private readonly Control control;
         private readonly Orientation orientation;
         private int minimum;
         private int maximum = 100;
@@ -28,7 +27,6 @@ namespace Infragistics.Win.UltraWinScrollBar
 
         public ScrollBarInfo(Control control, Orientation orientation, ScrollBarLook scrollBarLook)
         {
-            this.control = control;
             this.orientation = orientation;
         }
 
