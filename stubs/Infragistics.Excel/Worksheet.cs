@@ -228,6 +228,16 @@ namespace Infragistics.Excel
         private readonly Worksheet worksheet;
         private readonly WorksheetCellFormatProxy cellFormat;
 
+        public WorksheetMergedCellsRegion(Worksheet worksheet, int firstRow, int firstColumn, int lastRow, int lastColumn)
+        {
+            this.worksheet = worksheet;
+            this.FirstRow = firstRow;
+            this.FirstColumn = firstColumn;
+            this.LastRow = lastRow;
+            this.LastColumn = lastColumn;
+            this.cellFormat = worksheet.NewCellFormat();
+        }
+
         public int FirstRow { get; private set; }
 
         public int FirstColumn { get; private set; }

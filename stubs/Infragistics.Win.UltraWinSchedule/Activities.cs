@@ -185,6 +185,16 @@ namespace Infragistics.Win.UltraWinSchedule
             get { return appearance != null; }
         }
 
+        public Appearance Appearance
+        {
+            get
+            {
+                if (appearance == null)
+                    appearance = new Appearance();
+                return appearance;
+            }
+        }
+
         // Copies the appearance's settings that are still requested.
         public void ResolveAppearance(ref AppearanceData appData, ref AppearancePropFlags requestedProps)
         {
@@ -493,6 +503,12 @@ namespace Infragistics.Win.UltraWinSchedule
             this.startDate = startDate.Date;
             this.endDate = endDate.Date < startDate.Date ? startDate.Date : endDate.Date;
             this.subject = subject ?? string.Empty;
+        }
+
+        internal UltraCalendarInfo CalendarInfo
+        {
+            get { return calendarInfo; }
+            set { calendarInfo = value; }
         }
 
         public DateTime StartDate

@@ -389,6 +389,12 @@ namespace Infragistics.Win.UltraWinSchedule
         private readonly UltraMonthViewMultiBase monthViewMulti;
         private readonly DateTime firstMonth;
 
+        public UltraMonthPopupControl(UltraMonthViewMultiBase monthViewMulti, DateTime firstMonth)
+        {
+            this.monthViewMulti = monthViewMulti;
+            this.firstMonth = firstMonth;
+        }
+
         public UltraMonthViewMultiBase MonthViewMulti
         {
             get { return monthViewMulti; }

@@ -99,5 +99,13 @@ namespace Infragistics.Win.IGControls
         {
             get { return handle; }
         }
+
+        // Raised when the menu window goes away.
+        internal void OnDestroyWindow()
+        {
+            EventHandler handler = DestroyWindow;
+            if (handler != null)
+                handler(this, EventArgs.Empty);
+        }
     }
 }
