@@ -29,8 +29,6 @@ namespace Infragistics.Win.UltraWinSchedule
         private ComboMetricsClass comboMonthSizeInfo;
         private CalendarComboEventManager eventManager;
 
-        public event EventHandler ValueChanged;
-
         public UltraCalendarCombo()
         {
             mainElement = new UltraCalendarComboUIElement(this);
@@ -88,9 +86,6 @@ namespace Infragistics.Win.UltraWinSchedule
                     return;
                 this.value = value;
                 mainElement.DirtyChildElements(true);
-                EventHandler handler = ValueChanged;
-                if (handler != null && EventManager.CanFireEvent(CalendarComboEventIds.ValueChanged))
-                    handler(this, EventArgs.Empty);
             }
         }
 

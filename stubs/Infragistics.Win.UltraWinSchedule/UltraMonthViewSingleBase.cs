@@ -52,9 +52,6 @@ namespace Infragistics.Win.UltraWinSchedule
         private readonly ScrollBarInfo horizontalScrollbar;
         private UltraMonthViewSingleEventManager eventManager;
 
-        public event BeforeScrollEventHandler BeforeScroll;
-        public event AfterScrollEventHandler AfterScroll;
-
         protected UltraMonthViewSingleBase()
         {
             vScrollBar = new ScheduleScrollBar(this);
@@ -617,16 +614,10 @@ namespace Infragistics.Win.UltraWinSchedule
 
         protected virtual void OnBeforeScroll(BeforeScrollEventArgs e)
         {
-            BeforeScrollEventHandler handler = BeforeScroll;
-            if (handler != null)
-                handler(this, e);
         }
 
         protected virtual void OnAfterScroll(AfterScrollEventArgs e)
         {
-            AfterScrollEventHandler handler = AfterScroll;
-            if (handler != null)
-                handler(this, e);
         }
 
         #endregion
@@ -860,10 +851,6 @@ namespace Infragistics.Win.UltraWinSchedule
         {
         }
     }
-
-    public delegate void BeforeScrollEventHandler(object sender, BeforeScrollEventArgs e);
-
-    public delegate void AfterScrollEventHandler(object sender, AfterScrollEventArgs e);
 
     // The month view's events by id: whether each may be raised and whether it is being raised.
     public class UltraMonthViewSingleEventManager : EventManagerBase

@@ -212,9 +212,6 @@ namespace Infragistics.Win
     // A control drawn by its element tree; mouse input goes to the elements.
     public abstract partial class UltraControlBase : Control, IUltraControl, IUltraControlElement
     {
-        public event EventHandler<UIElementEventArgs> MouseEnterElement;
-        public event EventHandler<UIElementEventArgs> MouseLeaveElement;
-
         protected UltraControlBase()
         {
             SetStyle(ControlStyles.AllPaintingInWmPaint | ControlStyles.UserPaint | ControlStyles.OptimizedDoubleBuffer | ControlStyles.ResizeRedraw, true);
@@ -234,16 +231,10 @@ namespace Infragistics.Win
 
         protected virtual void OnMouseEnterElement(UIElementEventArgs e)
         {
-            EventHandler<UIElementEventArgs> handler = MouseEnterElement;
-            if (handler != null)
-                handler(this, e);
         }
 
         protected virtual void OnMouseLeaveElement(UIElementEventArgs e)
         {
-            EventHandler<UIElementEventArgs> handler = MouseLeaveElement;
-            if (handler != null)
-                handler(this, e);
         }
 
         private void SyncElementRect()

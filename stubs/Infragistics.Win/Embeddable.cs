@@ -155,17 +155,11 @@ namespace Infragistics.Win
         public bool NotifyParentElement { get; set; }
     }
 
-    public delegate void EmbeddableMouseDownEventHandler(object sender, EmbeddableMouseDownEventArgs e);
-
-    public delegate void EmbeddableDoubleClickEventHandler(object sender, EmbeddableClickEventArgs e);
-
     // An editor that shows values inside elements of other controls.
     public abstract partial class EmbeddableEditorBase : IDisposable
     {
         private bool disposed;
 
-        public event EmbeddableMouseDownEventHandler MouseDown;
-        public event EmbeddableDoubleClickEventHandler DoubleClick;
         public event EventHandler ValueChanged;
 
         // The type of the element the editor shows its value in.
@@ -198,20 +192,6 @@ namespace Infragistics.Win
 
         protected virtual void OnDispose()
         {
-        }
-
-        internal void OnMouseDown(EmbeddableMouseDownEventArgs e)
-        {
-            EmbeddableMouseDownEventHandler handler = MouseDown;
-            if (handler != null)
-                handler(this, e);
-        }
-
-        internal void OnDoubleClick(EmbeddableClickEventArgs e)
-        {
-            EmbeddableDoubleClickEventHandler handler = DoubleClick;
-            if (handler != null)
-                handler(this, e);
         }
 
         public void RaiseValueChangedEvent()
@@ -359,11 +339,9 @@ namespace Infragistics.Win
             isMouseOverElement = false;
         }
 
-        // Raises the editor's MouseDown event; true when the handler has taken the press.
+        // True when the press is taken.
         public bool RaiseMouseDownEvent(EmbeddableMouseDownEventArgs e)
         {
-            if (editor != null)
-                editor.OnMouseDown(e);
             return e.EatMessage;
         }
 
@@ -376,9 +354,6 @@ namespace Infragistics.Win
 
         public void RaiseDoubleClickEvent(EmbeddableUIElementBase element, bool overButton)
         {
-            if (editor != null)
-                editor.OnDoubleClick(new EmbeddableClickEventArgs(element,
-                    overButton ? EmbeddableClickEventArgs.EmbeddableElementType.Button : EmbeddableClickEventArgs.EmbeddableElementType.Text));
         }
     }
 }

@@ -14,9 +14,6 @@ namespace Infragistics.Win
     {
         private bool initialized;
 
-        // Raised when a property of the component, or of one of its objects, changes.
-        public event SubObjectPropChangeEventHandler PropChanged;
-
         // True once EndInit has run.
         protected bool Initialized
         {
@@ -38,9 +35,6 @@ namespace Infragistics.Win
 
         protected void NotifyPropChange(object propId, PropChangeInfo trigger)
         {
-            SubObjectPropChangeEventHandler handler = this.PropChanged;
-            if (handler != null)
-                handler(new PropChangeInfo(this, propId, trigger));
         }
 
         protected void NotifyPropChange(object propId)

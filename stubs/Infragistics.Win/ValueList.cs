@@ -99,11 +99,6 @@ namespace Infragistics.Win
         private readonly Appearance appearance = new Appearance();
         private ValueListDisplayStyle displayStyle = ValueListDisplayStyle.Default;
 
-        public event EventHandler SelectedIndexChanged;
-        public event EventHandler SelectionChangeCommitted;
-        public event EventHandler<DrawValueListItemEventArgs> DrawValueListItem;
-        public event EventHandler<MeasureValueListItemEventArgs> MeasureValueListItem;
-
         public ValueList() : this(null)
         {
         }
@@ -208,30 +203,18 @@ namespace Infragistics.Win
 
         internal void ProcessSelectedIndexChanged(int index, bool fromCode)
         {
-            EventHandler handler = SelectedIndexChanged;
-            if (handler != null)
-                handler(this, EventArgs.Empty);
         }
 
         internal void ProcessSelectionChangeCommitted()
         {
-            EventHandler handler = SelectionChangeCommitted;
-            if (handler != null)
-                handler(this, EventArgs.Empty);
         }
 
         internal void FireDrawValueListItem(DrawValueListItemEventArgs e)
         {
-            EventHandler<DrawValueListItemEventArgs> handler = DrawValueListItem;
-            if (handler != null)
-                handler(this, e);
         }
 
         internal void FireMeasureValueListItem(MeasureValueListItemEventArgs e)
         {
-            EventHandler<MeasureValueListItemEventArgs> handler = MeasureValueListItem;
-            if (handler != null)
-                handler(this, e);
         }
 
         // The data value of the first item (from index on, then from the start) whose text is text.
