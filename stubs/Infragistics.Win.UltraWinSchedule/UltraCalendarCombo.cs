@@ -27,7 +27,6 @@ namespace Infragistics.Win.UltraWinSchedule
         private UIElementBorderStyle borderStyleDropDown = UIElementBorderStyle.Default;
         private UIElementBorderStyle borderStyleMonthHeader = UIElementBorderStyle.Default;
         private ComboMetricsClass comboMonthSizeInfo;
-        private CalendarComboEventManager eventManager;
 
         public UltraCalendarCombo()
         {
@@ -52,16 +51,6 @@ namespace Infragistics.Win.UltraWinSchedule
         protected override ComponentRole CreateComponentRole()
         {
             return new UltraCalendarComboRole(this);
-        }
-
-        public CalendarComboEventManager EventManager
-        {
-            get
-            {
-                if (eventManager == null)
-                    eventManager = new CalendarComboEventManager(this);
-                return eventManager;
-            }
         }
 
         public Appearance Appearance
