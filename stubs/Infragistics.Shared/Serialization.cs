@@ -41,11 +41,6 @@ namespace Infragistics.Shared.Serialization
             get { return dictionary; }
         }
 
-        public int Version
-        {
-            get { return version; }
-        }
-
         public virtual void GetObjectData(SerializationInfo info, StreamingContext context)
         {
             info.AddValue("@assembly", assemblyName);

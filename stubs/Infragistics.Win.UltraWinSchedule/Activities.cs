@@ -669,12 +669,6 @@ namespace Infragistics.Win.UltraWinSchedule
             get { return list.Count; }
         }
 
-        // Changes each time the collection changes.
-        internal int Version
-        {
-            get { return version; }
-        }
-
         public IEnumerator GetEnumerator()
         {
             return ((ArrayList)list.Clone()).GetEnumerator();

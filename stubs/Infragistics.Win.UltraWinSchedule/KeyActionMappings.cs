@@ -85,11 +85,6 @@ namespace Infragistics.Win.UltraWinSchedule
             mappings.Add(new KeyActionMapping(key, action, disallowed, required, disallowedSpecialKeys, requiredSpecialKeys));
         }
 
-        public void Clear()
-        {
-            mappings.Clear();
-        }
-
         public IEnumerator GetEnumerator()
         {
             return mappings.GetEnumerator();
