@@ -246,8 +246,6 @@ namespace Infragistics.Excel
 
         public int LastColumn { get; private set; }
 
-        public WorksheetCellFormatProxy CellFormat { get { return this.cellFormat; } }
-
         // The region's own format, then the row's, then the column's.
         public WorksheetCellFormatData ResolvedCellFormat(int row, int column)
         {

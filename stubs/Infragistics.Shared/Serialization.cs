@@ -41,16 +41,6 @@ namespace Infragistics.Shared.Serialization
             get { return dictionary; }
         }
 
-        public string AssemblyName
-        {
-            get { return assemblyName; }
-        }
-
-        public int Version
-        {
-            get { return version; }
-        }
-
         public virtual void GetObjectData(SerializationInfo info, StreamingContext context)
         {
             info.AddValue("@assembly", assemblyName);

@@ -32,7 +32,6 @@ namespace Infragistics.Win.UltraWinSchedule
         private DateTime startDateTime;
         private DateTime endDateTime;
         private string subject = string.Empty;
-        private string description = string.Empty;
         private string location = string.Empty;
         private bool allDayEvent;
         private bool locked;
@@ -88,12 +87,6 @@ namespace Infragistics.Win.UltraWinSchedule
         {
             get { return subject; }
             set { subject = value ?? string.Empty; Changed(PropertyIds.Appointment); }
-        }
-
-        public string Description
-        {
-            get { return description; }
-            set { description = value ?? string.Empty; Changed(PropertyIds.Appointment); }
         }
 
         public string Location
@@ -240,7 +233,6 @@ namespace Infragistics.Win.UltraWinSchedule
                 if (endDateTime < startDateTime)
                     return false;
                 subject = Convert.ToString(binding.GetBoundValue((int)AppointmentsDataBindingPropertyId.SubjectMember, listObject)) ?? string.Empty;
-                description = Convert.ToString(binding.GetBoundValue((int)AppointmentsDataBindingPropertyId.DescriptionMember, listObject)) ?? string.Empty;
                 object allDay = binding.GetBoundValue((int)AppointmentsDataBindingPropertyId.AllDayEventMember, listObject);
                 allDayEvent = allDay != null && Convert.ToBoolean(allDay);
                 object key = binding.GetBoundValue((int)AppointmentsDataBindingPropertyId.OwnerKeyMember, listObject);
@@ -677,22 +669,6 @@ namespace Infragistics.Win.UltraWinSchedule
             get { return list.Count; }
         }
 
-        // Changes each time the collection changes.
-        internal int Version
-        {
-            get { return version; }
-        }
-
-        public bool Contains(object item)
-        {
-            return list.Contains(item);
-        }
-
-        public int IndexOf(object item)
-        {
-            return list.IndexOf(item);
-        }
-
         public IEnumerator GetEnumerator()
         {
             return ((ArrayList)list.Clone()).GetEnumerator();
@@ -842,14 +818,6 @@ namespace Infragistics.Win.UltraWinSchedule
         public Holiday this[int index]
         {
             get { return (Holiday)List[index]; }
-        }
-
-        public Holiday Add(DateTime startDate, DateTime endDate, string subject)
-        {
-            Holiday holiday = new Holiday(startDate, endDate, subject);
-            holiday.CalendarInfo = CalendarInfo;
-            AddHelper(holiday, true);
-            return holiday;
         }
     }
 

@@ -22,11 +22,6 @@ namespace Infragistics.Win.UltraWinSchedule
             this.date = date.Date;
         }
 
-        public UltraCalendarInfo CalendarInfo
-        {
-            get { return calendarInfo; }
-        }
-
         public DateTime Date
         {
             get { return date; }
@@ -35,16 +30,6 @@ namespace Infragistics.Win.UltraWinSchedule
         public DayOfWeek DayOfWeek
         {
             get { return calendarInfo.DaysOfWeek[date.DayOfWeek]; }
-        }
-
-        public Week Week
-        {
-            get { return calendarInfo.GetWeek(date); }
-        }
-
-        public Month Month
-        {
-            get { return new Month(calendarInfo, date.Year, date.Month); }
         }
 
         public bool Enabled
@@ -366,11 +351,6 @@ namespace Infragistics.Win.UltraWinSchedule
             this.calendarInfo = calendarInfo;
             for (int i = 0; i < 7; i++)
                 days[i] = new DayOfWeek(this, (DayOfWeekEnum)i);
-        }
-
-        public int Count
-        {
-            get { return days.Length; }
         }
 
         public DayOfWeek this[DayOfWeekEnum day]

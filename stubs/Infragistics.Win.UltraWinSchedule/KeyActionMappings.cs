@@ -29,7 +29,6 @@ namespace Infragistics.Win.UltraWinSchedule
             this.requiredSpecialKeys = requiredSpecialKeys;
         }
 
-        public Keys KeyCode { get { return keyCode; } }
         public UltraMonthViewSingleAction ActionCode { get { return actionCode; } }
 
         // True when the control's state has every required bit and no disallowed one.
@@ -80,30 +79,10 @@ namespace Infragistics.Win.UltraWinSchedule
             Add(Keys.N, UltraMonthViewSingleAction.AddNewAppointment, editing, UltraMonthViewSingleState.DaySelected, SpecialKeys.AltShift, SpecialKeys.Ctrl);
         }
 
-        public int Count
-        {
-            get { return mappings.Count; }
-        }
-
-        public KeyActionMapping this[int index]
-        {
-            get { return (KeyActionMapping)mappings[index]; }
-        }
-
-        public void Add(KeyActionMapping mapping)
-        {
-            mappings.Add(mapping);
-        }
-
         private void Add(Keys key, UltraMonthViewSingleAction action, UltraMonthViewSingleState disallowed, UltraMonthViewSingleState required,
             SpecialKeys disallowedSpecialKeys, SpecialKeys requiredSpecialKeys)
         {
             mappings.Add(new KeyActionMapping(key, action, disallowed, required, disallowedSpecialKeys, requiredSpecialKeys));
-        }
-
-        public void Clear()
-        {
-            mappings.Clear();
         }
 
         public IEnumerator GetEnumerator()

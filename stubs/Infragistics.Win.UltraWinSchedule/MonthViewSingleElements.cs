@@ -110,16 +110,8 @@ namespace Infragistics.Win.UltraWinSchedule
     /// <summary>What a move or resize of an activity by the mouse started from and has reached.</summary>
     public class ActivityDragInfo
     {
-        private readonly UltraMonthViewSingleBase control;
-
         public ActivityDragInfo(UltraMonthViewSingleBase control)
         {
-            this.control = control;
-        }
-
-        public UltraMonthViewSingleBase Control
-        {
-            get { return control; }
         }
 
         public DateTime StartDragDate { get; set; }
@@ -197,16 +189,8 @@ namespace Infragistics.Win.UltraWinSchedule
 
     public class DayOfWeekHeaderClickedEventArgs : EventArgs
     {
-        private readonly DayOfWeek dayOfWeek;
-
         public DayOfWeekHeaderClickedEventArgs(DayOfWeek dayOfWeek)
         {
-            this.dayOfWeek = dayOfWeek;
-        }
-
-        public DayOfWeek DayOfWeek
-        {
-            get { return dayOfWeek; }
         }
     }
 
@@ -220,11 +204,6 @@ namespace Infragistics.Win.UltraWinSchedule
         {
             this.action = action;
         }
-
-        public UltraMonthViewSingleAction Action
-        {
-            get { return action; }
-        }
     }
 
     public delegate void BeforeMonthViewSinglePerformActionEventHandler(object sender, BeforeMonthViewSinglePerformActionEventArgs e);
@@ -236,11 +215,6 @@ namespace Infragistics.Win.UltraWinSchedule
         public AfterMonthViewSinglePerformActionEventArgs(UltraMonthViewSingleAction action)
         {
             this.action = action;
-        }
-
-        public UltraMonthViewSingleAction Action
-        {
-            get { return action; }
         }
     }
 
@@ -840,11 +814,6 @@ namespace Infragistics.Win.UltraWinSchedule.MonthViewSingle
             this.index = index;
         }
 
-        public int WeekNumber
-        {
-            get { return weekNumber; }
-        }
-
         public DateTime FirstVisibleDayInWeek
         {
             get { return firstVisibleDayInWeek; }
@@ -1290,14 +1259,10 @@ namespace Infragistics.Win.UltraWinSchedule.MonthViewSingle
     public class ActivitiesArrayList : ArrayList, IComparer
     {
         private readonly UltraCalendarInfo calendarInfo;
-        private readonly DateTime startDate;
-        private readonly DateTime endDate;
 
         public ActivitiesArrayList(int capacity, UltraCalendarInfo calendarInfo, DateTime startDate, DateTime endDate) : base(capacity)
         {
             this.calendarInfo = calendarInfo;
-            this.startDate = startDate;
-            this.endDate = endDate;
         }
 
         public void AddAppointments(AppointmentsSubsetCollection appointments)

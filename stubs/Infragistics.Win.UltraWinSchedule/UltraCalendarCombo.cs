@@ -27,9 +27,6 @@ namespace Infragistics.Win.UltraWinSchedule
         private UIElementBorderStyle borderStyleDropDown = UIElementBorderStyle.Default;
         private UIElementBorderStyle borderStyleMonthHeader = UIElementBorderStyle.Default;
         private ComboMetricsClass comboMonthSizeInfo;
-        private CalendarComboEventManager eventManager;
-
-        public event EventHandler ValueChanged;
 
         public UltraCalendarCombo()
         {
@@ -56,16 +53,6 @@ namespace Infragistics.Win.UltraWinSchedule
             return new UltraCalendarComboRole(this);
         }
 
-        public CalendarComboEventManager EventManager
-        {
-            get
-            {
-                if (eventManager == null)
-                    eventManager = new CalendarComboEventManager(this);
-                return eventManager;
-            }
-        }
-
         public Appearance Appearance
         {
             get { return appearance; }
@@ -88,9 +75,6 @@ namespace Infragistics.Win.UltraWinSchedule
                     return;
                 this.value = value;
                 mainElement.DirtyChildElements(true);
-                EventHandler handler = ValueChanged;
-                if (handler != null && EventManager.CanFireEvent(CalendarComboEventIds.ValueChanged))
-                    handler(this, EventArgs.Empty);
             }
         }
 
@@ -389,11 +373,6 @@ namespace Infragistics.Win.UltraWinSchedule
         public int Add(DateButton button)
         {
             return list.Add(button);
-        }
-
-        public void Remove(DateButton button)
-        {
-            list.Remove(button);
         }
 
         public IEnumerator GetEnumerator()

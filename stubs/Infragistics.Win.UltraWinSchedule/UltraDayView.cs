@@ -260,11 +260,6 @@ namespace Infragistics.Win.UltraWinSchedule.DayView
             PrimaryContext = date;
         }
 
-        public DateTime Date
-        {
-            get { return date; }
-        }
-
         public string Text
         {
             get { return date.ToString("dddd d", CultureInfo.CurrentCulture); }
@@ -315,11 +310,6 @@ namespace Infragistics.Win.UltraWinSchedule.DayView
         public AllDayEventUIElement(UIElement parent, object allDayEvent) : base(parent)
         {
             PrimaryContext = allDayEvent;
-        }
-
-        public object AllDayEvent
-        {
-            get { return PrimaryContext; }
         }
 
         public string Text

@@ -52,9 +52,6 @@ namespace Infragistics.Win.UltraWinSchedule
         private readonly ScrollBarInfo horizontalScrollbar;
         private UltraMonthViewSingleEventManager eventManager;
 
-        public event BeforeScrollEventHandler BeforeScroll;
-        public event AfterScrollEventHandler AfterScroll;
-
         protected UltraMonthViewSingleBase()
         {
             vScrollBar = new ScheduleScrollBar(this);
@@ -121,12 +118,6 @@ namespace Infragistics.Win.UltraWinSchedule
         {
             get { return borderStyle; }
             set { borderStyle = value; DirtyControlChildElements(true); }
-        }
-
-        public UIElementBorderStyle BorderStyleDay
-        {
-            get { return borderStyleDay; }
-            set { borderStyleDay = value; DirtyControlChildElements(true); }
         }
 
         // The days' border: the property, else solid lines.
@@ -422,13 +413,6 @@ namespace Infragistics.Win.UltraWinSchedule
             set { ownerNavigationStyle = value; DirtyControlChildElements(true); }
         }
 
-        // How many owners are shown side by side at most.
-        public int VisibleOwnerCount
-        {
-            get { return visibleOwnerCount; }
-            set { visibleOwnerCount = Math.Max(1, value); DirtyControlChildElements(true); }
-        }
-
         // The owners shown at once: VisibleOwnerCount, or fewer when the calendar has fewer.
         public int VisibleOwnerCountResolved
         {
@@ -630,16 +614,10 @@ namespace Infragistics.Win.UltraWinSchedule
 
         protected virtual void OnBeforeScroll(BeforeScrollEventArgs e)
         {
-            BeforeScrollEventHandler handler = BeforeScroll;
-            if (handler != null)
-                handler(this, e);
         }
 
         protected virtual void OnAfterScroll(AfterScrollEventArgs e)
         {
-            AfterScrollEventHandler handler = AfterScroll;
-            if (handler != null)
-                handler(this, e);
         }
 
         #endregion
@@ -724,7 +702,6 @@ namespace Infragistics.Win.UltraWinSchedule
         // The border styles worked out once (Default: not yet).
         internal class MonthViewSingleBaseBorderStyleCache
         {
-            internal UIElementBorderStyle borderStyleDay = UIElementBorderStyle.Default;
         }
     }
 
@@ -863,76 +840,29 @@ namespace Infragistics.Win.UltraWinSchedule
 
     public class BeforeScrollEventArgs : CancelEventArgs
     {
-        private readonly UltraScheduleControlBase control;
-        private readonly ScrollEventType scrollType;
-
         public BeforeScrollEventArgs(UltraScheduleControlBase control, ScrollEventType scrollType)
         {
-            this.control = control;
-            this.scrollType = scrollType;
-        }
-
-        public UltraScheduleControlBase Control
-        {
-            get { return control; }
-        }
-
-        public ScrollEventType ScrollType
-        {
-            get { return scrollType; }
         }
     }
 
     public class AfterScrollEventArgs : EventArgs
     {
-        private readonly UltraScheduleControlBase control;
-        private readonly ScrollEventType scrollType;
-
         public AfterScrollEventArgs(UltraScheduleControlBase control, ScrollEventType scrollType)
         {
-            this.control = control;
-            this.scrollType = scrollType;
-        }
-
-        public UltraScheduleControlBase Control
-        {
-            get { return control; }
-        }
-
-        public ScrollEventType ScrollType
-        {
-            get { return scrollType; }
         }
     }
-
-    public delegate void BeforeScrollEventHandler(object sender, BeforeScrollEventArgs e);
-
-    public delegate void AfterScrollEventHandler(object sender, AfterScrollEventArgs e);
 
     // The month view's events by id: whether each may be raised and whether it is being raised.
     public class UltraMonthViewSingleEventManager : EventManagerBase
     {
-        private readonly UltraMonthViewSingleBase control;
-
         public UltraMonthViewSingleEventManager(UltraMonthViewSingleBase control)
             : base(Enum.GetValues(typeof(UltraMonthViewSingleEventIds)).Length)
         {
-            this.control = control;
         }
 
         public bool CanFireEvent(UltraMonthViewSingleEventIds eventId)
         {
             return IsEnabled((int)eventId);
-        }
-
-        public bool InProgress(UltraMonthViewSingleEventIds eventId)
-        {
-            return InProgress((int)eventId);
-        }
-
-        public void SetEnabled(UltraMonthViewSingleEventIds eventId, bool enabled)
-        {
-            SetEnabled((int)eventId, enabled);
         }
 
         internal void IncrementInProgress(UltraMonthViewSingleEventIds eventId)

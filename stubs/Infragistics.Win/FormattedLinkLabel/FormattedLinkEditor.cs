@@ -94,18 +94,10 @@ namespace Infragistics.Win.FormattedLinkLabel
     // A click on a link: whether the link is then opened and remembered as visited.
     public class LinkClickedEventArgs : EventArgs
     {
-        private readonly object context;
-
         public LinkClickedEventArgs(string linkRef, string linkText, object context)
         {
-            this.context = context;
             OpenLink = true;
             AddToVisitedLinks = true;
-        }
-
-        public object Context
-        {
-            get { return context; }
         }
 
         public bool OpenLink { get; set; }
@@ -260,10 +252,6 @@ namespace Infragistics.Win
     public class Margins : ICloneable
     {
         private int left, top, right, bottom;
-
-        public Margins(int left, int top, int right, int bottom) : this(left, top, right, bottom, false)
-        {
-        }
 
         // The last argument says whether the margins were left at their default.
         public Margins(int left, int top, int right, int bottom, bool isDefault)

@@ -16,7 +16,6 @@ namespace Infragistics.Win.UltraWinScrollBar
 
     public class ScrollBarInfo : IDisposable
     {
-        private readonly Control control;
         private readonly Orientation orientation;
         private int minimum;
         private int maximum = 100;
@@ -28,11 +27,9 @@ namespace Infragistics.Win.UltraWinScrollBar
 
         public ScrollBarInfo(Control control, Orientation orientation, ScrollBarLook scrollBarLook)
         {
-            this.control = control;
             this.orientation = orientation;
         }
 
-        public Control Control { get { return control; } }
         public Orientation Orientation { get { return orientation; } }
         public int Minimum { get { return minimum; } set { minimum = value; } }
         public int Maximum { get { return maximum; } set { maximum = value; } }
@@ -78,11 +75,6 @@ namespace Infragistics.Win.UltraWinScrollBar
         {
             this.info = info;
             PrimaryContext = info;
-        }
-
-        public ScrollBarInfo ScrollBarInfo
-        {
-            get { return info; }
         }
 
         private bool Vertical
