@@ -54,11 +54,19 @@ Public Class NetworkTests
                     Sub()
                         Dim box As Form = window.Shown(Of Form)()
                         box.Invoke(New MethodInvoker(Sub() box.DialogResult = DialogResult.Yes))
+                        Report(window, "Successfully left network")
                     End Sub)
                 Assert.True(window.Logged(gateway, "<< leave\r"), gateway.ReadLog())
                 networks.UltraButton2.PerformClick()
             End Using
         End Using
+    End Sub
+
+    ''' <summary>Closes the parser's report of the gateway's answer (DialogFrm, on a thread of its own) once it says text.</summary>
+    Private Shared Sub Report(ByVal window As MainWindowTests.Window, ByVal text As String)
+        Dim report As DialogFrm = window.Shown(Of DialogFrm)()
+        Assert.Contains(text, report.Label1.Text)
+        report.Invoke(New MethodInvoker(AddressOf report.Close))
     End Sub
 
     ''' <summary>The button of the explorer bar's task named text.</summary>
