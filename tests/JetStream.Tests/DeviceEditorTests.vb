@@ -1,7 +1,6 @@
 Imports System.IO
 Imports System.Linq
 Imports System.Windows.Forms
-Imports Infragistics.Win.UltraWinToolbars
 Imports JetStream
 
 ''' <summary>
@@ -18,7 +17,7 @@ Public Class DeviceEditorTests
                 Dim keypad As Integer = GlobalData.gulfstreamcl.AddDevice("0x1002", "000D6F00004A5302", 3, False, "1.4", True)
                 ' A keypad button that switches the dimmer puts the keypad into the dimmer's table.
                 GlobalData.gulfstreamcl.AddRemoteDevice(keypad, dimmer, 0)
-                Assert.True(Sent(window, gateway, "sendUnicast 0x1001 1 1 0x0020 {000D6F00004A5302}"))
+                Assert.True(window.Logged(gateway, "sendUnicast 0x1001 1 1 0x0020 {000D6F00004A5302}"))
                 GlobalSubs.ShowDevice(dimmer)
 
                 Dim shown As String = Nothing
@@ -40,10 +39,10 @@ Public Class DeviceEditorTests
                             If GlobalData.deviceremotesform IsNot Nothing Then GlobalData.deviceremotesform.Close()
                         End Try
                     End Sub))
-                ClickTool(GlobalData.deviceForm, "Remote Devices")
+                window.ClickTool(GlobalData.deviceForm, "Remote Devices")
 
                 Assert.Equal("Device 2 - 000D6F00004A5302", shown)
-                Assert.True(Sent(window, gateway, "sendUnicast 0x1001 1 1 0x0022 {}"), "not all removed")
+                Assert.True(window.Logged(gateway, "sendUnicast 0x1001 1 1 0x0022 {}"), "not all removed")
                 Assert.NotNull(gateway.LogLine("sendUnicast 0x1001 1 1 0x0021 {000D6F00004A5302}"))
                 ' Read on opening and again after the removal of one.
                 Assert.Equal(4, gateway.LogLines("sendUnicast 0x1001 1 1 0x0023 {000").Count)
@@ -95,7 +94,7 @@ Public Class DeviceEditorTests
                 UserClick(form.toggleBtn)
 
                 ' Button 5 (index 4): tap 7, scene toggle; its scene masks follow.
-                Assert.True(Sent(window, gateway, "sendUnicast 0x1001 1 1 0x002E {0004"), "no scene masks sent")
+                Assert.True(window.Logged(gateway, "sendUnicast 0x1001 1 1 0x002E {0004"), "no scene masks sent")
                 Assert.NotNull(gateway.LogLine("sendUnicast 0x1001 1 1 0x000F {0407"))
                 Assert.NotNull(gateway.LogLine("sendUnicast 0x1001 1 1 0x002B {0004"))
                 GlobalSubs.showMCS()
@@ -126,30 +125,6 @@ Public Class DeviceEditorTests
             GlobalSubs.ShowDevice(dimmer)
             Assert.True(GlobalData.deviceForm.TextBox1.Enabled, "Timeout box disabled for the dimmer")
         End Using
-    End Sub
-
-    ''' <summary>
-    ''' Whether the stand-in receives text within 5 s; the window's messages run meanwhile, as the
-    ''' parser hands the replies to the forms on their thread.
-    ''' </summary>
-    Private Shared Function Sent(ByVal window As MainWindowTests.Window, ByVal gateway As ConnectionTests.StandIn, ByVal text As String) As Boolean
-        Return window.WaitFor(Function() gateway.LogLines(text).Count > 0, 5000)
-    End Function
-
-    ''' <summary>Clicks the button of the toolbar tool key, as a user does; it must be shown.</summary>
-    Private Shared Sub ClickTool(ByVal parent As Control, ByVal key As String)
-        For Each child As Control In parent.Controls
-            If TypeOf child Is ToolStrip Then
-                For Each item As ToolStripItem In CType(child, ToolStrip).Items
-                    If TypeOf item.Tag Is ToolBase AndAlso CType(item.Tag, ToolBase).Key = key Then
-                        Assert.True(item.Available, key & " is not shown")
-                        item.PerformClick()
-                    End If
-                Next
-            Else
-                ClickTool(child, key)
-            End If
-        Next
     End Sub
 
     ''' <summary>Answers the next message box with result once it shows.</summary>

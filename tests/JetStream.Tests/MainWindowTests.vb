@@ -340,12 +340,15 @@ Public Class MainWindowTests
             Return WaitFor(Function() gateway.LogLines(text).Count > 0, 5000)
         End Function
 
-        ''' <summary>Clicks the tool of the form's toolbars whose key is key, as its button on the tool strip does.</summary>
+        ''' <summary>Clicks the tool of the form's toolbars whose key is key, as its button on the tool strip does; it must be shown.</summary>
         Public Sub ClickTool(ByVal owner As Control, ByVal key As String)
             For Each child As Control In owner.Controls
                 If TypeOf child Is ToolStrip Then
                     For Each item As ToolStripItem In CType(child, ToolStrip).Items
-                        If TypeOf item.Tag Is Infragistics.Win.UltraWinToolbars.ToolBase AndAlso CType(item.Tag, Infragistics.Win.UltraWinToolbars.ToolBase).Key = key Then item.PerformClick()
+                        If TypeOf item.Tag Is Infragistics.Win.UltraWinToolbars.ToolBase AndAlso CType(item.Tag, Infragistics.Win.UltraWinToolbars.ToolBase).Key = key Then
+                            Assert.True(item.Available, key & " is not shown")
+                            item.PerformClick()
+                        End If
                     Next
                 End If
                 ClickTool(child, key)
