@@ -371,10 +371,10 @@ Public Module Comm_Functions
                         sunriseMin = Fix(seconds * 60)
                         ' minutes holds the whole hour here, so the cell is minutes past midnight;
                         ' e.g. 6.5 hours gives 6*60 + 30 = 390.
-                        arrSunriseTable(i, 1) = minutes * 60 + sunriseMin
                         If minutes > 23 Then
                             minutes = minutes - 24
                         End If
+                        arrSunriseTable(i, 1) = minutes * 60 + sunriseMin
 
                         'Calculate sunset time
                         sunset = Sunrise(Val(strDay), Val(glat), Val(glong), 2, Val(-0.8333))

@@ -309,10 +309,12 @@ Partial Public Class DeviceFrm
                 Case "Errors"
                     Dim errorForm As New ErrorReportFrm
                     errorForm.ShowDialog()
+                    errorForm.Dispose()
                 Case "Remote Devices"
                     CurrentDevice = id
                     deviceremotesform = New DeviceRemotes
                     deviceremotesform.ShowDialog()
+                    deviceremotesform.Dispose()
             End Select
         Catch ex As Exception
             If DebugMode Then MsgBox("An error occurred while attempting " & e.Tool.Key & ": " & ex.Message, MsgBoxStyle.Critical)

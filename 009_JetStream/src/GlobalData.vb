@@ -38,8 +38,8 @@ Public Module GlobalData
     Public CurrentNode As UltraTreeNode
     Public RootNode As UltraTreeNode
     Public CurrentForm As Form
-    ' "" while the panel is empty, "ROOTVIEW", or the key of the shown tree node: "FLOORnn", "ROOMnn", "DEVICEnnn".
-    Public pnlView As String = ""
+    ' "ROOTVIEW", or the key of the shown tree node: "FLOORnn", "ROOMnn", "DEVICEnnn".
+    Public pnlView As String = "ROOTVIEW"
     Public TVPoint As Point 'where the mouse last went down on a tree
     Public DisplayMode As Integer '0 devices, 1 scenes
     Public HorizontalThreshold As Integer

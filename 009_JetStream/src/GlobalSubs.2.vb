@@ -163,7 +163,7 @@ Partial Module GlobalSubs
                         GenerateSceneTree()
                         GlobalData.CurrentDevice = -1
                         GlobalData.CurrentScene = -1
-                        GlobalData.pnlView = ""
+                        GlobalData.pnlView = "ROOTVIEW"
                         file.close()
                         GlobalData.ReplaceMode = True
                         If GlobalData.deviceForm Is Nothing Then
@@ -200,7 +200,7 @@ Partial Module GlobalSubs
                 newGulf = CType(reader.Deserialize(file), JetStream_Lib.GulfStreamCL)
                 GlobalData.CondoModeDevNum = 0
                 GlobalData.CurrentDevice = -1
-                GlobalData.pnlView = ""
+                GlobalData.pnlView = "ROOTVIEW"
                 GlobalData.CurrentScene = -1
                 copyData(newGulf)
                 GenerateDevTree()

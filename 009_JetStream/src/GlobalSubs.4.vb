@@ -283,7 +283,7 @@ Partial Module GlobalSubs
                 ProgressForm.Show()
                 countdown = False
                 intDone = 0
-                pnlView = ""
+                pnlView = "ROOTVIEW"
                 CurrentDevice = -1
                 CurrentScene = -1
                 ' 100 ms per tick, so the tick counts in timerDone_Tick map to tenths of a second.

@@ -100,7 +100,7 @@ Partial Public Class MainFrm
         AutoConnectToolStripMenuItem.Checked = gulfstreamcl.AutoConnect
         GenerateDevTree()
         GenerateSceneTree()
-        pnlView = ""
+        pnlView = "ROOTVIEW"
         GetPorts()
         If gulfstreamcl.AutoConnect Then
             gulfstreamcl.SystemConnect()
@@ -132,13 +132,18 @@ Partial Public Class MainFrm
         End If
     End Sub
 
-    ''' <summary>Shows the connection state in the status bar.</summary>
+    ''' <summary>Shows the connection state in the status bar; the connection item names what a click will do.</summary>
     Public Sub SetText(ByVal text As String, ByVal connected As Boolean)
         If Me.InvokeRequired Then
             Me.BeginInvoke(New Action(Of String, Boolean)(AddressOf SetText), text, connected)
             Exit Sub
         End If
         StatusBar1.Panels(0).Text = text
+        If connected Then
+            DisconnectToolStripMenuItem.Text = "Disconnect"
+        Else
+            DisconnectToolStripMenuItem.Text = "Connect"
+        End If
     End Sub
 
     ''' <summary>Shows in the status bar the gateway the port is connected to, as OpenFile does.</summary>
@@ -343,18 +348,16 @@ Partial Public Class MainFrm
         gulfstreamcl.AutoConnect = AutoConnectToolStripMenuItem.Checked
     End Sub
 
-    ''' <summary>Closes the gateway port; a second click opens it again.</summary>
+    ''' <summary>Opens the gateway port while not connected, else closes it.</summary>
     Private Sub DisconnectToolStripMenuItem_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles DisconnectToolStripMenuItem.Click
-        If Disconnected Then
+        If Not gulfstreamcl.Connected Then
             Disconnected = False
-            DisconnectToolStripMenuItem.Text = "Disconnect"
             gulfstreamcl.SystemConnect()
             ShowConnection()
         Else
             gulfstreamcl.ClosePort()
             gulfstreamcl.Connected = False
             Disconnected = True
-            DisconnectToolStripMenuItem.Text = "Connect"
             SetText("Not Connected", False)
         End If
     End Sub

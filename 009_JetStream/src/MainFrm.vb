@@ -175,11 +175,12 @@ Partial Public Class MainFrm
                 Next
             End If
         Next d
-        ' This restores pnlView from the current node and expands its parent and grandparent so
-        ' the node is visible after the rebuild.
+        ' This restores pnlView from the current node (the root's view is "ROOTVIEW") and expands
+        ' its parent and grandparent so the node is visible after the rebuild.
         If ReportIn = False And CurrentNode IsNot Nothing Then
             RootNode.Expanded = True 'expand the root node
             pnlView = CurrentNode.Key
+            If pnlView = "ROOT" Then pnlView = "ROOTVIEW"
             If Not CurrentNode.Parent Is Nothing Then
                 If CurrentNode.Parent IsNot RootNode Then
                     CurrentNode.Parent.Expanded = True
@@ -454,7 +455,7 @@ Partial Public Class MainFrm
             'services treeview
             Try
                 If InStr(s, "ROOT") > 0 Then
-                    If pnlView <> "ROOTVIEW" Then
+                    If pnlView <> "ROOTVIEW" Or PnlFrm.Controls.Count = 0 Then
                         pnlView = "ROOTVIEW"
                         showMCS()
                     End If

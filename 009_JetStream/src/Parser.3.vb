@@ -6,11 +6,28 @@ Imports Com_Lib
 
 Partial Friend Module Parser
 
+    ''' <summary>
+    ''' Shows a dialog of the parser's own threads. Under Mono, whose X11 driver serves every thread
+    ''' from one connection, it is shown on the main window's thread while this thread waits for it
+    ''' to close; when this thread is aborted first, its dialog closes with it.
+    ''' </summary>
+    Private Sub ShowDialogOf(ByVal form As Form)
+        If Not Comm.OnMono Then
+            form.ShowDialog()
+            Exit Sub
+        End If
+        Try
+            GlobalData.mainForm.Invoke(New MethodInvoker(AddressOf form.ShowDialog))
+        Catch ex As ThreadAbortException
+            GlobalData.mainForm.BeginInvoke(New MethodInvoker(AddressOf form.Close))
+        End Try
+    End Sub
+
 #Region "DeviceNaming"
     Private Sub namedevice()
         GlobalData.DeviceNameForm = New DeviceNameFrm
         GlobalData.DeviceNameForm.makoid = strShortID
-        GlobalData.DeviceNameForm.ShowDialog()
+        ShowDialogOf(GlobalData.DeviceNameForm)
         nameDeviceThread.Abort()
     End Sub
 #End Region
@@ -26,7 +43,7 @@ Partial Friend Module Parser
             form.devid = CInt(msgboxtext.Substring(0, 3))
             form.buttonid = CInt(msgboxtext.Substring(3, 1))
             form.Label1.Text = msgboxtext.Substring(4, msgboxtext.Length - 4)
-            form.ShowDialog()
+            ShowDialogOf(form)
             displayMsgThread.Abort()
             criticalbox = False
         Else
@@ -35,7 +52,7 @@ Partial Friend Module Parser
             If My.Forms.m_DialogFrm Is Nothing Then
                 GlobalData.dialogform = New DialogFrm
                 GlobalData.dialogform.Label1.Text = ControlChars.NewLine + msgboxtext
-                GlobalData.dialogform.ShowDialog()
+                ShowDialogOf(GlobalData.dialogform)
             Else
                 GlobalData.dialogform.Label1.Text = ControlChars.NewLine + msgboxtext
             End If
@@ -48,7 +65,7 @@ Partial Friend Module Parser
     Private Sub RemoteThread()
         GlobalData.remoteform = New remoteFrm
         GlobalData.remoteform.dev = remoteDevice
-        GlobalData.remoteform.ShowDialog()
+        ShowDialogOf(GlobalData.remoteform)
         nameRemoteThread.Abort()
     End Sub
 #End Region
@@ -56,7 +73,7 @@ Partial Friend Module Parser
     Private Sub SensorThread()
         GlobalData.sensorform = New SensorFrm
         GlobalData.sensorform.dev = sensorDevice
-        GlobalData.sensorform.ShowDialog()
+        ShowDialogOf(GlobalData.sensorform)
         nameSensorThread.Abort()
     End Sub
 #End Region

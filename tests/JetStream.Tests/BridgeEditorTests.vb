@@ -69,11 +69,37 @@ Public Class BridgeEditorTests
                                 form.endMonthCombo.SelectedIndex = 10
                             End Sub))
                         form.BeginInvoke(New MethodInvoker(AddressOf form.Button1.PerformClick))
-                        ' The stand-in's bridge reports no location: "Sunrise and sunset could not be calculated".
+                        ' The test added the bridge without reading its location: "Sunrise and sunset could not be calculated".
                         Dim box As Form = window.Shown(Of Form)()
                         box.Invoke(New MethodInvoker(Sub() box.DialogResult = DialogResult.OK))
                     End Sub)
                 Assert.True(window.Logged(gateway, "<< sendUnicast 0x1001 1 1 0x0111 {0203010B} 4"), gateway.ReadLog())
+            End Using
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub SunrisesAndSunsetsOfABridgeEastOfUtcGoOutWithinTheDay()
+        ' Sydney (GMT+10), where the sun rises before midnight UTC.
+        Using gateway As New ConnectionTests.StandIn("--devices rs232 --joined --location S03352,E15112,66")
+            Using window As New MainWindowTests.Window(gateway.Port)
+                Assert.True(window.WaitFor(Function() GlobalData.gulfstreamcl.netSettObj.JoinedNetwork, 5000), "not on the gateway's network")
+                GlobalData.gulfstreamcl.AddDevice("0x1001", "000D6F00004A5301", 42, False, "2.4", True)
+                ' The bridge's settings, with its location, as a report-in reads them.
+                GlobalData.gulfstreamcl.GetDevice(0, 6)
+                Assert.True(window.WaitFor(Function() GlobalData.gulfstreamcl.DeviceList(0).location.AstroCalculated, 5000), "no sunrise table")
+                GlobalSubs.ShowDevice(0)
+                window.Dialog(Sub() window.ClickTool(GlobalData.remoraForm, "Third Party Settings"),
+                    Sub()
+                        Dim form As ThirdPartySettingsFrm = window.Shown(Of ThirdPartySettingsFrm)()
+                        form.Invoke(New MethodInvoker(AddressOf form.Button1.PerformClick))
+                    End Sub)
+                Assert.True(window.Logged(gateway, "<< s 0x1001 1 1 0x0103 {"), gateway.ReadLog())
+                ' Twelve sunrises, then twelve sunsets, each as HHMM.
+                Dim times As String = gateway.LogLine("<< s 0x1001 1 1 0x0103 {").Split("{"c)(1)
+                For month As Integer = 0 To 23
+                    Assert.InRange(CInt(times.Substring(month * 4, 2)), 0, 23)
+                Next
             End Using
         End Using
     End Sub

@@ -117,8 +117,8 @@ Public Class DeviceEditorTests
             Dim dimmer As Integer = GlobalData.gulfstreamcl.AddDevice("0x1001", "000D6F00004A5301", 0, True, "1.4", True)
             Dim keypad As Integer = GlobalData.gulfstreamcl.AddDevice("0x1002", "000D6F00004A5302", 3, False, "1.4", True)
             GlobalSubs.GenerateDevTree()
-            Dim root As Infragistics.Win.UltraWinTree.UltraTreeNode = window.Form.DeviceTree.GetNodeByKey("ROOT")
-            MouseDown(window.Form.DeviceTree, root.Bounds.X + 2, root.Bounds.Y + root.Bounds.Height \ 2)
+            ' The Devices group draws the master view.
+            window.Form.ExpMenu.Controls.OfType(Of Button)().First(Function(group) group.Tag Is window.Form.ExpMenu.Groups(0)).PerformClick()
             Assert.Equal(2, window.Form.PnlFrm.Controls.Count)
 
             GlobalSubs.ShowDevice(keypad)
@@ -147,7 +147,7 @@ Public Class DeviceEditorTests
         radio.PerformClick()
     End Sub
 
-    Private Shared Sub MouseDown(ByVal control As Control, Optional ByVal x As Integer = 2, Optional ByVal y As Integer = 2)
+    Friend Shared Sub MouseDown(ByVal control As Control, Optional ByVal x As Integer = 2, Optional ByVal y As Integer = 2)
         GetType(Control).GetMethod("OnMouseDown", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(control, New Object() {New MouseEventArgs(MouseButtons.Left, 1, x, y, 0)})
     End Sub
 

@@ -16,11 +16,7 @@ Public Class MainWindowTests
         Using gateway As New ConnectionTests.StandIn("--devices dimmer,keypad3 --join-interval 300")
             Using window As New Window(gateway.Port)
                 Assert.True(window.WaitFor(Function() GlobalData.gulfstreamcl.netSettObj.JoinedNetwork, 5000), "not on the gateway's network")
-                window.Form.discoveryBtn.PerformClick()
-                Dim joined As Boolean = window.WaitFor(Function() DeviceNodes(window.Form).Count = 2, 15000)
-                GlobalData.gulfstreamcl.EndDiscovery()
-                window.WaitFor(Function() Not GlobalData.DiscoveryMode, 5000)
-                Assert.True(joined, Tree(window.Form))
+                Assert.True(window.Discover(2), Tree(window.Form))
                 Assert.Equal({"Device 1", "Device 2"}, DeviceNodes(window.Form).ConvertAll(Function(node) node.Text).ToArray())
                 Assert.Equal("JetStream(2)", window.Form.DeviceTree.GetNodeByKey("ROOT").Text)
             End Using
@@ -49,6 +45,10 @@ Public Class MainWindowTests
             window.Form.previousfile1.PerformClick()
             Assert.Equal(before, Tree(window.Form))
             Assert.Contains("DEVICE000=Device 1", before)
+            ' The root draws the master view in the emptied panel.
+            Dim root As UltraTreeNode = window.Form.DeviceTree.GetNodeByKey("ROOT")
+            DeviceEditorTests.MouseDown(window.Form.DeviceTree, root.Bounds.X + 2, root.Bounds.Y + root.Bounds.Height \ 2)
+            Assert.Equal(2, window.Form.PnlFrm.Controls.Count)
         End Using
         Directory.Delete(Path.GetDirectoryName(file), True)
     End Sub
@@ -147,11 +147,16 @@ Public Class MainWindowTests
     End Sub
 
     <Fact>
-    Public Sub DisconnectClosesThePortAndChoosingItUnderPortsClearsTheProjectAndConnects()
+    Public Sub ConnectOpensThePortDisconnectClosesItAndChoosingItUnderPortsClearsTheProjectAndConnects()
         ' On no network, so that no report-in follows the connect.
         Using gateway As New ConnectionTests.StandIn("--no-network")
-            Using window As New Window(gateway.Port)
+            ' Auto Connect off: the program starts not connected, with the port it saved.
+            Using window As New Window("")
+                GlobalData.gulfstreamcl.prjSettObj.Port = gateway.Port
+                Assert.Equal("Connect", window.Form.DisconnectToolStripMenuItem.Text)
+                window.Form.DisconnectToolStripMenuItem.PerformClick()
                 Assert.True(window.WaitFor(Function() GlobalData.gulfstreamcl.Connected, 5000), "not connected")
+                Assert.Equal("Disconnect", window.Form.DisconnectToolStripMenuItem.Text)
                 GlobalData.gulfstreamcl.AddDevice("0x1001", "000D6F00004A5301", 0, True, "1.4", True)
                 GlobalSubs.GenerateDevTree()
                 window.Form.DisconnectToolStripMenuItem.PerformClick()
@@ -304,6 +309,22 @@ Public Class MainWindowTests
             Return condition()
         End Function
 
+        ''' <summary>
+        ''' Clicks Discovery and ends it once count devices are captured, whether they were or not:
+        ''' the naming dialog shows meanwhile, and the discovery's end closes it.
+        ''' </summary>
+        Public Function Discover(ByVal count As Integer) As Boolean
+            Dim joined As Boolean
+            Dialog(AddressOf Form.discoveryBtn.PerformClick,
+                Sub()
+                    Shown(Of DeviceNameFrm)()
+                    joined = SpinWait.SpinUntil(Function() OnItsThread(Form, Function() GlobalData.gulfstreamcl.DeviceList.Count = count), 15000)
+                    Form.Invoke(New MethodInvoker(AddressOf GlobalData.gulfstreamcl.EndDiscovery))
+                End Sub)
+            WaitFor(Function() Not GlobalData.DiscoveryMode, 5000)
+            Return joined
+        End Function
+
         ''' <summary>Opens the device tree's context menu on node, as a right click does, and clicks item.</summary>
         Public Sub ContextMenuClick(ByVal node As UltraTreeNode, ByVal item As String)
             Dim point As New Drawing.Point(node.Bounds.X + 2, node.Bounds.Y + node.Bounds.Height \ 2)
@@ -399,7 +420,7 @@ Public Class MainWindowTests
                 If TypeOf last Is T AndAlso (GetType(T) IsNot GetType(Form) OrElse last.GetType().Assembly Is GetType(Form).Assembly) Then Return CType(last, T)
                 Thread.Sleep(50)
             Loop While watch.ElapsedMilliseconds < 20000
-            Throw New Xunit.Sdk.XunitException("no " & GetType(T).Name & " shown")
+            Throw New Xunit.Sdk.XunitException("no " & GetType(T).Name & " shown: " & String.Join(", ", OnItsThread(Form, Function() Modals().Select(Function(f) f.GetType().Name & " " & If(TypeOf f Is DialogFrm, CType(f, DialogFrm).Label1.Text, "")).ToArray())))
         End Function
 
         Private Shared Function Modals() As Form()

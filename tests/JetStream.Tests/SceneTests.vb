@@ -15,9 +15,7 @@ Public Class SceneTests
             Using window As New MainWindowTests.Window(gateway.Port)
                 Assert.True(window.WaitFor(Function() GlobalData.gulfstreamcl.netSettObj.JoinedNetwork, 5000), "not on the gateway's network")
                 ' Discovery captures both dimmers and puts each in the All On scene (ID 1, "All On" in hex).
-                window.Form.discoveryBtn.PerformClick()
-                window.WaitFor(Function() GlobalData.gulfstreamcl.DeviceList.Count = 2, 15000)
-                GlobalData.gulfstreamcl.EndDiscovery()
+                window.Discover(2)
                 Assert.True(window.WaitFor(Function() gateway.LogLines("0x0016 {416C6C204F6E").Count = 2, 10000), "not both captured")
 
                 window.Form.AddScnBtn.PerformClick()
