@@ -33,8 +33,20 @@ Module GlobalData
         Return strs
     End Function
 
+    ''' <summary>
+    ''' Under Mono, whose X11 driver serves every thread from one connection, the box is shown on the
+    ''' main window's thread while this thread waits for it to close.
+    ''' </summary>
     Private Sub openMsgBox()
-        MsgBox(msgboxtext, MsgBoxStyle.Critical, "JetStream")
+        If Com_Lib.Comm.OnMono AndAlso System.Windows.Forms.Application.OpenForms.Count > 0 Then
+            System.Windows.Forms.Application.OpenForms(0).Invoke(New System.Windows.Forms.MethodInvoker(AddressOf ShowMsgBox))
+        Else
+            ShowMsgBox()
+        End If
         displayMsgThread.Abort()
+    End Sub
+
+    Private Sub ShowMsgBox()
+        MsgBox(msgboxtext, MsgBoxStyle.Critical, "JetStream")
     End Sub
 End Module
