@@ -120,6 +120,9 @@ Public Class DeviceEditorTests
             ' The Devices group draws the master view.
             window.Form.ExpMenu.Controls.OfType(Of Button)().First(Function(group) group.Tag Is window.Form.ExpMenu.Groups(0)).PerformClick()
             Assert.Equal(2, window.Form.PnlFrm.Controls.Count)
+            ' The tree rebuilt under the master view takes a device added as the parser adds it.
+            GlobalSubs.GenerateDevTree()
+            GlobalSubs.AddDevToTree(GlobalData.gulfstreamcl.AddDevice("0x1003", "000D6F00004A5303", 0, True, "1.4", True), -1, -1, False)
 
             GlobalSubs.ShowDevice(keypad)
             GlobalSubs.ShowDevice(dimmer)
