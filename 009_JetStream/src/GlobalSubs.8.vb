@@ -484,7 +484,7 @@ Partial Module GlobalSubs
         Dim portToolItem As ToolStripMenuItem = CType(sender, ToolStripMenuItem)
         Dim i As Integer
         ' if we're connected and clicking on the same port, ignore it
-        If Not Disconnected And gulfstreamcl.GetPortName = portToolItem.Text Then Exit Sub
+        If gulfstreamcl.Connected And gulfstreamcl.GetPortName = portToolItem.Text Then Exit Sub
 
         mainForm.SetText("Not Connected", False)
         Disconnected = False

@@ -147,7 +147,7 @@ Public Class MainWindowTests
     End Sub
 
     <Fact>
-    Public Sub ConnectOpensThePortDisconnectClosesItAndChoosingItUnderPortsClearsTheProjectAndConnects()
+    Public Sub ConnectOpensThePortAndDisconnectClosesIt()
         ' On no network, so that no report-in follows the connect.
         Using gateway As New ConnectionTests.StandIn("--no-network")
             ' Auto Connect off: the program starts not connected, with the port it saved.
@@ -157,18 +157,28 @@ Public Class MainWindowTests
                 window.Form.DisconnectToolStripMenuItem.PerformClick()
                 Assert.True(window.WaitFor(Function() GlobalData.gulfstreamcl.Connected, 5000), "not connected")
                 Assert.Equal("Disconnect", window.Form.DisconnectToolStripMenuItem.Text)
-                GlobalData.gulfstreamcl.AddDevice("0x1001", "000D6F00004A5301", 0, True, "1.4", True)
-                GlobalSubs.GenerateDevTree()
                 window.Form.DisconnectToolStripMenuItem.PerformClick()
                 Assert.Equal("Not Connected", window.Form.StatusBar1.Panels(0).Text)
                 Assert.False(PortOpen(gateway.Port), "the port is still open")
+            End Using
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ChoosingTheSavedPortUnderPortsWhileNotConnectedClearsTheProjectAndConnects()
+        Using gateway As New ConnectionTests.StandIn("--no-network")
+            ' Auto Connect off: not connected, though the user never disconnected.
+            Using window As New Window("")
+                GlobalData.gulfstreamcl.prjSettObj.Port = gateway.Port
+                GlobalData.gulfstreamcl.AddDevice("0x1001", "000D6F00004A5301", 0, True, "1.4", True)
+                GlobalSubs.GenerateDevTree()
 
                 window.Form.PortsToolStripMenuItem.ShowDropDown()
                 Dim item As ToolStripItem = window.Form.PortsToolStripMenuItem.DropDownItems.Cast(Of ToolStripItem)().First(Function(entry) entry.Text = gateway.Port)
                 window.Form.PortsToolStripMenuItem.HideDropDown()
                 item.PerformClick()
                 Assert.True(window.WaitFor(Function() window.Form.StatusBar1.Panels(0).Text = "Connected to STANDIN v01.04.02", 5000), window.Form.StatusBar1.Panels(0).Text)
-                Assert.Equal(2, gateway.LogLines("<< getHardwareInfo").Count)
+                Assert.Single(gateway.LogLines("<< getHardwareInfo"))
                 Assert.True(PortOpen(gateway.Port), "the port is not open")
                 Assert.Equal(0, GlobalData.gulfstreamcl.DeviceList.Count)
                 Assert.Equal("ROOT=JetStream(0)" & vbLf, Tree(window.Form))
