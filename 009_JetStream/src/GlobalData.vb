@@ -83,7 +83,6 @@ Public Module GlobalData
     Public UseDevicePreset As Boolean
     Public UseDeviceRate As Boolean
     Public displaymultipledevices As Boolean
-    Public Disconnected As Boolean
     Public AppClosing As Boolean
     Public RouteError As Boolean
     Public USBDetected As Boolean

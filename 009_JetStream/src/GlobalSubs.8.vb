@@ -487,7 +487,6 @@ Partial Module GlobalSubs
         If gulfstreamcl.Connected And gulfstreamcl.GetPortName = portToolItem.Text Then Exit Sub
 
         mainForm.SetText("Not Connected", False)
-        Disconnected = False
         mainForm.DisconnectToolStripMenuItem.Text = "Disconnect"
         CurrentForm = Nothing
         CurrentFileName = ""

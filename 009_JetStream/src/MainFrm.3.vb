@@ -351,13 +351,11 @@ Partial Public Class MainFrm
     ''' <summary>Opens the gateway port while not connected, else closes it.</summary>
     Private Sub DisconnectToolStripMenuItem_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles DisconnectToolStripMenuItem.Click
         If Not gulfstreamcl.Connected Then
-            Disconnected = False
             gulfstreamcl.SystemConnect()
             ShowConnection()
         Else
             gulfstreamcl.ClosePort()
             gulfstreamcl.Connected = False
-            Disconnected = True
             SetText("Not Connected", False)
         End If
     End Sub
