@@ -418,14 +418,13 @@ namespace JalreLix.Communications.FileTransfer
                         raiseEvent = true;
                         break;
                     case (char)0x15:
-                        // After EOT has gone out, a NAK is ignored. Nothing is resent and
-                        // _lastdataParsed is left unchanged.
+                        // After EOT has gone out, a NAK makes SendBlock send EOT again.
                         if (!_complete)
                         {
                             _blockupfordeliver = _blocks[LastBlockIndex];
-                            errorReceived = true;
-                            raiseEvent = true;
                         }
+                        errorReceived = true;
+                        raiseEvent = true;
                         break;
                     //Triple canceled
                     case (char)0x18:
@@ -456,12 +455,12 @@ namespace JalreLix.Communications.FileTransfer
                     else
                     { _consecutive_error_count = 0; }
                     _lastdataParsed = (char)e.DataChars[i];
-                    // Once _complete is set, only an ACK sends anything, and what SendBlock sends
-                    // then is EOT.
+                    // Once _complete is set, only an ACK or a NAK sends anything, and what SendBlock
+                    // sends then is EOT.
                     if (!_complete) SendBlock(errorReceived);
                     else
                     {
-                        if ((char)e.DataChars[i] == (char)0x06)
+                        if ((char)e.DataChars[i] == (char)0x06 || (char)e.DataChars[i] == (char)0x15)
                         {
                             SendBlock(errorReceived);
                         }
