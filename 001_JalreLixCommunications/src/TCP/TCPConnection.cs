@@ -212,8 +212,8 @@ namespace JalreLix.Communications.TCP
 
         /// <summary>
         /// The next receive is posted before the chunk is raised, so handlers run while the next
-        /// read is pending. A read of zero bytes means the peer closed the connection: the previous
-        /// chunk is raised again and reading stops. Exceptions, including those from a closed
+        /// read is pending. A read of zero bytes means the peer closed the connection and reading
+        /// stops. Exceptions, including those from a closed
         /// socket, end the loop silently.
         /// </summary>
         private void AsyncReadCallBack(IAsyncResult asyncResult)
@@ -227,6 +227,8 @@ namespace JalreLix.Communications.TCP
                 {
                     String tempResponsePage = null;
                     tempResponsePage = System.Text.Encoding.ASCII.GetString(state.data, 0, bytesRead);
+                    byte[] received = new byte[bytesRead];
+                    Array.Copy(state.data, received, bytesRead);
 
                     state.page = tempResponsePage;
 
@@ -234,11 +236,11 @@ namespace JalreLix.Communications.TCP
                     state.skt.BeginReceive(state.data, 0, state.data.Length,
                         SocketFlags.None, new AsyncCallback(AsyncReadCallBack), state);
 
-                    OnStringReceived(Encoding.ASCII.GetBytes(state.page));
+                    OnStringReceived(received);
                 }
                 else
                 {
-                    OnStringReceived(Encoding.ASCII.GetBytes(state.page));
+                    // The peer closed the connection; reading stops.
                 }
             }
             catch
