@@ -950,9 +950,7 @@ namespace Infragistics.Win.UltraWinSchedule.MonthViewSingle
             if (ctl == null)
                 return null;
 
-            // This uses the cached day field and not the Day property, so the cache must already
-            // be filled before this runs.
-            Day day = this.day;
+            Day day = this.Day;
 
             bool displayAppointments = false;
             bool displayNotes = false;
