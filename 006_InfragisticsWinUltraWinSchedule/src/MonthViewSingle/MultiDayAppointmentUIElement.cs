@@ -326,11 +326,6 @@ namespace Infragistics.Win.UltraWinSchedule.MonthViewSingle
 
 					#endregion Handle Appointment in Edit Mode
 
-					// The mouse is captured, so move and up events keep reaching this element when
-					// the pointer leaves it.
-					captureMouseForElement = this;
-					this.isResizing = true;																	
-
 					//First check the original parent.
 					DateTime mouseDownDate;
 					//Now let's see which instance we are deal with.
@@ -339,8 +334,7 @@ namespace Infragistics.Win.UltraWinSchedule.MonthViewSingle
 						UltraMonthViewSingle scheduleControl =(UltraMonthViewSingle)dmsScheduleControl;
 
 						DayUIElement dayUIElement = scheduleControl.GetDayUIElementFromPoint( args.X, args.Y );
-						// A press outside any day still returns true, but the drag dates are not
-						// set, so the next move works from stale dates.
+						// A press outside any day still returns true, but no resize begins.
 						if ( dayUIElement == null )
 							return true;
 							
@@ -376,6 +370,11 @@ namespace Infragistics.Win.UltraWinSchedule.MonthViewSingle
 						this.IsRightResize = false;
 						this.IsLeftResize = true;
 					}
+
+					// The mouse is captured, so move and up events keep reaching this element when
+					// the pointer leaves it.
+					captureMouseForElement = this;
+					this.isResizing = true;																	
 
 					this.dragInfo.StartDragDate = mouseDownDate;
 					this.dragInfo.LastDragDate = mouseDownDate;
@@ -635,7 +634,7 @@ namespace Infragistics.Win.UltraWinSchedule.MonthViewSingle
 			DateTime date2 = UltraCalendarInfo.RemoveTime( dayUIElement.Date );
 
 			UltraMonthViewSingle ums = this.Control as UltraMonthViewSingle;
-			UltraCalendarInfo info = ums.CalendarInfo;
+			UltraCalendarInfo info = ((UltraMonthViewSingleBase)this.Control).CalendarInfo;
 
 			// Subtract any non-visible days that might be in between.
 			//
@@ -654,8 +653,7 @@ namespace Infragistics.Win.UltraWinSchedule.MonthViewSingle
 
 			int index = daysFromStart - nonVisibleDays;
 
-			// ums was already used above without a null check, so this branch only runs once ums
-			// is known to be non-null.
+			// When the control is not an UltraMonthViewSingle, ums is null and the wrapper is used.
 			if ( null != ums ) 
 				this.partialMultiDayAppointmentAccessibleObjects[ index ] = ums.CreateAccessibilityInstance( this, dayUIElement );
 			else
