@@ -128,15 +128,16 @@ namespace Infragistics.Win.UltraWinSchedule.MonthViewSingle
 			{
 				System.Drawing.Image img = (System.Drawing.Image)appData.Image;
 				if (img != null)
+				{
 					imageUIElement = new ImageUIElement(this, img);
 
-				// An Image flag set with a null image adds a null child and passes null to
-				// AlignImageUIElement.
-				this.ChildElements.Add(imageUIElement);
-				//
-				ContentAlignment imageAlign 
-					= control.ConvertHAlignVAlignToContentAlignment(appData.ImageHAlign, appData.ImageVAlign);
-				control.AlignImageUIElement(imageUIElement, imageAlign);
+					// The image element is only added and aligned when an image was resolved.
+					this.ChildElements.Add(imageUIElement);
+					//
+					ContentAlignment imageAlign 
+						= control.ConvertHAlignVAlignToContentAlignment(appData.ImageHAlign, appData.ImageVAlign);
+					control.AlignImageUIElement(imageUIElement, imageAlign);
+				}
 			}
 
 			Font fontToCreate = control.Font;
