@@ -249,6 +249,7 @@ namespace Infragistics.Win.UltraWinSchedule.MonthViewSingle
 				string endTime = string.Empty;
 				string displayString = this.GetTimeRangeDisplayString( false, out startTime, out endTime );
 				int displayStringWidth = (int)Math.Ceiling((double)monthViewSingle.MeasureString(displayString, this).Width);
+				timeRangeUIElement.Rect = new Rectangle( borderedRect.Left, borderedRect.Top, displayStringWidth, borderedRect.Height );
 				// When the inner width is at most twice the full range text width, the time range
 				// is shrunk to the start time's width. For example, a 60-pixel range in a
 				// 100-pixel appointment leaves only the start time.
