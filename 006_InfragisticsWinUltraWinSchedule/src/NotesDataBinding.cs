@@ -392,6 +392,7 @@ namespace Infragistics.Win.UltraWinSchedule
             if (this.DateMember != null ||
                 this.DescriptionMember != null ||
                 this.OwnerKeyMember != null ||
+                this.DataKeyMember != null ||
                 this.AllPropertiesMember != null ||
                 this.DateTimeFormatString != null ||
                 this.allPropertiesMemberSerializationMode != DateSerializationMode.SerializeDatesAsUniversalTime ||
