@@ -61,7 +61,7 @@ namespace Infragistics.Win.UltraWinSchedule
 			if ( null != appointment )
 			{
 				// Cache the UIRole of the element.
-				appEventRole = role.GetRole( ScheduleControlBaseApplicationStylingRole.ScheduleAllDayEvent );
+				appEventRole = null != role ? role.GetRole( ScheduleControlBaseApplicationStylingRole.ScheduleAllDayEvent ) : null;
 
 				// Edit mode is checked before the includeEditAppearance test because the back
 				// colour default below also depends on it.
@@ -213,7 +213,7 @@ namespace Infragistics.Win.UltraWinSchedule
 			{
 				// Holidays use their own styling role and appearances. They have no edit mode, so
 				// only the Selected and Normal states apply.
-				appEventRole = role.GetRole( ScheduleControlBaseApplicationStylingRole.ScheduleHoliday );
+				appEventRole = null != role ? role.GetRole( ScheduleControlBaseApplicationStylingRole.ScheduleHoliday ) : null;
 
 				if ( allDayEventIsSelected )
 				{
