@@ -1085,7 +1085,13 @@ namespace Infragistics.Win.UltraWinSchedule.WeekView
 				this.VerifyNoteUIElementRect( ref rect );
 			}
 
+			if ( null == noteElem )
+				noteElem = new Infragistics.Win.UltraWinSchedule.MonthViewSingle.NoteUIElement( weekArea, note );
+
 			noteElem.Rect = rect;
+
+			if ( !weekArea.ChildElements.Contains( noteElem ) )
+				weekArea.ChildElements.Add( noteElem );
 
 			// Only the measured height plus the spacing is consumed, even when edit mode enlarged
 			// the rectangle. The enlarged editor can therefore overlap the items below it.
