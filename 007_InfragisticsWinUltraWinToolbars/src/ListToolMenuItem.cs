@@ -331,11 +331,12 @@ namespace Infragistics.Win.UltraWinToolbars
             if ( StyleUtils.GetResolutionOrder(this.ToolbarsManager).UseControlInfo )
             {
                 // Special entries have no item of their own, so they borrow the appearance of item
-                // 0. The Enabled rule does not stop this running on an empty list, and
-                // ListToolItems[0] would then be indexed on an empty collection.
+                // 0. The Enabled rule does not stop this running on an empty list, so the
+                // item count is checked before ListToolItems[0] is used.
                 if (this.IsSpecialEntry)
                 {
-                    this.ListTool.ListToolItems[0].Appearance.MergeData(ref appData, ref requestedProps);
+                    if (this.ListTool.ListToolItems.Count > 0)
+                        this.ListTool.ListToolItems[0].Appearance.MergeData(ref appData, ref requestedProps);
                 }
                 else
                 {
