@@ -43,7 +43,7 @@ namespace Infragistics.Win.AppStyling.Definitions
 		/// <param name="baseRole">The secondary UI role to use for all unresolved property values. May be null or empty.</param>
 		/// <param name="states">The states supported by this role.</param>
 		public UIRoleDefinition(string name, string baseRole, RoleState states)
-			: this(name, baseRole, states, SupportedRoleProperties.None)
+			: this(name, baseRole, states, SupportedRoleProperties.All)
 		{
 		}
 
@@ -70,8 +70,8 @@ namespace Infragistics.Win.AppStyling.Definitions
 			// Overloads without a states argument pass RoleState.Normal, so such roles support
 			// only the normal state.
 			this.states = states;
-			// The three-argument overloads pass SupportedRoleProperties.None here; only
-			// SupportedRoleProperties.All turns validation off.
+			// Overloads without a supportedProperties argument pass SupportedRoleProperties.All
+			// here; only SupportedRoleProperties.All turns validation off.
 			this.supportedProperties = supportedProperties;
 		}
 
