@@ -281,10 +281,13 @@ namespace Infragistics.Win.AppStyling.Runtime
 
 		/// <summary>
 		/// Shared resource names changed, so each state's resource list is re-read from the info.
-		/// This expects StyleSets to have been created already; it reads the field directly.
+		/// If StyleSets has not been created yet there is nothing to refresh; it reads the field directly.
 		/// </summary>
 		private void RefreshStateResources()
 		{
+			if (this.styleSets == null)
+				return;
+
 			for (int i = 0; i < this.styleSets.Count; i++)
 			{
 				StyleSetSettings styleSet = this.styleSets[i];
