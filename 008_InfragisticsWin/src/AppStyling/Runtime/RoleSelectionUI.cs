@@ -115,6 +115,10 @@ namespace Infragistics.Win.AppStyling.Runtime
 						{
 							Utilities.RemovePreFilterMessageFilter( this );
 
+							//  cancel any pending delayed mouse processing
+							this.StopMouseTimer( );
+							this.lastMouseControlRef = null;
+
 							//  dispose of tool tip
 							this.DisposeToolTip( );
 
@@ -319,6 +323,9 @@ namespace Infragistics.Win.AppStyling.Runtime
 				else
 				{
 					Point pt = new Point( GET_X_LPARAM(m.LParam.ToInt32()), GET_Y_LPARAM( m.LParam.ToInt32() ) );
+					//  wheel messages carry screen coordinates
+					if ( m.Msg == RoleMessageFilter.WM_MOUSEWHEEL )
+						pt = ctrl.PointToClient( pt );
 					return this.ProcessMouseOverElement( pt, ctrl );
 				}
 			}
