@@ -230,7 +230,7 @@ namespace Infragistics.Win.AppStyling
 			}
 			
 			if (this.styleSetTargetCompTable != null)
-				styleLibrary.styleSetTargetCompTable = this.styleSetTargetCompTable;
+				styleLibrary.styleSetTargetCompTable = (Hashtable)this.styleSetTargetCompTable.Clone();
 
 			return styleLibrary;
 		}
