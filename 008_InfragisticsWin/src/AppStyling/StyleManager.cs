@@ -42,6 +42,7 @@ namespace Infragistics.Win.AppStyling
         private static int globalStyleVersion = 1;
 
         private static readonly object GlobalStyleLock = new object();
+        private static readonly object AssemblyTableSyncObject = new object();
         private readonly object InstanceStyleLock = new object();
 
         // constants
@@ -638,9 +639,8 @@ namespace Infragistics.Win.AppStyling
                         long bit = 1; 
                         // Only states present both here and in the merged mask are visited. A
                         // style's States array stores only its own set bits in ascending order, so
-                        // stateIndex counts only those.
+                        // each entry is located by its position among the style's own state bits.
                         long indexer = (long) styleInfo.StateFlags & (long) mergedStates;
-                        int stateIndex = 0;
 
                         // Ascending-bit scan: a bit is cleared as it is consumed, and the loop
                         // ends once no shared bits are left.
@@ -651,7 +651,7 @@ namespace Infragistics.Win.AppStyling
                                 indexer ^= bit;
                                 // find which appearance flag index we should be working with..
                                 int mergedAppFlagIndex = StyleUtilities.IndexOfBit( bit, (long) mergedStates );
-                                StateInfo info = styleInfo.States[stateIndex];
+                                StateInfo info = styleInfo.States[StyleUtilities.IndexOfBit( bit, (long) styleInfo.StateFlags )];
                                 // Flags accumulate across roles and sets. The second pass needs
                                 // the final union before any values are placed.
                                 mergedFlags[mergedAppFlagIndex] |= info.AppearanceFlags;
@@ -668,10 +668,6 @@ namespace Infragistics.Win.AppStyling
                                         }
                                     }
                                 }
-                                // Advances only on shared bits. A state the style has but the mask
-                                // lacks would shift this index, because stateIndex counts only the
-                                // shared bits.
-                                stateIndex++;
                             }
                             // shift over...
                             bit <<= 1;
@@ -709,7 +705,6 @@ namespace Infragistics.Win.AppStyling
                         // need to update states and resources that are merged also...
                         long bit = 1;
                         long indexer = (long) styleInfo.StateFlags & (long) mergedStates;
-                        int stateIndex = 0;
 
                         while ( ( 0 != indexer ) )
                         {
@@ -717,7 +712,7 @@ namespace Infragistics.Win.AppStyling
                             {
                                 indexer ^= bit;
                                 int mergedAppFlagIndex = StyleUtilities.IndexOfBit( bit, (long) mergedStates );
-                                StateInfo info = styleInfo.States[stateIndex];
+                                StateInfo info = styleInfo.States[StyleUtilities.IndexOfBit( bit, (long) styleInfo.StateFlags )];
                                 // Resources are merged after the state's own values, for each
                                 // state in turn.
                                 StyleUtilities.MergeArrays( info.AppearanceValues, (long)info.AppearanceFlags, mergedValues[mergedAppFlagIndex], (long)mergedFlags[mergedAppFlagIndex] );
@@ -736,7 +731,6 @@ namespace Infragistics.Win.AppStyling
                                         }
                                     }
                                 }
-                                stateIndex++;
                             }
                             // shift over...
                             bit <<= 1;
@@ -1529,27 +1523,30 @@ namespace Infragistics.Win.AppStyling
                 // now create the appropriate assemblyinfo structs
                 Infragistics.Win.AppStyling.Definitions.AssemblyStyleInfo[] assemblyInfos = StyleUtilities.CreateAssemblyStyleInfos( assemblyTypes );
 
-                // Copy, update, then publish. Readers never see a partially updated table. Two
-                // concurrent scans can each swap their copy, and the last swap wins.
-                Hashtable roleTable = (Hashtable)((Hashtable)StyleManager.roleHierarchy).Clone( );
-                StyleUtilities.UpdateRoleHierarchy( roleTable, assemblyInfos );
-                Interlocked.Exchange( ref StyleManager.roleHierarchy, roleTable );
+                // Copy, update, then publish. Readers never see a partially updated table.
+                // Concurrent scans are serialized so each one builds on the previous swap.
+                lock ( StyleManager.AssemblyTableSyncObject )
+                {
+                    Hashtable roleTable = (Hashtable)((Hashtable)StyleManager.roleHierarchy).Clone( );
+                    StyleUtilities.UpdateRoleHierarchy( roleTable, assemblyInfos );
+                    Interlocked.Exchange( ref StyleManager.roleHierarchy, roleTable );
 
-                Hashtable compProps = (Hashtable)((Hashtable)StyleManager.supportedComponentProps).Clone( );
-                StyleUtilities.UpdateSupportedCompProps( compProps, assemblyInfos );
-                Interlocked.Exchange( ref StyleManager.supportedComponentProps, compProps );
+                    Hashtable compProps = (Hashtable)((Hashtable)StyleManager.supportedComponentProps).Clone( );
+                    StyleUtilities.UpdateSupportedCompProps( compProps, assemblyInfos );
+                    Interlocked.Exchange( ref StyleManager.supportedComponentProps, compProps );
 
-                Hashtable roleProps = (Hashtable)((Hashtable)StyleManager.supportedRoleProps).Clone( );
-                StyleUtilities.UpdateSupportedRoleProps( roleProps, assemblyInfos );
-                Interlocked.Exchange( ref StyleManager.supportedRoleProps, roleProps );
+                    Hashtable roleProps = (Hashtable)((Hashtable)StyleManager.supportedRoleProps).Clone( );
+                    StyleUtilities.UpdateSupportedRoleProps( roleProps, assemblyInfos );
+                    Interlocked.Exchange( ref StyleManager.supportedRoleProps, roleProps );
 
-                Hashtable customProps = (Hashtable)((Hashtable)StyleManager.registeredComponentProps).Clone( );
-                StyleUtilities.UpdateCustomPropertyTable( customProps, assemblyInfos );
-                Interlocked.Exchange( ref StyleManager.registeredComponentProps, customProps );
+                    Hashtable customProps = (Hashtable)((Hashtable)StyleManager.registeredComponentProps).Clone( );
+                    StyleUtilities.UpdateCustomPropertyTable( customProps, assemblyInfos );
+                    Interlocked.Exchange( ref StyleManager.registeredComponentProps, customProps );
 
-                Hashtable customSharedCompProps = (Hashtable)((Hashtable)StyleManager.registeredSharedObjProps).Clone( );
-                StyleUtilities.UpdateSharedCustomPropertyTable( customSharedCompProps, assemblyInfos );
-                Interlocked.Exchange( ref StyleManager.registeredSharedObjProps, customSharedCompProps );
+                    Hashtable customSharedCompProps = (Hashtable)((Hashtable)StyleManager.registeredSharedObjProps).Clone( );
+                    StyleUtilities.UpdateSharedCustomPropertyTable( customSharedCompProps, assemblyInfos );
+                    Interlocked.Exchange( ref StyleManager.registeredSharedObjProps, customSharedCompProps );
+                }
 
                 // ensure that we fire this event after we properly update the
                 // style manager tables
