@@ -911,8 +911,8 @@ namespace Infragistics.Win.FormattedLinkLabel
                 return Range.Empty;
             }
 
-            // Unions the node-relative caret ranges of all sections sharing rows with the caret's
-            // section. The ranges are not offset by node start. Returns Empty when no range or a
+            // Unions the caret ranges of all sections sharing rows with the caret's
+            // section. Each range is offset by its node start. Returns Empty when no range or a
             // zero-length union is found.
             int minCaretPos = -1, maxCaretPos = -1;
 
@@ -922,6 +922,7 @@ namespace Infragistics.Win.FormattedLinkLabel
                 if (null != elem2 && IntersectsVertically(elem2.Rect, caretElem.Rect))
                 {
                     Range sequenceRange = elem2.CaretRange;
+                    sequenceRange.Offset(this.GetNodeCaretStartPosition(elem2.Node));
                     if (!sequenceRange.IsEmpty)
                     {
                         if (-1 == minCaretPos)
@@ -1098,6 +1099,8 @@ namespace Infragistics.Win.FormattedLinkLabel
                             // so the line break is added to the end of the tree
                             //
                             this.RootNode.AddChildNode(new NodeBreakLine());
+                            this.CaretInfoCache.DirtyCache();
+                            dirtyElem = true;
                         }
                         break;
                     case FormattedLinkEditorAction.ToggleBold:
