@@ -397,6 +397,10 @@ namespace Infragistics.Win.FormattedLinkLabel
 																				ChildElements );
         
 				
+				ScrollableAreaUIElement scrollableAreaElem = null;
+				if ( CanDisplayScrollbars )
+					scrollableAreaElem = (ScrollableAreaUIElement)Infragistics.Win.UIElement.ExtractExistingElement( this.childElementsCollection, typeof( ScrollableAreaUIElement ), true );
+
 				ChildElements.Clear();
 
 				// The text element's value is refreshed from the editor info on every positioning
@@ -407,7 +411,6 @@ namespace Infragistics.Win.FormattedLinkLabel
 				{
 					// An existing scrollable area is reused so its scroll position is kept between
 					// passes.
-					ScrollableAreaUIElement scrollableAreaElem = (ScrollableAreaUIElement)Infragistics.Win.UIElement.ExtractExistingElement( this.childElementsCollection, typeof( ScrollableAreaUIElement ), true );
 
 					if ( null == scrollableAreaElem )
 						scrollableAreaElem = new ScrollableAreaUIElement( this );
