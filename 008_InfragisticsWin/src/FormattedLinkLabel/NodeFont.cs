@@ -190,8 +190,8 @@ namespace Infragistics.Win.FormattedLinkLabel
 					//
 					rgb &= 0x00ffffff;
 
-					// Hex without padding: red 0x00ff0000 gives "ff0000", blue gives "ff".
-					value = rgb.ToString("x", System.Globalization.NumberFormatInfo.InvariantInfo);
+					// Hex padded to six digits after a '#': red gives "#ff0000", blue gives "#0000ff".
+					value = "#" + rgb.ToString("x6", System.Globalization.NumberFormatInfo.InvariantInfo);
 				}
 			}
 
