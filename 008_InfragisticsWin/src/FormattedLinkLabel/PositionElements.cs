@@ -139,7 +139,7 @@ namespace Infragistics.Win.FormattedLinkLabel
 		{			
 			// Use the generic typographic string format.
 			//
-			StringFormat format = StringFormat.GenericTypographic;
+			StringFormat format = new StringFormat( StringFormat.GenericTypographic );
 
 			StringFormatFlags flags = format.FormatFlags;
 			flags = flags | StringFormatFlags.MeasureTrailingSpaces;
