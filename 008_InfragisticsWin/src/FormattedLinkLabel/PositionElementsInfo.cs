@@ -248,6 +248,7 @@ namespace Infragistics.Win.FormattedLinkLabel
             int maxHeight = 0,
                 maxTop = 0,
                 maxBottom = 0,
+                maxAbove = 0,
                 localWidth = layoutRect.Left;
 
             LineAlignment alignment = this.LineAlignment;
@@ -295,7 +296,7 @@ namespace Infragistics.Win.FormattedLinkLabel
 
                     int top = currLineInfo.TopBaseLine + item.Offset;
                     int bottom = top + item.size.Height;
-                    maxHeight = Math.Max(maxHeight, bottom - top);
+                    maxHeight = Math.Max(maxHeight, bottom - currLineInfo.TopBaseLine);
                 }
                 else
                 {
@@ -305,7 +306,7 @@ namespace Infragistics.Win.FormattedLinkLabel
 
                     int bottom = currLineInfo.BottomBaseLine + item.Offset;
                     int top = bottom - item.size.Height;
-                    maxHeight = Math.Max(maxHeight, bottom - top);
+                    maxAbove = Math.Max(maxAbove, currLineInfo.BottomBaseLine - top);
                 }
 
                 // localWidth starts at layoutRect.Left, so this ends up as an absolute right edge
@@ -313,8 +314,8 @@ namespace Infragistics.Win.FormattedLinkLabel
                 localWidth += item.size.Width;
             }
 
-            // The line height is the tallest single item, not the sum of top and bottom extents.
-            this.currLineInfo.Bottom = this.currLineInfo.Top + maxHeight;
+            // The line height covers the largest extents above and below each baseline.
+            this.currLineInfo.Bottom = this.currLineInfo.Top + Math.Max(maxTop + maxHeight, maxAbove + maxBottom);
             this.currLineInfo.TopBaseLine = this.currLineInfo.Top + maxTop;
             this.currLineInfo.BottomBaseLine = this.currLineInfo.Bottom - maxBottom;
 
