@@ -359,7 +359,7 @@ namespace Infragistics.Win.FormattedLinkLabel
 			{
 				// Back color is drawn only if it was still unresolved before this call and the
 				// node resolved it.
-				bool shouldDraw = !flags.HasFlag( AppearancePropFlags.BackColor );
+				bool shouldDraw = flags.HasFlag( AppearancePropFlags.BackColor );
                 
 				node.ResolveAppearance( ref appData, ref flags, this );
 
