@@ -211,13 +211,12 @@ namespace Infragistics.Win.FormattedLinkLabel
                     clientRect.Y = containerRect.Y - vertScrollbarValue;
 
                 // Pulls content back so no empty gap shows past its right or bottom edge. Content
-                // smaller than the container is pushed so its far edge lines up with the
-                // container's.
+                // smaller than the container stays at the container's origin.
                 if (clientRect.Right < containerRect.Right)
-                    clientRect.X += containerRect.Right - clientRect.Right;
+                    clientRect.X = Math.Min(containerRect.X, clientRect.X + containerRect.Right - clientRect.Right);
 
                 if (clientRect.Bottom < containerRect.Bottom)
-                    clientRect.Y += containerRect.Bottom - clientRect.Bottom;
+                    clientRect.Y = Math.Min(containerRect.Y, clientRect.Y + containerRect.Bottom - clientRect.Bottom);
 
                 Rectangle oldClientRect = this.clientElem.Rect;
                 this.clientElem.Offset(clientRect.X - oldClientRect.X, clientRect.Y - oldClientRect.Y);
