@@ -287,6 +287,7 @@ namespace Infragistics.Win.FormattedLinkLabel
             return binaryFormatter;
         }
 
+        [Serializable]
         private sealed class NullLinkRef
         {
             private NullLinkRef() { }
