@@ -773,7 +773,7 @@ namespace Infragistics.Win
 			// Get the width to display.
 			//
 			int	dropDownListWidth	= this.valueList.DropDownListWidth;
-			// Caps the width instead of raising it: a positive value replaces any larger width.
+			// A positive value raises any smaller width to this minimum.
 			int	minWidth			= this.valueList.DropDownListMinWidth;
 
 			// Positive DropDownListWidth means just set it.
@@ -801,7 +801,7 @@ namespace Infragistics.Win
 			}
 
 			if ( minWidth > 0 )
-				width = Math.Min( width, minWidth );
+				width = Math.Max( width, minWidth );
 
 
 			// Add to the width for the borders
@@ -1255,10 +1255,10 @@ namespace Infragistics.Win
 
 					// Actions that leave the index unchanged are not handled, which lets the
 					// caller process the key itself.
-					if ( newIndex != oldIndex )
+					if ( newIndex != oldIndex && this.Items.Count > 0 )
 					{
-						// Clamped into Items, which includes the MRU rows. With an empty list, Max
-						// makes this 0, and SelectItemByKeyboard then reads past the end.
+						// Clamped into Items, which includes the MRU rows. An empty list is not
+						// handled here.
 						newIndex = Math.Min( newIndex, this.Items.Count - 1 );
 						newIndex = Math.Max( newIndex, 0 );
 
