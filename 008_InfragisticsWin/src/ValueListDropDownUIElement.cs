@@ -139,9 +139,9 @@ namespace Infragistics.Win
             //
 			appearance.BackColor = Color.Transparent;
 
-			// Only border properties are resolved at this level. Item text and image appearance
-			// are resolved by the child elements.
-			AppearancePropFlags mask = ValueListDropDownAppearanceManager.BorderPropFlags; 
+			// Only border properties and the themed-element alpha are resolved at this level. Item
+			// text and image appearance are resolved by the child elements.
+			AppearancePropFlags mask = ValueListDropDownAppearanceManager.BorderPropFlags | AppearancePropFlags.ThemedElementAlpha; 
 
 			// Remove all non-relavent bits using a bitmask
 			//
