@@ -39,10 +39,12 @@ namespace Infragistics.Win
 			if ( size.Width  > sizeFinal.Width ||
 				size.Height > sizeFinal.Height )
 			{
-				// Scaled is only ever set here, never cleared, so a reused element that was scaled
-				// stays scaled.
+				// Scaled is set here and cleared otherwise, so a reused element only stays scaled
+				// when the new image is too large.
 				this.Scaled = true;
 			}
+			else
+				this.Scaled = false;
 		}
 	}
 }
