@@ -99,6 +99,22 @@ public class XModemTests : IDisposable
     }
 
     [Fact]
+    public void ANakedEotIsSentAgainAndItsAckCompletes()
+    {
+        Start(100);
+        line.Answers.Enqueue((byte)'C');
+        line.Answers.Enqueue(ACK);
+        line.Answers.Enqueue(NAK);
+        line.Answers.Enqueue(ACK);
+        while (line.Answer()) { }
+
+        Assert.Equal(3, line.Sent.Count);
+        Assert.Equal(new[] { EOT }, line.Sent[1]);
+        Assert.Equal(new[] { EOT }, line.Sent[2]);
+        Assert.Equal(new[] { "complete" }, events);
+    }
+
+    [Fact]
     public void TwelveNaksInARowFailTheTransfer()
     {
         Start(200);
