@@ -26,7 +26,7 @@ public class ConnectionTests
         {
             lock (received)
             {
-                received.Append(Encoding.ASCII.GetString(e.DataChars));
+                received.Append(Encoding.UTF8.GetString(e.DataChars));
                 if (received.ToString().EndsWith("\n")) replied.Set();
             }
         };
@@ -68,9 +68,8 @@ public class ConnectionTests
                 using (var far = listener.AcceptTcpClient())
                 {
                     var reader = new StreamReader(far.GetStream());
-                    new StreamWriter(far.GetStream()) { AutoFlush = true }.Write("reply " + reader.ReadLine() + "\n");
-                    // Open until the connection ends: a peer's close raises the last chunk again.
-                    reader.ReadLine();
+                    // The reply carries a byte above 0x7F, and the far end closes once it is sent.
+                    new StreamWriter(far.GetStream()) { AutoFlush = true }.Write("reply " + reader.ReadLine() + " \u00b0\n");
                 }
             }
             catch (Exception)
@@ -78,7 +77,12 @@ public class ConnectionTests
             }
         }) { IsBackground = true }.Start();
         var tcp = new TCPConnection("127.0.0.1", ((IPEndPoint)listener.LocalEndpoint).Port);
-        Assert.Equal("reply hello\n", Exchange(tcp));
+        var all = new MemoryStream();
+        tcp.DataReceived += (s, e) => { lock (all) all.Write(e.DataChars, 0, e.DataChars.Length); };
+        Assert.Equal("reply hello \u00b0\n", Exchange(tcp));
+        // The far end's close brings nothing more.
+        Thread.Sleep(500);
+        lock (all) Assert.Equal("reply hello \u00b0\n", Encoding.UTF8.GetString(all.ToArray()));
         tcp.Close();
         listener.Stop();
     }
