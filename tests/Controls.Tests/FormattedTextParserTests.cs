@@ -47,6 +47,15 @@ namespace Controls.Tests
         }
 
         [Fact]
+        public void AFontColourWithoutANameIsWrittenSoThatItReadsBackTheSame()
+        {
+            ParsedFormattedTextValue value = Parse("<font color=\"#1e90fe\">x</font>");
+
+            NodeFont font = (NodeFont)Parse(value.ToString()).RootNode.FirstChildNode;
+            Assert.Equal(Color.FromArgb(0x1e, 0x90, 0xfe).ToArgb(), font.Color.ToArgb());
+        }
+
+        [Fact]
         public void EntitiesBecomeTextAndNonBreakingSpacesMerge()
         {
             ParsedFormattedTextValue value = Parse("1 &lt; 2 &amp;&amp; 3 &gt; 2&nbsp;&nbsp;&nbsp;ok");
