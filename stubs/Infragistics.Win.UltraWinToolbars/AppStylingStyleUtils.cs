@@ -1,5 +1,5 @@
 // Plain stand-in for part of the Infragistics.Win.UltraWinToolbars library, which can't be had: the
-// manager's code (UltraToolbarsManager.2.cs) names the part's style helpers as AppStyling.StyleUtils;
+// manager's code (UltraToolbarsManager.AppearanceResolution.cs) names the part's style helpers as AppStyling.StyleUtils;
 // they are the part's own StyleUtils (StyleUtils.cs), which this passes on to.
 
 using System;

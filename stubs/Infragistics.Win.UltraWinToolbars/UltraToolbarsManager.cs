@@ -1,6 +1,6 @@
 // Plain stand-in for part of the Infragistics.Win.UltraWinToolbars library, which can't be had:
 // the members of UltraToolbarsManager that the program and the part's own files (UltraToolbarsManager.cs,
-// .2.cs, .3.cs, beside this partial class) use and don't define. The part's own files initialize the
+// .AppearanceResolution.cs, .Interfaces.cs, beside this partial class) use and don't define. The part's own files initialize the
 // manager (BeginInit, EndInit: the dock areas, the tools' shared properties, the form's events); this
 // part keeps the toolbars, tools, settings and state, shows the toolbars in the dock areas, and raises
 // the tool events. There is no customizing, dragging, floating or MDI merging here: the toolbars stay

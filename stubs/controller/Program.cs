@@ -3,7 +3,7 @@
 // It reads the program's commands on standard input and writes the gateway's frames on
 // standard output; start.sh puts it on a pseudo-terminal. It answers from its own state (the
 // network it is on, the devices that have joined, what was written to each device), never from
-// a fixed transcript. The frames are the ones JetStream's parser reads (009 Parser.2.vb) and its
+// a fixed transcript. The frames are the ones JetStream's parser reads (009 Parser.ParseData.vb) and its
 // libraries write (010 GulfStreamCL.vb, 002 Comm.vb).
 
 using System;
