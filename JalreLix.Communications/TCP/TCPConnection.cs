@@ -225,12 +225,10 @@ namespace JalreLix.Communications.TCP
 
                 if (bytesRead > 0)
                 {
-                    String tempResponsePage = null;
-                    tempResponsePage = System.Text.Encoding.ASCII.GetString(state.data, 0, bytesRead);
                     byte[] received = new byte[bytesRead];
                     Array.Copy(state.data, received, bytesRead);
 
-                    state.page = tempResponsePage;
+                    state.page = System.Text.Encoding.ASCII.GetString(state.data, 0, bytesRead);
 
                     state.data = new byte[256];
                     state.skt.BeginReceive(state.data, 0, state.data.Length,
