@@ -245,7 +245,7 @@ namespace Infragistics.Win.FormattedLinkLabel
             #region Member Variables
 
             ArrayList lineItems = this.currLineInfo.LineItems;
-            int maxHeight = 0,
+            int maxBelow = 0,
                 maxTop = 0,
                 maxBottom = 0,
                 maxAbove = 0,
@@ -296,7 +296,7 @@ namespace Infragistics.Win.FormattedLinkLabel
 
                     int top = currLineInfo.TopBaseLine + item.Offset;
                     int bottom = top + item.size.Height;
-                    maxHeight = Math.Max(maxHeight, bottom - currLineInfo.TopBaseLine);
+                    maxBelow = Math.Max(maxBelow, bottom - currLineInfo.TopBaseLine);
                 }
                 else
                 {
@@ -315,7 +315,7 @@ namespace Infragistics.Win.FormattedLinkLabel
             }
 
             // The line height covers the largest extents above and below each baseline.
-            this.currLineInfo.Bottom = this.currLineInfo.Top + Math.Max(maxTop + maxHeight, maxAbove + maxBottom);
+            this.currLineInfo.Bottom = this.currLineInfo.Top + Math.Max(maxTop + maxBelow, maxAbove + maxBottom);
             this.currLineInfo.TopBaseLine = this.currLineInfo.Top + maxTop;
             this.currLineInfo.BottomBaseLine = this.currLineInfo.Bottom - maxBottom;
 
