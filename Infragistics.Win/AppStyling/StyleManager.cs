@@ -637,9 +637,8 @@ namespace Infragistics.Win.AppStyling
                     {
                         // get a loop going and shift bitfields as necessary..
                         long bit = 1; 
-                        // Only states present both here and in the merged mask are visited. A
-                        // style's States array stores only its own set bits in ascending order, so
-                        // each entry is located by its position among the style's own state bits.
+                        // Only states present both here and in the merged mask are visited, and
+                        // each is looked up among the style's own states.
                         long indexer = (long) styleInfo.StateFlags & (long) mergedStates;
 
                         // Ascending-bit scan: a bit is cleared as it is consumed, and the loop
@@ -651,7 +650,7 @@ namespace Infragistics.Win.AppStyling
                                 indexer ^= bit;
                                 // find which appearance flag index we should be working with..
                                 int mergedAppFlagIndex = StyleUtilities.IndexOfBit( bit, (long) mergedStates );
-                                StateInfo info = styleInfo.States[StyleUtilities.IndexOfBit( bit, (long) styleInfo.StateFlags )];
+                                StateInfo info = styleInfo.GetState( (RoleState) bit );
                                 // Flags accumulate across roles and sets. The second pass needs
                                 // the final union before any values are placed.
                                 mergedFlags[mergedAppFlagIndex] |= info.AppearanceFlags;
@@ -712,7 +711,7 @@ namespace Infragistics.Win.AppStyling
                             {
                                 indexer ^= bit;
                                 int mergedAppFlagIndex = StyleUtilities.IndexOfBit( bit, (long) mergedStates );
-                                StateInfo info = styleInfo.States[StyleUtilities.IndexOfBit( bit, (long) styleInfo.StateFlags )];
+                                StateInfo info = styleInfo.GetState( (RoleState) bit );
                                 // Resources are merged after the state's own values, for each
                                 // state in turn.
                                 StyleUtilities.MergeArrays( info.AppearanceValues, (long)info.AppearanceFlags, mergedValues[mergedAppFlagIndex], (long)mergedFlags[mergedAppFlagIndex] );
