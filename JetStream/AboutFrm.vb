@@ -50,7 +50,7 @@ Public NotInheritable Class AboutFrm
             TextBoxDescription.Text = "WAR EAGLE! To get out of Auburn mode click the logo to the left again or close the program."
         Else
             auburnmode = False
-            Sound.PlayWaveSystem("SystemExclaimation")
+            Sound.PlayWaveSystem("SystemExclamation")
             ' The main form's colours are copied from GlobalData.aboutForm, not from saved
             ' originals.
             GlobalData.mainForm.BackColor = GlobalData.aboutForm.BackColor
