@@ -83,7 +83,7 @@ Public Class AvailableNetworks
         If gulfstreamcl.netSettObj.PANID = "" Then
             ' id is only set when a list item is activated, so without a selection this checks
             ' PanList(0).
-            If gulfstreamcl.PanList(id) Is Nothing Then
+            If id >= gulfstreamcl.PanList.Count OrElse gulfstreamcl.PanList(id) Is Nothing Then
                 MsgBox("Please select a network to join")
             Else
                 UltraButton1.Enabled = False
