@@ -31,6 +31,7 @@ Public Class DeviceCtrl
                     gulfstreamcl.ActivateDevice(CInt(Tag), gulfstreamcl.DeviceList(Tag).PresetLevel, gulfstreamcl.DeviceList(Tag).Softrateon)
             If gulfstreamcl.Connected And gulfstreamcl.DeviceList(Tag).Captured Then gulfstreamcl.SendDevice(CInt(Tag), Script.GATE, False)
         Catch ex As Exception
+            MsgBox("An error occurred while attempting to send the preset level to the device: " & ex.Message, MsgBoxStyle.Critical)
         End Try
     End Sub
 
@@ -44,6 +45,7 @@ Public Class DeviceCtrl
                     gulfstreamcl.ActivateDevice(Tag, gulfstreamcl.DeviceList(Tag).PresetLevel, gulfstreamcl.DeviceList(Tag).Softrateon)
             If gulfstreamcl.Connected And gulfstreamcl.DeviceList(Tag).Captured Then gulfstreamcl.SendDevice(Tag, Script.GATE, False)
         Catch ex As Exception
+            MsgBox("An error occurred while attempting to send the preset level to the device: " & ex.Message, MsgBoxStyle.Critical)
         End Try
     End Sub
 
