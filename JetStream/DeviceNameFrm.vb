@@ -84,13 +84,13 @@ Public Class DeviceNameFrm
             locationbox.Items(locationbox.Items.Count - 1).DataValue = "ROOM" & (AddZeroes(count, 2))
          End If
       Next
-      ' Assumes the list holds "None" at index 0, then one entry per floor in FloorList order,
-      ' then one per room. With 3 floors and RoomID 2, the index is 3 + 2 + 1 = 6.
+      ' Only active floors and rooms are listed, so the entry is found by its DataValue. "None"
+      ' at index 0 is selected when no listed entry matches.
       If gulfstreamcl.DeviceList(dev).RoomID <> -1 Then
-         locationbox.SelectedIndex = gulfstreamcl.FloorList.Count + gulfstreamcl.DeviceList(dev).RoomID + 1
+         locationbox.SelectedIndex = FindLocationIndex("ROOM" & (AddZeroes(gulfstreamcl.DeviceList(dev).RoomID, 2)))
       Else
          If gulfstreamcl.DeviceList(dev).FloorID <> -1 Then
-            locationbox.SelectedIndex = gulfstreamcl.DeviceList(dev).FloorID + 1
+            locationbox.SelectedIndex = FindLocationIndex("FLOOR" & (AddZeroes(gulfstreamcl.DeviceList(dev).FloorID, 2)))
          Else
             locationbox.SelectedIndex = 0
          End If
@@ -107,6 +107,15 @@ Public Class DeviceNameFrm
       End If
 
    End Sub
+   Private Function FindLocationIndex(ByVal key As String) As Integer
+      Dim i As Integer
+      For i = 1 To locationbox.Items.Count - 1
+         If CStr(locationbox.Items(i).DataValue) = key Then
+            Return i
+         End If
+      Next
+      Return 0
+   End Function
    Public Sub refreshMe(ByVal shortid As String, ByVal close As Boolean)
 
       ' Calls from another thread are re-posted to the UI thread through BeginInvoke. The call
