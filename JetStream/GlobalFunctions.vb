@@ -55,7 +55,7 @@ Module GlobalFunctions
         If nth > System.DateTime.DaysInMonth(year, month) Then Return False
         Dim dtNew As New System.DateTime(year, month, nth)
 
-        If dt.Day >= dtNew.Day Then Return True Else Return False
+        If dt.Day = dtNew.Day Then Return True Else Return False
     End Function
     ''' <summary>
     ''' DeviceList can hold Nothing slots, so only filled slots are counted and Count is not used
@@ -245,41 +245,41 @@ Module GlobalFunctions
             Select Case Month
                 Case 1
                     daysInMonth = 31
-                    dtStart = CDate("Jan 1, " + System.DateTime.Now.Year.ToString)
+                    dtStart = New System.DateTime(System.DateTime.Now.Year, 1, 1)
                     dblStartVal = dtStart.ToOADate
                 Case 2
                     daysInMonth = 28
-                    dtStart = CDate("Feb 1, " + System.DateTime.Now.Year.ToString)
+                    dtStart = New System.DateTime(System.DateTime.Now.Year, 2, 1)
                     dblStartVal = dtStart.ToOADate
                 Case 3 : daysInMonth = 31
-                    dtStart = CDate("March 1, " + System.DateTime.Now.Year.ToString)
+                    dtStart = New System.DateTime(System.DateTime.Now.Year, 3, 1)
                     dblStartVal = dtStart.ToOADate
                 Case 4 : daysInMonth = 30
-                    dtStart = CDate("April 1, " + System.DateTime.Now.Year.ToString)
+                    dtStart = New System.DateTime(System.DateTime.Now.Year, 4, 1)
                     dblStartVal = dtStart.ToOADate
                 Case 5 : daysInMonth = 31
-                    dtStart = CDate("May 1, " + System.DateTime.Now.Year.ToString)
+                    dtStart = New System.DateTime(System.DateTime.Now.Year, 5, 1)
                     dblStartVal = dtStart.ToOADate
                 Case 6 : daysInMonth = 30
-                    dtStart = CDate("June 1, " + System.DateTime.Now.Year.ToString)
+                    dtStart = New System.DateTime(System.DateTime.Now.Year, 6, 1)
                     dblStartVal = dtStart.ToOADate
                 Case 7 : daysInMonth = 31
-                    dtStart = CDate("July 1, " + System.DateTime.Now.Year.ToString)
+                    dtStart = New System.DateTime(System.DateTime.Now.Year, 7, 1)
                     dblStartVal = dtStart.ToOADate
                 Case 8 : daysInMonth = 31
-                    dtStart = CDate("August 1, " + System.DateTime.Now.Year.ToString)
+                    dtStart = New System.DateTime(System.DateTime.Now.Year, 8, 1)
                     dblStartVal = dtStart.ToOADate
                 Case 9 : daysInMonth = 30
-                    dtStart = CDate("September 1, " + System.DateTime.Now.Year.ToString)
+                    dtStart = New System.DateTime(System.DateTime.Now.Year, 9, 1)
                     dblStartVal = dtStart.ToOADate
                 Case 10 : daysInMonth = 31
-                    dtStart = CDate("October 1, " + System.DateTime.Now.Year.ToString)
+                    dtStart = New System.DateTime(System.DateTime.Now.Year, 10, 1)
                     dblStartVal = dtStart.ToOADate
                 Case 11 : daysInMonth = 30
-                    dtStart = CDate("November 1, " + System.DateTime.Now.Year.ToString)
+                    dtStart = New System.DateTime(System.DateTime.Now.Year, 11, 1)
                     dblStartVal = dtStart.ToOADate
                 Case 12 : daysInMonth = 31
-                    dtStart = CDate("December 1, " + System.DateTime.Now.Year.ToString)
+                    dtStart = New System.DateTime(System.DateTime.Now.Year, 12, 1)
                     dblStartVal = dtStart.ToOADate
             End Select
             ' Column 1 of arrSunriseTable feeds the sunrise result and column 2 the sunset result,
