@@ -132,7 +132,7 @@ Partial Module GlobalSubs
             tempnode.Override.ActiveNodeAppearance.BackColor = Color.fromarGB(124, 128, 255)
             tempnode.Override.ActiveNodeAppearance.BackColor2 = Color.fromarGB(0, 0, 192)
             tempnode.Override.ActiveNodeAppearance.BackGradientStyle = GradientStyle.Vertical
-            GlobalData.RootNode.Expanded = True
+            tnode.Expanded = True
         Catch ex As Exception
             ' Outside debug mode errors are swallowed and the scene simply does not appear.
             If GlobalData.DebugMode Then MsgBox("An error occurred while attempting add scene: " & ex.ToString, MsgBoxStyle.Critical)
@@ -148,13 +148,17 @@ Partial Module GlobalSubs
                     ' InStr matches the extension anywhere in the path, and only in all-upper or
                     ' all-lower case.
                     If InStr(openfdlg.filename, ".JTS") > 0 Or InStr(openfdlg.filename, ".jts") > 0 Or InStr(openfdlg.filename, ".GS") > 0 Or InStr(openfdlg.filename, ".gs") > 0 Then
-                        ' CurrentFileName must be set before UpdatePreviousFiles, which reads it.
-                        GlobalData.CurrentFileName = openfdlg.FileName
-                        UpdatePreviousFiles()
                         Dim reader As New XmlSerializer(GetType(JetStream_Lib.GulfStreamCL))
                         Dim file As Object = New System.IO.FileStream(openfdlg.filename, FileMode.Open)
                         Dim newGulf As JetStream_Lib.GulfStreamCL
-                        newGulf = CType(reader.Deserialize(file), JetStream_Lib.GulfStreamCL)
+                        Try
+                            newGulf = CType(reader.Deserialize(file), JetStream_Lib.GulfStreamCL)
+                        Finally
+                            file.close()
+                        End Try
+                        ' CurrentFileName must be set before UpdatePreviousFiles, which reads it.
+                        GlobalData.CurrentFileName = openfdlg.FileName
+                        UpdatePreviousFiles()
                         GlobalData.CondoModeDevNum = 0
                         ' The lists must be copied in before the trees are regenerated, because
                         ' both trees are built from GlobalData.gulfstreamcl.
@@ -164,7 +168,6 @@ Partial Module GlobalSubs
                         GlobalData.CurrentDevice = -1
                         GlobalData.CurrentScene = -1
                         GlobalData.pnlView = "ROOTVIEW"
-                        file.close()
                         GlobalData.ReplaceMode = True
                         If GlobalData.deviceForm Is Nothing Then
 
@@ -197,7 +200,11 @@ Partial Module GlobalSubs
                 Dim reader As New XmlSerializer(GetType(JetStream_Lib.GulfStreamCL))
                 Dim file As Object = New System.IO.FileStream(openfl, FileMode.Open)
                 Dim newGulf As JetStream_Lib.GulfStreamCL
-                newGulf = CType(reader.Deserialize(file), JetStream_Lib.GulfStreamCL)
+                Try
+                    newGulf = CType(reader.Deserialize(file), JetStream_Lib.GulfStreamCL)
+                Finally
+                    file.close()
+                End Try
                 GlobalData.CondoModeDevNum = 0
                 GlobalData.CurrentDevice = -1
                 GlobalData.pnlView = "ROOTVIEW"
@@ -205,7 +212,6 @@ Partial Module GlobalSubs
                 copyData(newGulf)
                 GenerateDevTree()
                 GenerateSceneTree()
-                file.close()
                 GlobalData.CurrentFileName = openfl
                 GlobalData.ReplaceMode = True
                 Dim phrase As String
@@ -305,19 +311,29 @@ Partial Module GlobalSubs
                     Dim reader As New XmlSerializer(GetType(JetStream_Lib.GulfStreamCL))
                     ' StreamWriter replaces any existing file with the same name.
                     Dim file As New System.IO.StreamWriter(GlobalData.CurrentFileName)
-                    reader.Serialize(file, GlobalData.gulfstreamcl)
-                    file.close()
+                    Try
+                        reader.Serialize(file, GlobalData.gulfstreamcl)
+                    Finally
+                        file.close()
+                    End Try
                 End If
             Else
                 Dim reader As New XmlSerializer(GetType(JetStream_Lib.GulfStreamCL))
                 Dim file As New System.IO.StreamWriter(GlobalData.CurrentFileName)
-                UpdatePreviousFiles()
-                reader.Serialize(file, GlobalData.gulfstreamcl)
-                file.close()
+                Try
+                    UpdatePreviousFiles()
+                    reader.Serialize(file, GlobalData.gulfstreamcl)
+                Finally
+                    file.close()
+                End Try
             End If
         Catch ex As Exception
-            ' Outside debug mode a failed save gives no message.
-            If GlobalData.DebugMode Then MsgBox("An error occurred while attempting save file: " & ex.ToString, MsgBoxStyle.Critical)
+            ' Outside debug mode a failed save gives a short message without the details.
+            If GlobalData.DebugMode Then
+                MsgBox("An error occurred while attempting save file: " & ex.ToString, MsgBoxStyle.Critical)
+            Else
+                MsgBox("The file could not be saved: " & ex.Message, MsgBoxStyle.Critical)
+            End If
         End Try
     End Sub
     ''' <summary>
@@ -338,6 +354,7 @@ Partial Module GlobalSubs
 
                     Try
                         GlobalData.mainForm.PnlFrm.Controls.Clear()
+                        If Not GlobalData.CurrentForm Is Nothing Then GlobalData.CurrentForm.Dispose()
                         GlobalData.CurrentForm = Nothing
                     Catch ex As Exception
                     Finally
@@ -366,6 +383,7 @@ Partial Module GlobalSubs
 
                     Try
                         GlobalData.mainForm.PnlFrm.Controls.Clear()
+                        If Not GlobalData.CurrentForm Is Nothing Then GlobalData.CurrentForm.Dispose()
                         GlobalData.CurrentForm = Nothing
                     Catch ex As Exception
                     Finally
@@ -390,6 +408,7 @@ Partial Module GlobalSubs
 
                     Try
                         GlobalData.mainForm.PnlFrm.Controls.Clear()
+                        If Not GlobalData.CurrentForm Is Nothing Then GlobalData.CurrentForm.Dispose()
                         GlobalData.CurrentForm = Nothing
                     Catch ex As Exception
                     Finally
