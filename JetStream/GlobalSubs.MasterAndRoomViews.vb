@@ -13,7 +13,7 @@ Partial Module GlobalSubs
 
     Sub showMCS()
         ' Lays out every dimmer, GRAFIK Eye QS, keypad and remote as panels in a grid on PnlFrm.
-        ' Any exception after the clean-up step ends the layout without a message, leaving the
+        ' Any exception after the clean-up step ends the layout with a message, leaving the
         ' panels placed so far.
         GlobalData.DisplayMode = GlobaldataDisplayMode.showmcs
         Dim counter As Integer
@@ -27,6 +27,11 @@ Partial Module GlobalSubs
                 ' Clean-up errors are swallowed on purpose so that the redraw still runs. Dimmer
                 ' panels come back through their Parent assignment, while keypad panels are
                 ' created fresh on every call.
+                For i As Integer = GlobalData.mainForm.PnlFrm.Controls.Count - 1 To 0 Step -1
+                    If TypeOf GlobalData.mainForm.PnlFrm.Controls(i) Is KeypadCtrl Then
+                        GlobalData.mainForm.PnlFrm.Controls(i).Dispose()
+                    End If
+                Next
                 GlobalData.mainForm.PnlFrm.Controls.Clear()
                 If GlobalData.CurrentForm IsNot Nothing Then
                     GlobalData.CurrentForm.Dispose()
@@ -86,7 +91,7 @@ Partial Module GlobalSubs
 
                             ' PresetLevel must stay within the bar's range and within 0-100. Above
                             ' 100 the scaled colour passes 255 and FromArgb throws, which the
-                            ' outer Catch turns into a silent stop for every device after this
+                            ' outer Catch turns into a reported stop for every device after this
                             ' one.
                             GlobalData.arrDeviceControl(counter).presetBar.Value = GlobalData.gulfstreamcl.DeviceList(counter).PresetLevel
 
@@ -262,7 +267,7 @@ Partial Module GlobalSubs
                 End If
             Next
         Catch ex As Exception
-
+            MsgBox(ex.Message)
         End Try
 
 
@@ -272,7 +277,7 @@ Partial Module GlobalSubs
 
     Sub showRoom(ByVal id As Integer)
         ' Same layout as showMCS, but limited to the devices whose RoomID equals id. Any exception
-        ' after the clean-up step ends the layout without a message.
+        ' after the clean-up step ends the layout with a message.
         GlobalData.DisplayMode = GlobaldataDisplayMode.showmcs
         Dim counter As Integer
         Dim k As Integer
@@ -283,6 +288,11 @@ Partial Module GlobalSubs
         Try
             Try
                 ' Clean-up errors are swallowed so that the room still gets redrawn.
+                For i As Integer = GlobalData.mainForm.PnlFrm.Controls.Count - 1 To 0 Step -1
+                    If TypeOf GlobalData.mainForm.PnlFrm.Controls(i) Is KeypadCtrl Then
+                        GlobalData.mainForm.PnlFrm.Controls(i).Dispose()
+                    End If
+                Next
                 GlobalData.mainForm.PnlFrm.Controls.Clear()
                 If GlobalData.CurrentForm IsNot Nothing Then
                     GlobalData.CurrentForm.Dispose()
@@ -495,7 +505,7 @@ Partial Module GlobalSubs
                 End If
             Next
         Catch ex As Exception
-
+            MsgBox(ex.Message)
         End Try
 
     End Sub
