@@ -30,6 +30,11 @@ Partial Module GlobalSubs
             Try
                 ' Detaches every panel. Load panels from arrDeviceControl are reattached through
                 ' Parent, while keypad panels are rebuilt each time.
+                For c = mainForm.PnlFrm.Controls.Count - 1 To 0 Step -1
+                    If TypeOf mainForm.PnlFrm.Controls(c) Is KeypadCtrl Then
+                        mainForm.PnlFrm.Controls(c).Dispose()
+                    End If
+                Next
                 mainForm.PnlFrm.Controls.Clear()
                 If CurrentForm Is Nothing = False Then
                     CurrentForm.Dispose()
@@ -85,7 +90,7 @@ Partial Module GlobalSubs
                                     ' Recomputed from each control's width. Example: a panel 800
                                     ' wide and controls 200 wide give 4 per row, so column 5 lands
                                     ' at column 1, row 1, i.e. x = 200, y = one control height.
-                                    HorizontalThreshold = mainForm.PnlFrm.Width \ arrDeviceControl(i).Width
+                                    HorizontalThreshold = Math.Max(1, mainForm.PnlFrm.Width \ arrDeviceControl(i).Width)
 
                                     control_width = (column Mod (HorizontalThreshold)) * arrDeviceControl(i).Width
                                     ' "/" is floating division here, so Floor is what turns it
@@ -165,7 +170,7 @@ Partial Module GlobalSubs
                                     End If
                                     Keypad.devNameLbl.Text = label & gulfstreamcl.DeviceList(i).Name
 
-                                    HorizontalThreshold = mainForm.PnlFrm.Width \ Keypad.Width
+                                    HorizontalThreshold = Math.Max(1, mainForm.PnlFrm.Width \ Keypad.Width)
                                     control_width = (column Mod (HorizontalThreshold)) * Keypad.Width
                                     row = Math.Floor(column / HorizontalThreshold)
                                     control_height = row * Keypad.Height
@@ -198,7 +203,7 @@ Partial Module GlobalSubs
                                 End If
                                 Keypad.devNameLbl.Text = label & gulfstreamcl.DeviceList(i).Name
 
-                                HorizontalThreshold = mainForm.PnlFrm.Width \ Keypad.Width
+                                HorizontalThreshold = Math.Max(1, mainForm.PnlFrm.Width \ Keypad.Width)
                                 control_width = (column Mod (HorizontalThreshold)) * Keypad.Width
                                 row = Math.Floor(column / HorizontalThreshold)
                                 control_height = row * Keypad.Height
