@@ -322,10 +322,9 @@ Partial Module GlobalSubs
             deviceForm.devIDTB.ReadOnly = True
         End If
 
-        ' The live reading boxes are always blank when this sub returns.
+        ' The signal, current and level boxes are always blank when this sub returns.
         deviceForm.signaltb.Text = ""
         deviceForm.currentTB.Text = ""
-        deviceForm.firmtb.Text = ""
         deviceForm.levelTB.Text = ""
     End Sub
 
