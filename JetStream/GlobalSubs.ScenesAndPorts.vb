@@ -52,7 +52,7 @@ Partial Module GlobalSubs
                     deviceID = gulfstreamcl.SceneList(CurrentScene).loads(j).DeviceID
                     If gulfstreamcl.DeviceList(deviceID).Active Then
                         arrSceneControl(j).Parent = sceneForm.controlPnl
-                        arrSceneControl(j).devNameLbl.Text = gulfstreamcl.DeviceList(j).Name
+                        arrSceneControl(j).devNameLbl.Text = gulfstreamcl.DeviceList(deviceID).Name
                         ' Controls are laid out left to right and wrap by panel width. Example: a
                         ' 600 wide panel and a 190 wide control give 3 per row, so the 5th shown
                         ' control (countvar 4) goes to column 1, row 1, at (190, Height). The
@@ -272,51 +272,51 @@ Partial Module GlobalSubs
                 Select Case i
                     Case 1
                         DaysInMonth = 31
-                        dateHolder = CDate("Jan 1, " & DateTime.Now.Year.ToString)
+                        dateHolder = New Date(DateTime.Now.Year, 1, 1)
                         tempHolder = dateHolder.ToOADate
                     Case 2
-                        DaysInMonth = 28
-                        dateHolder = CDate("Feb 1, " & DateTime.Now.Year.ToString)
+                        DaysInMonth = DateTime.DaysInMonth(DateTime.Now.Year, 2)
+                        dateHolder = New Date(DateTime.Now.Year, 2, 1)
                         tempHolder = dateHolder.ToOADate
                     Case 3
                         DaysInMonth = 31
-                        dateHolder = CDate("March 1, " & DateTime.Now.Year.ToString)
+                        dateHolder = New Date(DateTime.Now.Year, 3, 1)
                         tempHolder = dateHolder.ToOADate
                     Case 4
                         DaysInMonth = 30
-                        dateHolder = CDate("April 1, " & DateTime.Now.Year.ToString)
+                        dateHolder = New Date(DateTime.Now.Year, 4, 1)
                         tempHolder = dateHolder.ToOADate
                     Case 5
                         DaysInMonth = 31
-                        dateHolder = CDate("May 1, " & DateTime.Now.Year.ToString)
+                        dateHolder = New Date(DateTime.Now.Year, 5, 1)
                         tempHolder = dateHolder.ToOADate
                     Case 6
                         DaysInMonth = 30
-                        dateHolder = CDate("June 1, " & DateTime.Now.Year.ToString)
+                        dateHolder = New Date(DateTime.Now.Year, 6, 1)
                         tempHolder = dateHolder.ToOADate
                     Case 7
                         DaysInMonth = 31
-                        dateHolder = CDate("July 1, " & DateTime.Now.Year.ToString)
+                        dateHolder = New Date(DateTime.Now.Year, 7, 1)
                         tempHolder = dateHolder.ToOADate
                     Case 8
                         DaysInMonth = 31
-                        dateHolder = CDate("August 1, " & DateTime.Now.Year.ToString)
+                        dateHolder = New Date(DateTime.Now.Year, 8, 1)
                         tempHolder = dateHolder.ToOADate
                     Case 9
                         DaysInMonth = 30
-                        dateHolder = CDate("September 1, " & DateTime.Now.Year.ToString)
+                        dateHolder = New Date(DateTime.Now.Year, 9, 1)
                         tempHolder = dateHolder.ToOADate
                     Case 10
                         DaysInMonth = 31
-                        dateHolder = CDate("October 1, " & DateTime.Now.Year.ToString)
+                        dateHolder = New Date(DateTime.Now.Year, 10, 1)
                         tempHolder = dateHolder.ToOADate
                     Case 11
                         DaysInMonth = 30
-                        dateHolder = CDate("November 1, " & DateTime.Now.Year.ToString)
+                        dateHolder = New Date(DateTime.Now.Year, 11, 1)
                         tempHolder = dateHolder.ToOADate
                     Case 12
                         DaysInMonth = 31
-                        dateHolder = CDate("December 1, " & DateTime.Now.Year.ToString)
+                        dateHolder = New Date(DateTime.Now.Year, 12, 1)
                         tempHolder = dateHolder.ToOADate
                 End Select
                 '* WildCard Moved here for organization
