@@ -156,6 +156,7 @@ Partial Module GlobalSubs
             emberid = gulfstreamcl.DeviceList(devid).tpdevice(x)
             If emberid IsNot Nothing And gulfstreamcl.Connected And gulfstreamcl.DeviceList(devid).Captured Then
                 gulfstreamcl.RemoveThirdPartyDevice(devid, emberid)
+                remains = False
                 For Y As Integer = 0 To gulfstreamcl.DeviceList(devid).tpdevice.Length - 1
                     If gulfstreamcl.DeviceList(devid).tpdevice(Y) = emberid Then
                         gulfstreamcl.DeviceList(devid).tpdevice(Y) = Nothing
