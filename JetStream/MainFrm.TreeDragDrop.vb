@@ -777,11 +777,13 @@ Partial Public Class MainFrm
                     ' The empty check comes first so Substring is never called on an empty
                     ' pnlView.
                     If (pnlView <> "") AndAlso pnlView.Substring(0, 4) = "ROOM" AndAlso room = CInt(pnlView.Substring(4, 2)) Then
-                        ' The room's FloorID is still read after DeleteRoom. Only a room with no
-                        ' floor clears the panel here; both branches reset the view to the root.
+                        ' The room's FloorID is still read after DeleteRoom. Both branches clear
+                        ' the panel and reset the view to the root.
                         If gulfstreamcl.RoomList(room).FloorID > -1 Then
                             Dim floor As Integer = gulfstreamcl.RoomList(room).FloorID
                             Dim isroom As Boolean = True
+                            PnlFrm.Controls.Clear()
+                            CurrentForm = Nothing
                             pnlView = "ROOTVIEW"
                             CurrentRoom = -1
                         Else
