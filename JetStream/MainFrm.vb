@@ -152,9 +152,11 @@ Partial Public Class MainFrm
         End If
         ' Events are added last, under the device node found by key, so every device must already
         ' have been placed above.
+        If gulfstreamcl.DeviceList IsNot Nothing Then
         For d = 0 To gulfstreamcl.DeviceList.Count - 1 'finally, populate events
             If gulfstreamcl.DeviceList(d) IsNot Nothing Then
                 DeviceChildNode = mainForm.DeviceTree.GetNodeByKey("DEVICE" & AddZeroes(d, 3))
+                If DeviceChildNode IsNot Nothing Then
                 For ev = 0 To gulfstreamcl.DeviceList(d).eventlist.Count - 1
                     ' Event keys put the event index (2 digits) before the device index (3
                     ' digits), so event 4 of device 12 is "EVENT04012". No handler here parses
@@ -173,8 +175,10 @@ Partial Public Class MainFrm
                         EventChildNode.Override.NodeAppearance.Image = Nothing
                     End If
                 Next
+                End If
             End If
         Next d
+        End If
         ' This restores pnlView from the current node (the root's view is "ROOTVIEW") and expands
         ' its parent and grandparent so the node is visible after the rebuild.
         If ReportIn = False And CurrentNode IsNot Nothing Then
@@ -254,19 +258,19 @@ Partial Public Class MainFrm
                     ' pnlView holds a tree key such as "ROOM05". Its prefix chooses the view and
                     ' the digits are converted back to an index. Anything unrecognised falls back
                     ' to the root view.
-                    If pnlView.Substring(0, 4) = "ROOM" Then
+                    If pnlView.StartsWith("ROOM") Then
                         r = pnlView.Substring(4, 2)
                         showRoom(r)
                         CurrentNode = DeviceTree.GetNodeByKey("ROOM" & AddZeroes(r, 2))
                         DeviceTree.ActiveNode = CurrentNode
                         DeviceTree.ActiveNode.Selected = True
-                    ElseIf pnlView.Substring(0, 5) = "FLOOR" Then
+                    ElseIf pnlView.StartsWith("FLOOR") Then
                         d = pnlView.Substring(5, 2)
                         showFloor(d)
                         CurrentNode = DeviceTree.GetNodeByKey("FLOOR" & AddZeroes(d, 2))
                         DeviceTree.ActiveNode = CurrentNode
                         DeviceTree.ActiveNode.Selected = True
-                    ElseIf pnlView.Substring(0, 6) = "DEVICE" Then
+                    ElseIf pnlView.StartsWith("DEVICE") Then
                         d = pnlView.Substring(6, 3)
                         ShowDevice(d, 0)
                         CurrentNode = DeviceTree.GetNodeByKey("DEVICE" & AddZeroes(d, 3))
@@ -416,6 +420,7 @@ Partial Public Class MainFrm
                 ' keeps its first 32. Floor and room names are stored uncut.
                 If e.TreeNode.Text.Length > 32 Then
                     gulfstreamcl.DeviceList(CurrentDevice).Name = e.TreeNode.Text.Substring(0, 32)
+                    e.TreeNode.Text = gulfstreamcl.DeviceList(CurrentDevice).Name
                 Else
                     gulfstreamcl.DeviceList(CurrentDevice).Name = e.TreeNode.Text
                 End If
