@@ -256,9 +256,9 @@ end1:
                      ByVal FullPath As String, Optional ByVal append As Boolean = True) As Boolean
         Dim bAns As Boolean = False
         Dim objReader As System.IO.StreamWriter
+        Dim objFStream As FileStream = Nothing
 
         Try
-            Dim objFStream As FileStream
             If append Then
                 ' Append creates the file if it is missing; Create overwrites an existing one.
                 objFStream = New FileStream(FullPath, FileMode.Append, FileAccess.Write)
@@ -273,6 +273,10 @@ end1:
             ' Reached only when every step succeeded; any exception returns False.
             bAns = True
         Catch Ex As Exception
+            Try
+                If objFStream IsNot Nothing Then objFStream.Dispose()
+            Catch
+            End Try
         End Try
 
         Return bAns
@@ -281,8 +285,8 @@ end1:
 
     Public Sub SendMail(ByVal strFrom As String, ByVal strTo As String, ByVal strSubject As String, ByVal strBody As String, ByVal strAttachments As String)
         Dim oFrom As System.Net.Mail.MailAddress
-        Dim oMsg As System.Net.Mail.MailMessage
-        Dim oSmtp As System.Net.Mail.SmtpClient
+        Dim oMsg As System.Net.Mail.MailMessage = Nothing
+        Dim oSmtp As System.Net.Mail.SmtpClient = Nothing
 
         Try
             oMsg = New System.Net.Mail.MailMessage
@@ -313,6 +317,9 @@ end1:
 
         Catch ex As Exception
             MsgBox("Failed to send email: " & ex.Message)
+        Finally
+            If oMsg IsNot Nothing Then oMsg.Dispose()
+            If oSmtp IsNot Nothing Then oSmtp.Dispose()
         End Try
     End Sub
 
