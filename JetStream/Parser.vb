@@ -32,7 +32,7 @@ Partial Module Parser
     ''' </summary>
     Public displayMsgThread As New Thread(oThread2) 'thread created when a report-in is processed
     Public nameDeviceThread As New Thread(oThread) 'thread created when a report-in is processed
-    Public nameRemoteThread As New Thread(oThread3)
+    Public nameRemoteThread As New Thread(oThread4)
     Public nameSensorThread As New Thread(oThread5)
     Dim reportinthread As New Thread(oThread4)
 
