@@ -177,7 +177,7 @@ Public Class ProgressFrm
             timerEnergyScan.Enabled = False
             Dim minenergy As Integer
             For i As Integer = 0 To gulfstreamcl.MaximumChannel
-                If i <> 13 Then
+                If i <> 2 Then
 
                     If gulfstreamcl.Channel(i).energyScanComplete Then
                         ' A minimum of 0 means no channel has been picked yet.
@@ -241,6 +241,7 @@ Public Class ProgressFrm
                     ' Each node on a channel weighs as much as 100 units of energy. Energy 40 with
                     ' 2 nodes scores 240 and beats energy 10 with 3 nodes, which scores 310.
                     maxnodes = gulfstreamcl.Channel(0).Energy + (gulfstreamcl.Channel(0).NodeCount * 100)
+                    optimalChannel = 0
                     For i As Integer = 1 To gulfstreamcl.MaximumChannel
                         If i <> 2 Then
                             If gulfstreamcl.Channel(i).energyScanComplete Then
@@ -279,6 +280,7 @@ Public Class ProgressFrm
                     networkNameForm.hexchannel = converted
                     networkNameForm.ShowDialog()
                     Me.Close()
+                    Exit Sub
                 Else
                     ' Not every channel has been checked for networks yet. Pick the quietest
                     ' channel not yet active-scanned, then scan it below.
