@@ -337,7 +337,7 @@ Imports Com_Lib.Comm_Functions
                     strMSB = Hex(lsb)
                     strParams &= AddZeroes(strMSB.ToString, 2)
 
-                    timeout = tap.SceneTimeout
+                    timeout = doubletap.SceneTimeout
                     msb = timeout >> 8
                     lsb = timeout Mod 256
 
