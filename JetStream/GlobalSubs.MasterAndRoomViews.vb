@@ -106,7 +106,7 @@ Partial Module GlobalSubs
 
                             '---------------------------------------------------------------
 
-                            GlobalData.HorizontalThreshold = (GlobalData.mainForm.PnlFrm.Width \ GlobalData.arrDeviceControl(counter).Width)
+                            GlobalData.HorizontalThreshold = Math.Max(1, GlobalData.mainForm.PnlFrm.Width \ GlobalData.arrDeviceControl(counter).Width)
 
                             ' DeviceCount counts only panels actually placed, so skipped devices
                             ' leave no holes in the grid. HorizontalThreshold is the number of
@@ -199,7 +199,7 @@ Partial Module GlobalSubs
                             End If
                             Device.devNameLbl.Text = DeviceName & GlobalData.gulfstreamcl.DeviceList(counter).Name
 
-                            GlobalData.HorizontalThreshold = (GlobalData.mainForm.PnlFrm.Width \ Device.Width)
+                            GlobalData.HorizontalThreshold = Math.Max(1, GlobalData.mainForm.PnlFrm.Width \ Device.Width)
 
                             RowPosition = (DeviceCount Mod GlobalData.HorizontalThreshold) * Device.Width
                             RowCounter = Math.Floor(DeviceCount / GlobalData.HorizontalThreshold)
@@ -243,7 +243,7 @@ Partial Module GlobalSubs
 
                         Device.devNameLbl.Text = DeviceName & GlobalData.gulfstreamcl.DeviceList(counter).Name
 
-                        GlobalData.HorizontalThreshold = (GlobalData.mainForm.PnlFrm.Width \ Device.Width)
+                        GlobalData.HorizontalThreshold = Math.Max(1, GlobalData.mainForm.PnlFrm.Width \ Device.Width)
 
                         RowPosition = (DeviceCount Mod GlobalData.HorizontalThreshold) * Device.Width
                         RowCounter = Math.Floor(DeviceCount / GlobalData.HorizontalThreshold)
@@ -355,7 +355,7 @@ Partial Module GlobalSubs
 
                                 '---------------------------------------------------------------
 
-                                GlobalData.HorizontalThreshold = (GlobalData.mainForm.PnlFrm.Width \ GlobalData.arrDeviceControl(counter).Width)
+                                GlobalData.HorizontalThreshold = Math.Max(1, GlobalData.mainForm.PnlFrm.Width \ GlobalData.arrDeviceControl(counter).Width)
 
                                 ' Same grid rule as showMCS. For example, a width of 600 with
                                 ' 200-wide panels gives 3 per row, so DeviceCount 3 starts row 1
@@ -442,7 +442,7 @@ Partial Module GlobalSubs
                                 End If
                                 Device.devNameLbl.Text = DeviceName & GlobalData.gulfstreamcl.DeviceList(counter).Name
 
-                                GlobalData.HorizontalThreshold = (GlobalData.mainForm.PnlFrm.Width \ Device.Width)
+                                GlobalData.HorizontalThreshold = Math.Max(1, GlobalData.mainForm.PnlFrm.Width \ Device.Width)
 
                                 RowPosition = (DeviceCount Mod GlobalData.HorizontalThreshold) * Device.Width
                                 RowCounter = Math.Floor(DeviceCount / GlobalData.HorizontalThreshold)
@@ -481,7 +481,7 @@ Partial Module GlobalSubs
 
                             Device.devNameLbl.Text = DeviceName & GlobalData.gulfstreamcl.DeviceList(counter).Name
 
-                            GlobalData.HorizontalThreshold = (GlobalData.mainForm.PnlFrm.Width \ Device.Width)
+                            GlobalData.HorizontalThreshold = Math.Max(1, GlobalData.mainForm.PnlFrm.Width \ Device.Width)
 
                             RowPosition = (DeviceCount Mod GlobalData.HorizontalThreshold) * Device.Width
                             RowCounter = Math.Floor(DeviceCount / GlobalData.HorizontalThreshold)

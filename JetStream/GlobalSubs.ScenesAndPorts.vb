@@ -55,10 +55,9 @@ Partial Module GlobalSubs
                         arrSceneControl(j).devNameLbl.Text = gulfstreamcl.DeviceList(deviceID).Name
                         ' Controls are laid out left to right and wrap by panel width. Example: a
                         ' 600 wide panel and a 190 wide control give 3 per row, so the 5th shown
-                        ' control (countvar 4) goes to column 1, row 1, at (190, Height). The
-                        ' panel must be at least one control wide, or the Mod below divides by
-                        ' zero.
-                        HorizontalThreshold = (sceneForm.controlPnl.Width) \ arrSceneControl(j).Width
+                        ' control (countvar 4) goes to column 1, row 1, at (190, Height). A panel
+                        ' narrower than one control still takes one per row.
+                        HorizontalThreshold = Math.Max(1, sceneForm.controlPnl.Width \ arrSceneControl(j).Width)
                         columnOffset = (countvar Mod HorizontalThreshold) * arrSceneControl(j).Width
                         rowOffset = Math.Floor(countvar / HorizontalThreshold)
                         rowOffset = rowOffset * arrSceneControl(j).Height
