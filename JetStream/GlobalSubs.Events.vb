@@ -55,40 +55,40 @@ Partial Module GlobalSubs
                                 Select Case k
                                     Case 1
                                         days_in_month = 31
-                                        DateDouble = CType("Jan 1, " & DateTime.Now.Year.ToString, Date).ToOADate
+                                        DateDouble = New Date(DateTime.Now.Year, 1, 1).ToOADate
                                     Case 2
-                                        days_in_month = 28
-                                        DateDouble = CType("Feb 1, " & DateTime.Now.Year.ToString, Date).ToOADate
+                                        days_in_month = DateTime.DaysInMonth(DateTime.Now.Year, 2)
+                                        DateDouble = New Date(DateTime.Now.Year, 2, 1).ToOADate
                                     Case 3
                                         days_in_month = 31
-                                        DateDouble = CType("March 1, " & DateTime.Now.Year.ToString, Date).ToOADate
+                                        DateDouble = New Date(DateTime.Now.Year, 3, 1).ToOADate
                                     Case 4
                                         days_in_month = 30
-                                        DateDouble = CType("April 1, " & DateTime.Now.Year.ToString, Date).ToOADate
+                                        DateDouble = New Date(DateTime.Now.Year, 4, 1).ToOADate
                                     Case 5
                                         days_in_month = 31
-                                        DateDouble = CType("May 1, " & DateTime.Now.Year.ToString, Date).ToOADate
+                                        DateDouble = New Date(DateTime.Now.Year, 5, 1).ToOADate
                                     Case 6
                                         days_in_month = 30
-                                        DateDouble = CType("June 1, " & DateTime.Now.Year.ToString, Date).ToOADate
+                                        DateDouble = New Date(DateTime.Now.Year, 6, 1).ToOADate
                                     Case 7
                                         days_in_month = 31
-                                        DateDouble = CType("July 1, " & DateTime.Now.Year.ToString, Date).ToOADate
+                                        DateDouble = New Date(DateTime.Now.Year, 7, 1).ToOADate
                                     Case 8
                                         days_in_month = 31
-                                        DateDouble = CType("August 1, " & DateTime.Now.Year.ToString, Date).ToOADate
+                                        DateDouble = New Date(DateTime.Now.Year, 8, 1).ToOADate
                                     Case 9
                                         days_in_month = 30
-                                        DateDouble = CType("September 1, " & DateTime.Now.Year.ToString, Date).ToOADate
+                                        DateDouble = New Date(DateTime.Now.Year, 9, 1).ToOADate
                                     Case 10
                                         days_in_month = 31
-                                        DateDouble = CType("October 1, " & DateTime.Now.Year.ToString, Date).ToOADate
+                                        DateDouble = New Date(DateTime.Now.Year, 10, 1).ToOADate
                                     Case 11
                                         days_in_month = 30
-                                        DateDouble = CType("November 1, " & DateTime.Now.Year.ToString, Date).ToOADate
+                                        DateDouble = New Date(DateTime.Now.Year, 11, 1).ToOADate
                                     Case 12
                                         days_in_month = 31
-                                        DateDouble = CType("December 1, " & DateTime.Now.Year.ToString, Date).ToOADate
+                                        DateDouble = New Date(DateTime.Now.Year, 12, 1).ToOADate
                                 End Select
                                 If gulfstreamcl.DeviceList(deviceid).location.UseDLSavings = True Then
                                     If k > gulfstreamcl.DeviceList(deviceid).DLSavingsBeginMonth And k <= gulfstreamcl.DeviceList(deviceid).DLSavingsEndMonth Then
@@ -148,40 +148,40 @@ Partial Module GlobalSubs
                                 Select Case k
                                     Case 1
                                         days_in_month = 31
-                                        DateDouble = CType("Jan 1, " & DateTime.Now.Year.ToString, Date).ToOADate
+                                        DateDouble = New Date(DateTime.Now.Year, 1, 1).ToOADate
                                     Case 2
-                                        days_in_month = 28
-                                        DateDouble = CType("Feb 1, " & DateTime.Now.Year.ToString, Date).ToOADate
+                                        days_in_month = DateTime.DaysInMonth(DateTime.Now.Year, 2)
+                                        DateDouble = New Date(DateTime.Now.Year, 2, 1).ToOADate
                                     Case 3
                                         days_in_month = 31
-                                        DateDouble = CType("March 1, " & DateTime.Now.Year.ToString, Date).ToOADate
+                                        DateDouble = New Date(DateTime.Now.Year, 3, 1).ToOADate
                                     Case 4
                                         days_in_month = 30
-                                        DateDouble = CType("April 1, " & DateTime.Now.Year.ToString, Date).ToOADate
+                                        DateDouble = New Date(DateTime.Now.Year, 4, 1).ToOADate
                                     Case 5
                                         days_in_month = 31
-                                        DateDouble = CType("May 1, " & DateTime.Now.Year.ToString, Date).ToOADate
+                                        DateDouble = New Date(DateTime.Now.Year, 5, 1).ToOADate
                                     Case 6
                                         days_in_month = 30
-                                        DateDouble = CType("June 1, " & DateTime.Now.Year.ToString, Date).ToOADate
+                                        DateDouble = New Date(DateTime.Now.Year, 6, 1).ToOADate
                                     Case 7
                                         days_in_month = 31
-                                        DateDouble = CType("July 1, " & DateTime.Now.Year.ToString, Date).ToOADate
+                                        DateDouble = New Date(DateTime.Now.Year, 7, 1).ToOADate
                                     Case 8
                                         days_in_month = 31
-                                        DateDouble = CType("August 1, " & DateTime.Now.Year.ToString, Date).ToOADate
+                                        DateDouble = New Date(DateTime.Now.Year, 8, 1).ToOADate
                                     Case 9
                                         days_in_month = 30
-                                        DateDouble = CType("September 1, " & DateTime.Now.Year.ToString, Date).ToOADate
+                                        DateDouble = New Date(DateTime.Now.Year, 9, 1).ToOADate
                                     Case 10
                                         days_in_month = 31
-                                        DateDouble = CType("October 1, " & DateTime.Now.Year.ToString, Date).ToOADate
+                                        DateDouble = New Date(DateTime.Now.Year, 10, 1).ToOADate
                                     Case 11
                                         days_in_month = 30
-                                        DateDouble = CType("November 1, " & DateTime.Now.Year.ToString, Date).ToOADate
+                                        DateDouble = New Date(DateTime.Now.Year, 11, 1).ToOADate
                                     Case 12
                                         days_in_month = 31
-                                        DateDouble = CType("December 1, " & DateTime.Now.Year.ToString, Date).ToOADate
+                                        DateDouble = New Date(DateTime.Now.Year, 12, 1).ToOADate
                                 End Select
                                 sDate = DateTime.FromOADate(DateDouble)
                                 For x = 1 To days_in_month

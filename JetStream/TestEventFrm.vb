@@ -211,13 +211,12 @@ Public Class TestEventFrm
                 'Convert the date so it has the proper time.
                 DateTest = New Date(CInt(Year), CInt(Month), CInt(Day), Hours, Minutes, 55)
 
-                ' The date is rebuilt from text and the time added piece by piece, then one more
+                ' The date is built anew and the time added piece by piece, then one more
                 ' hour. This can roll DateTest into the next day, which is why the date sent below
                 ' is read back from DateTest.
                 If gulfstreamcl.IsDateInDST(CInt(Month), CInt(Day), CurrentDevice) Then
                     'If it is DST then add one hour to the time.
-                    TestDate = Month & "," & Day & "," & Year
-                    DateTest = CDate(TestDate)
+                    DateTest = New Date(CInt(Year), CInt(Month), CInt(Day))
                     DateTest = DateTest.AddHours(CDbl(Hours))
                     DateTest = DateTest.AddMinutes(CDbl(Minutes))
                     DateTest = DateTest.AddSeconds(CDbl(55))

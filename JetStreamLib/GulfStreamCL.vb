@@ -4244,51 +4244,51 @@ Public Class GulfStreamCL
                 Select Case month
                     Case 1
                         totaldays = 31
-                        datedatetime = CDate("Jan 1, " & DateTime.Now.Year.ToString)
+                        datedatetime = New Date(DateTime.Now.Year, 1, 1)
                         floatdate = datedatetime.ToOADate
                     Case 2
                         totaldays = 28
-                        datedatetime = CDate("Feb 1, " & DateTime.Now.Year.ToString)
+                        datedatetime = New Date(DateTime.Now.Year, 2, 1)
                         floatdate = datedatetime.ToOADate
                     Case 3
                         totaldays = 31
-                        datedatetime = CDate("March 1, " & DateTime.Now.Year.ToString)
+                        datedatetime = New Date(DateTime.Now.Year, 3, 1)
                         floatdate = datedatetime.ToOADate
                     Case 4
                         totaldays = 30
-                        datedatetime = CDate("April 1, " & DateTime.Now.Year.ToString)
+                        datedatetime = New Date(DateTime.Now.Year, 4, 1)
                         floatdate = datedatetime.ToOADate
                     Case 5
                         totaldays = 31
-                        datedatetime = CDate("May 1, " & DateTime.Now.Year.ToString)
+                        datedatetime = New Date(DateTime.Now.Year, 5, 1)
                         floatdate = datedatetime.ToOADate
                     Case 6
                         totaldays = 30
-                        datedatetime = CDate("June 1, " & DateTime.Now.Year.ToString)
+                        datedatetime = New Date(DateTime.Now.Year, 6, 1)
                         floatdate = datedatetime.ToOADate
                     Case 7
                         totaldays = 31
-                        datedatetime = CDate("July 1, " & DateTime.Now.Year.ToString)
+                        datedatetime = New Date(DateTime.Now.Year, 7, 1)
                         floatdate = datedatetime.ToOADate
                     Case 8
                         totaldays = 31
-                        datedatetime = CDate("August 1, " & DateTime.Now.Year.ToString)
+                        datedatetime = New Date(DateTime.Now.Year, 8, 1)
                         floatdate = datedatetime.ToOADate
                     Case 9
                         totaldays = 30
-                        datedatetime = CDate("September 1, " & DateTime.Now.Year.ToString)
+                        datedatetime = New Date(DateTime.Now.Year, 9, 1)
                         floatdate = datedatetime.ToOADate
                     Case 10
                         totaldays = 31
-                        datedatetime = CDate("October 1, " & DateTime.Now.Year.ToString)
+                        datedatetime = New Date(DateTime.Now.Year, 10, 1)
                         floatdate = datedatetime.ToOADate
                     Case 11
                         totaldays = 30
-                        datedatetime = CDate("November 1, " & DateTime.Now.Year.ToString)
+                        datedatetime = New Date(DateTime.Now.Year, 11, 1)
                         floatdate = datedatetime.ToOADate
                     Case 12
                         totaldays = 31
-                        datedatetime = CDate("December 1, " & DateTime.Now.Year.ToString)
+                        datedatetime = New Date(DateTime.Now.Year, 12, 1)
                         floatdate = datedatetime.ToOADate
                 End Select
 
