@@ -33,4 +33,27 @@ Public Class CommandTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub ButtonProgramCarriesTheSceneTimeoutOfEachGestureItsOwn()
+        Using gateway As New ConnectionTests.StandIn("--devices keypad --joined")
+            Dim gulfstream As GulfStreamCL = ConnectionTests.Connect(gateway.Port)
+            Dim index As Integer = gulfstream.AddDevice("0x1001", "000D6F00004A5301", 3, False, "1.4", True)
+            With gulfstream.DeviceList(index).buttonList(0)
+                .tap.BtnAction = Button.action.SceneToggle
+                .tap.RemoteID = 1
+                .tap.SceneTimeout = 5
+                .doubletap.BtnAction = Button.action.SceneActivate
+                .doubletap.RemoteID = 2
+                .doubletap.SceneTimeout = 30
+            End With
+            gulfstream.SendButton(index, 0, 15)
+
+            ' Button 0: tap 7, hold 2, double tap 10; tap scene 1 with timeout 5, double tap scene 2
+            ' with timeout 30.
+            Dim expected As String = "0x000F {0007020A" & "000100050000000000000000" & "0002001E0000000000000000}"
+            Assert.True(gateway.WaitForLog(expected), gateway.ReadLog())
+            gulfstream.Dispose()
+        End Using
+    End Sub
+
 End Class

@@ -54,6 +54,39 @@ Public Class MainWindowTests
     End Sub
 
     <Fact>
+    Public Sub OpeningAFileThatHoldsNoProjectKeepsTheOpenProjectUnderItsOwnName()
+        Dim folder As String = ConnectionTests.NewFolder()
+        Dim file As String = Path.Combine(folder, "project.jts")
+        Dim other As String = Path.Combine(folder, "notes.jts")
+        IO.File.WriteAllText(other, "not a project")
+        Using window As New Window("")
+            GlobalData.gulfstreamcl.AddDevice("0x1001", "000D6F00004A5301", 0, True, "1.4", True)
+            GlobalData.CurrentFileName = file
+            window.Form.SaveToolStripMenuItem.PerformClick()
+            ' File > Open, the other file's name typed into the chooser and Open clicked.
+            window.Dialog(Sub() window.Form.OpenToolStripMenuItem.PerformClick(),
+                Sub()
+                    Dim chooser As Form = window.Shown(Of Form)()
+                    chooser.Invoke(New MethodInvoker(
+                        Sub()
+                            Dim controls As List(Of Control) = NetworkTests.Descendants(chooser).ToList()
+                            controls.OfType(Of ComboBox)().First(Function(combo) combo.DropDownStyle = ComboBoxStyle.DropDown).Text = other
+                            controls.OfType(Of Button)().First(Function(button) button.Text = "Open").PerformClick()
+                        End Sub))
+                    ' The file is no project: the message that says so is closed.
+                    Dim box As Form = window.Shown(Of Form)()
+                    While box Is chooser
+                        Thread.Sleep(50)
+                        box = window.Shown(Of Form)()
+                    End While
+                    box.Invoke(New MethodInvoker(Sub() box.DialogResult = DialogResult.OK))
+                End Sub)
+            Assert.Equal(file, GlobalData.CurrentFileName)
+        End Using
+        Directory.Delete(folder, True)
+    End Sub
+
+    <Fact>
     Public Sub DropMovesADeviceIntoARoomAndSendsItsNewLocation()
         Using gateway As New ConnectionTests.StandIn("--devices dimmer --joined")
             Using window As New Window(gateway.Port)

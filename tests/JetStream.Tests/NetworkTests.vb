@@ -74,7 +74,7 @@ Public Class NetworkTests
         Return Descendants(networks.expBar).OfType(Of Button)().First(Function(button) button.Text = text)
     End Function
 
-    Private Shared Iterator Function Descendants(ByVal parent As Control) As IEnumerable(Of Control)
+    Friend Shared Iterator Function Descendants(ByVal parent As Control) As IEnumerable(Of Control)
         For Each child As Control In parent.Controls
             Yield child
             For Each grandchild As Control In Descendants(child)
