@@ -326,6 +326,8 @@ namespace Infragistics.Win.UltraWinTree
             NodeEventHandler handler = AfterLabelEdit;
             if (handler != null)
                 handler(this, new NodeEventArgs(node));
+            // The label is applied above, so a text the handler sets stays.
+            e.CancelEdit = true;
         }
 
         protected override void OnBeforeCheck(TreeViewCancelEventArgs e)
