@@ -39,7 +39,7 @@ Public Module Comm_Functions
         'Purpose:   Save a string to a text file.
         Dim bAns As Boolean = False
         Dim objReader As System.IO.StreamWriter
-        Dim objStreamFile As System.IO.FileStream
+        Dim objStreamFile As System.IO.FileStream = Nothing
         Try
             ' Append creates the file if needed and adds strData as a new line after existing
             ' text; any failure returns False.
@@ -53,6 +53,10 @@ Public Module Comm_Functions
         Catch Ex As Exception
             ErrInfo = Ex.Message
             'the information is lost if failed 
+            Try
+                If objStreamFile IsNot Nothing Then objStreamFile.Dispose()
+            Catch
+            End Try
         End Try
         Return bAns
     End Function

@@ -4415,8 +4415,9 @@ Public Class GulfStreamCL
     ''' </summary>
     Public Function SaveTextToFile(ByVal strData As String, ByVal FullPath As String, Optional ByVal ErrInfo As String = "") As Boolean
         Dim bAns As Boolean = False
+        Dim objStream As FileStream = Nothing
         Try
-            Dim objStream As New FileStream(FullPath, FileMode.Append, FileAccess.Write)
+            objStream = New FileStream(FullPath, FileMode.Append, FileAccess.Write)
             Dim objWriter As New StreamWriter(objStream)
             objWriter.WriteLine(strData)
             objWriter.Flush()
@@ -4425,6 +4426,10 @@ Public Class GulfStreamCL
             bAns = True
         Catch ex As Exception
             ErrInfo = ex.Message
+            Try
+                If objStream IsNot Nothing Then objStream.Dispose()
+            Catch
+            End Try
         End Try
         Return bAns
     End Function
