@@ -4244,51 +4244,51 @@ Public Class GulfStreamCL
                 Select Case month
                     Case 1
                         totaldays = 31
-                        datedatetime = CDate("Jan 1, " & DateTime.Now.Year.ToString)
+                        datedatetime = New Date(DateTime.Now.Year, 1, 1)
                         floatdate = datedatetime.ToOADate
                     Case 2
                         totaldays = 28
-                        datedatetime = CDate("Feb 1, " & DateTime.Now.Year.ToString)
+                        datedatetime = New Date(DateTime.Now.Year, 2, 1)
                         floatdate = datedatetime.ToOADate
                     Case 3
                         totaldays = 31
-                        datedatetime = CDate("March 1, " & DateTime.Now.Year.ToString)
+                        datedatetime = New Date(DateTime.Now.Year, 3, 1)
                         floatdate = datedatetime.ToOADate
                     Case 4
                         totaldays = 30
-                        datedatetime = CDate("April 1, " & DateTime.Now.Year.ToString)
+                        datedatetime = New Date(DateTime.Now.Year, 4, 1)
                         floatdate = datedatetime.ToOADate
                     Case 5
                         totaldays = 31
-                        datedatetime = CDate("May 1, " & DateTime.Now.Year.ToString)
+                        datedatetime = New Date(DateTime.Now.Year, 5, 1)
                         floatdate = datedatetime.ToOADate
                     Case 6
                         totaldays = 30
-                        datedatetime = CDate("June 1, " & DateTime.Now.Year.ToString)
+                        datedatetime = New Date(DateTime.Now.Year, 6, 1)
                         floatdate = datedatetime.ToOADate
                     Case 7
                         totaldays = 31
-                        datedatetime = CDate("July 1, " & DateTime.Now.Year.ToString)
+                        datedatetime = New Date(DateTime.Now.Year, 7, 1)
                         floatdate = datedatetime.ToOADate
                     Case 8
                         totaldays = 31
-                        datedatetime = CDate("August 1, " & DateTime.Now.Year.ToString)
+                        datedatetime = New Date(DateTime.Now.Year, 8, 1)
                         floatdate = datedatetime.ToOADate
                     Case 9
                         totaldays = 30
-                        datedatetime = CDate("September 1, " & DateTime.Now.Year.ToString)
+                        datedatetime = New Date(DateTime.Now.Year, 9, 1)
                         floatdate = datedatetime.ToOADate
                     Case 10
                         totaldays = 31
-                        datedatetime = CDate("October 1, " & DateTime.Now.Year.ToString)
+                        datedatetime = New Date(DateTime.Now.Year, 10, 1)
                         floatdate = datedatetime.ToOADate
                     Case 11
                         totaldays = 30
-                        datedatetime = CDate("November 1, " & DateTime.Now.Year.ToString)
+                        datedatetime = New Date(DateTime.Now.Year, 11, 1)
                         floatdate = datedatetime.ToOADate
                     Case 12
                         totaldays = 31
-                        datedatetime = CDate("December 1, " & DateTime.Now.Year.ToString)
+                        datedatetime = New Date(DateTime.Now.Year, 12, 1)
                         floatdate = datedatetime.ToOADate
                 End Select
 
@@ -4415,8 +4415,9 @@ Public Class GulfStreamCL
     ''' </summary>
     Public Function SaveTextToFile(ByVal strData As String, ByVal FullPath As String, Optional ByVal ErrInfo As String = "") As Boolean
         Dim bAns As Boolean = False
+        Dim objStream As FileStream = Nothing
         Try
-            Dim objStream As New FileStream(FullPath, FileMode.Append, FileAccess.Write)
+            objStream = New FileStream(FullPath, FileMode.Append, FileAccess.Write)
             Dim objWriter As New StreamWriter(objStream)
             objWriter.WriteLine(strData)
             objWriter.Flush()
@@ -4425,6 +4426,10 @@ Public Class GulfStreamCL
             bAns = True
         Catch ex As Exception
             ErrInfo = ex.Message
+            Try
+                If objStream IsNot Nothing Then objStream.Dispose()
+            Catch
+            End Try
         End Try
         Return bAns
     End Function
