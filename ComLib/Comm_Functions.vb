@@ -38,16 +38,16 @@ Public Module Comm_Functions
     Public Function SaveTextToFile(ByVal strData As String, ByVal FullPath As String, Optional ByVal ErrInfo As String = "") As Boolean
         'Purpose:   Save a string to a text file.
         Dim bAns As Boolean = False
-        Dim objReader As System.IO.StreamWriter
+        Dim objWriter As System.IO.StreamWriter
         Dim objStreamFile As System.IO.FileStream = Nothing
         Try
             ' Append creates the file if needed and adds strData as a new line after existing
             ' text; any failure returns False.
             objStreamFile = New System.IO.FileStream(FullPath, System.IO.FileMode.Append, System.IO.FileAccess.Write)
-            objReader = New System.IO.StreamWriter(objStreamFile)
-            objReader.WriteLine(strData)
-            objReader.Flush()
-            objReader.Close()
+            objWriter = New System.IO.StreamWriter(objStreamFile)
+            objWriter.WriteLine(strData)
+            objWriter.Flush()
+            objWriter.Close()
             objStreamFile.Close()
             bAns = True
         Catch Ex As Exception

@@ -255,7 +255,7 @@ end1:
     Public Function SaveTextToFile(ByVal strData As String, _
                      ByVal FullPath As String, Optional ByVal append As Boolean = True) As Boolean
         Dim bAns As Boolean = False
-        Dim objReader As System.IO.StreamWriter
+        Dim objWriter As System.IO.StreamWriter
         Dim objFStream As FileStream = Nothing
 
         Try
@@ -265,10 +265,10 @@ end1:
             Else
                 objFStream = New FileStream(FullPath, FileMode.Create, FileAccess.Write)
             End If
-            objReader = New System.IO.StreamWriter(objFStream)
-            objReader.WriteLine(strData)
-            objReader.Flush()
-            objReader.Close()
+            objWriter = New System.IO.StreamWriter(objFStream)
+            objWriter.WriteLine(strData)
+            objWriter.Flush()
+            objWriter.Close()
             objFStream.Close()
             ' Reached only when every step succeeded; any exception returns False.
             bAns = True
