@@ -148,11 +148,11 @@ Partial Module GlobalSubs
                     ' InStr matches the extension anywhere in the path, and only in all-upper or
                     ' all-lower case.
                     If InStr(openfdlg.filename, ".JTS") > 0 Or InStr(openfdlg.filename, ".jts") > 0 Or InStr(openfdlg.filename, ".GS") > 0 Or InStr(openfdlg.filename, ".gs") > 0 Then
-                        Dim reader As New XmlSerializer(GetType(JetStream_Lib.GulfStreamCL))
+                        Dim serializer As New XmlSerializer(GetType(JetStream_Lib.GulfStreamCL))
                         Dim file As Object = New System.IO.FileStream(openfdlg.filename, FileMode.Open)
                         Dim newGulf As JetStream_Lib.GulfStreamCL
                         Try
-                            newGulf = CType(reader.Deserialize(file), JetStream_Lib.GulfStreamCL)
+                            newGulf = CType(serializer.Deserialize(file), JetStream_Lib.GulfStreamCL)
                         Finally
                             file.close()
                         End Try
@@ -197,11 +197,11 @@ Partial Module GlobalSubs
             Else
                 ' A path passed in skips the dialog and the extension check, and it is not added
                 ' to the previous-files list.
-                Dim reader As New XmlSerializer(GetType(JetStream_Lib.GulfStreamCL))
+                Dim serializer As New XmlSerializer(GetType(JetStream_Lib.GulfStreamCL))
                 Dim file As Object = New System.IO.FileStream(openfl, FileMode.Open)
                 Dim newGulf As JetStream_Lib.GulfStreamCL
                 Try
-                    newGulf = CType(reader.Deserialize(file), JetStream_Lib.GulfStreamCL)
+                    newGulf = CType(serializer.Deserialize(file), JetStream_Lib.GulfStreamCL)
                 Finally
                     file.close()
                 End Try
@@ -308,21 +308,21 @@ Partial Module GlobalSubs
                 If svfdlg.filename <> "" Then
                     GlobalData.CurrentFileName = svfdlg.FileName
                     UpdatePreviousFiles()
-                    Dim reader As New XmlSerializer(GetType(JetStream_Lib.GulfStreamCL))
+                    Dim serializer As New XmlSerializer(GetType(JetStream_Lib.GulfStreamCL))
                     ' StreamWriter replaces any existing file with the same name.
                     Dim file As New System.IO.StreamWriter(GlobalData.CurrentFileName)
                     Try
-                        reader.Serialize(file, GlobalData.gulfstreamcl)
+                        serializer.Serialize(file, GlobalData.gulfstreamcl)
                     Finally
                         file.close()
                     End Try
                 End If
             Else
-                Dim reader As New XmlSerializer(GetType(JetStream_Lib.GulfStreamCL))
+                Dim serializer As New XmlSerializer(GetType(JetStream_Lib.GulfStreamCL))
                 Dim file As New System.IO.StreamWriter(GlobalData.CurrentFileName)
                 Try
                     UpdatePreviousFiles()
-                    reader.Serialize(file, GlobalData.gulfstreamcl)
+                    serializer.Serialize(file, GlobalData.gulfstreamcl)
                 Finally
                     file.close()
                 End Try
