@@ -30,11 +30,7 @@ Partial Module GlobalSubs
             Try
                 ' Detaches every panel. Load panels from arrDeviceControl are reattached through
                 ' Parent, while keypad panels are rebuilt each time.
-                For c = mainForm.PnlFrm.Controls.Count - 1 To 0 Step -1
-                    If TypeOf mainForm.PnlFrm.Controls(c) Is KeypadCtrl Then
-                        mainForm.PnlFrm.Controls(c).Dispose()
-                    End If
-                Next
+                DisposeKeypadPanels()
                 mainForm.PnlFrm.Controls.Clear()
                 If CurrentForm Is Nothing = False Then
                     CurrentForm.Dispose()

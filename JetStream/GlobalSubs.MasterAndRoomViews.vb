@@ -27,11 +27,7 @@ Partial Module GlobalSubs
                 ' Clean-up errors are swallowed on purpose so that the redraw still runs. Dimmer
                 ' panels come back through their Parent assignment, while keypad panels are
                 ' created fresh on every call.
-                For i As Integer = GlobalData.mainForm.PnlFrm.Controls.Count - 1 To 0 Step -1
-                    If TypeOf GlobalData.mainForm.PnlFrm.Controls(i) Is KeypadCtrl Then
-                        GlobalData.mainForm.PnlFrm.Controls(i).Dispose()
-                    End If
-                Next
+                DisposeKeypadPanels()
                 GlobalData.mainForm.PnlFrm.Controls.Clear()
                 If GlobalData.CurrentForm IsNot Nothing Then
                     GlobalData.CurrentForm.Dispose()
@@ -272,6 +268,17 @@ Partial Module GlobalSubs
 
 
     End Sub
+    ''' <summary>
+    ''' Keypad panels are built anew for every view, so the ones on PnlFrm are disposed before the
+    ''' panel is cleared.
+    ''' </summary>
+    Sub DisposeKeypadPanels()
+        For i As Integer = GlobalData.mainForm.PnlFrm.Controls.Count - 1 To 0 Step -1
+            If TypeOf GlobalData.mainForm.PnlFrm.Controls(i) Is KeypadCtrl Then
+                GlobalData.mainForm.PnlFrm.Controls(i).Dispose()
+            End If
+        Next
+    End Sub
     'Purpose : Display the device panels of the given room
     'Inputs  : id - ID of the room to be displayed
 
@@ -288,11 +295,7 @@ Partial Module GlobalSubs
         Try
             Try
                 ' Clean-up errors are swallowed so that the room still gets redrawn.
-                For i As Integer = GlobalData.mainForm.PnlFrm.Controls.Count - 1 To 0 Step -1
-                    If TypeOf GlobalData.mainForm.PnlFrm.Controls(i) Is KeypadCtrl Then
-                        GlobalData.mainForm.PnlFrm.Controls(i).Dispose()
-                    End If
-                Next
+                DisposeKeypadPanels()
                 GlobalData.mainForm.PnlFrm.Controls.Clear()
                 If GlobalData.CurrentForm IsNot Nothing Then
                     GlobalData.CurrentForm.Dispose()
