@@ -581,10 +581,10 @@ Public Class Comm
 
         If portmode = Mode.Bootload Or portmode = Mode.FileTransfer Then
             strtemp = ""
-            Dim rcvBuffer(serlPort.BytesToRead - 1) As Byte
-            Dim r As Integer = serlPort.Read(rcvBuffer, 0, rcvBuffer.Length)
-            ReDim Preserve rcvBuffer(r - 1)
             Try
+                Dim rcvBuffer(serlPort.BytesToRead - 1) As Byte
+                Dim r As Integer = serlPort.Read(rcvBuffer, 0, rcvBuffer.Length)
+                ReDim Preserve rcvBuffer(r - 1)
 
                 OnStringReceived(rcvBuffer)
 
@@ -750,7 +750,12 @@ Public Class Comm
 
         Else
             updateAttempts += 1
+            ' SendCmd writes only in Communication mode, so the mode is switched for the command
+            ' and then put back as the failed transfer left it.
+            Dim transferMode As JalreLix.Communications.FileTransfer.Mode = portmode
+            portmode = Mode.Communication
             SendCmd("beginBootloader 3 " & ControlChars.Quote & "FFFFFFFFFFFFFFFF" & ControlChars.Quote & ControlChars.Cr)
+            portmode = transferMode
 
 
         End If
