@@ -88,17 +88,17 @@ Public Module Comm_Functions
 
             'Look in the serial port string for the "^" or <ACK> indicating
             'the end of the command; if neither is found the function returns False
-            lngPos2 = InStr(strCommand, "^", CompareMethod.Binary)
-            ' Chr(6) is searched only when no "^" is present; with neither, lngPos2 stays 0 and
+            lngPos2 = InStr(lngPos1, strCommand, "^", CompareMethod.Binary)
+            ' Chr(6) is searched only when no "^" follows; with neither, lngPos2 stays 0 and
             ' the check below returns False.
             If lngPos2 = 0 Then
-                lngPos2 = InStr(strCommand, Chr(6), CompareMethod.Binary)
+                lngPos2 = InStr(lngPos1, strCommand, Chr(6), CompareMethod.Binary)
             End If
 
-            ' The terminator must lie at or after the start of strTest; e.g. "^" at position 2
-            ' with strTest at 5 returns False.
+            ' The terminator is searched from the start of strTest on, so one that ends an earlier
+            ' command is passed over; e.g. "^" at positions 2 and 7 with strTest at 5 finds 7.
             If lngPos2 < lngPos1 Then
-                Return False 'the terminator came before the test string
+                Return False 'no terminator at or after the test string
             End If
 
             Return True 'There was a valid command contained in the port
