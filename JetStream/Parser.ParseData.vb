@@ -1769,7 +1769,7 @@ Partial Module Parser
                                 If Not DiscoveryMode Then
                                     DiscoveryUpdate.DynamicInvoke("External Bridge", False, False, True)
                                 End If
-                                strIn = strIn.Remove(intStart, intEnd)
+                                Exit Select
 
                             Case 36
                                 Dim j As Integer = intStart + 35
