@@ -154,7 +154,9 @@ Public Class ErrorReportFrm
         errDataSet.Tables.Add(DetailTable)
 
         For x = 0 To arrErrorReport.Length - 1
-            If arrErrorReport(x) IsNot Nothing Then
+            ' An entry of a device removed since the report-in (its DeviceList slot is Nothing)
+            ' has no summary row and is left out.
+            If arrErrorReport(x) IsNot Nothing AndAlso gulfstreamcl.DeviceList(arrErrorReport(x).errorObjID) IsNot Nothing Then
                 Name = ""
                 itemStr = ""
                 ' When errorSend is set, a DEVICE error puts the name before the message. Every
@@ -164,28 +166,28 @@ Public Class ErrorReportFrm
                     Select Case arrErrorReport(x).errorType
                         Case ErrorType.FLOOR
                             Name = """" & gulfstreamcl.FloorList(arrErrorReport(x).errorItemID).Name & """"
-                            If Name = "" Then
+                            If gulfstreamcl.FloorList(arrErrorReport(x).errorItemID).Name = "" Then
                                 Name = "Floor " & gulfstreamcl.FloorList(arrErrorReport(x).errorItemID).ID
                             End If
                             itemStr = arrErrorReport(x).errorMessage & Name
 
                         Case ErrorType.ROOM
                             Name = """" & gulfstreamcl.RoomList(arrErrorReport(x).errorItemID).Name & """"
-                            If Name = "" Then
+                            If gulfstreamcl.RoomList(arrErrorReport(x).errorItemID).Name = "" Then
                                 Name = "Room " & gulfstreamcl.RoomList(arrErrorReport(x).errorItemID).ID
                             End If
                             itemStr = arrErrorReport(x).errorMessage & Name
 
                         Case ErrorType.SCENE
                             Name = """" & gulfstreamcl.SceneList(arrErrorReport(x).errorItemID).Name & """"
-                            If Name = "" Then
+                            If gulfstreamcl.SceneList(arrErrorReport(x).errorItemID).Name = "" Then
                                 Name = "Scene " & gulfstreamcl.SceneList(arrErrorReport(x).errorItemID).ID
                             End If
                             itemStr = arrErrorReport(x).errorMessage & Name
 
                         Case ErrorType.DEVICE
                             Name = """" & gulfstreamcl.DeviceList(arrErrorReport(x).errorObjID).Name & """"
-                            If Name = "" Then
+                            If gulfstreamcl.DeviceList(arrErrorReport(x).errorObjID).Name = "" Then
                                 Name = "Device " & gulfstreamcl.DeviceList(arrErrorReport(x).errorObjID).DeviceID
                             End If
                             itemStr = Name & arrErrorReport(x).errorMessage
@@ -196,28 +198,28 @@ Public Class ErrorReportFrm
                     Select Case arrErrorReport(x).errorType
                         Case ErrorType.FLOOR
                             Name = """" & gulfstreamcl.FloorList(arrErrorReport(x).errorItemID).Name & """"
-                            If Name = "" Then
+                            If gulfstreamcl.FloorList(arrErrorReport(x).errorItemID).Name = "" Then
                                 Name = "Floor " & gulfstreamcl.FloorList(arrErrorReport(x).errorItemID).ID
                             End If
                             itemStr = arrErrorReport(x).errorMessage & Name
 
                         Case ErrorType.ROOM
                             Name = """" & gulfstreamcl.RoomList(arrErrorReport(x).errorItemID).Name & """"
-                            If Name = "" Then
+                            If gulfstreamcl.RoomList(arrErrorReport(x).errorItemID).Name = "" Then
                                 Name = "Room " & gulfstreamcl.RoomList(arrErrorReport(x).errorItemID).ID
                             End If
                             itemStr = arrErrorReport(x).errorMessage & Name
 
                         Case ErrorType.SCENE
                             Name = """" & gulfstreamcl.SceneList(arrErrorReport(x).errorItemID).Name & """"
-                            If Name = "" Then
+                            If gulfstreamcl.SceneList(arrErrorReport(x).errorItemID).Name = "" Then
                                 Name = "Scene " & gulfstreamcl.SceneList(arrErrorReport(x).errorItemID).ID
                             End If
                             itemStr = arrErrorReport(x).errorMessage & Name
 
                         Case ErrorType.DEVICE
                             Name = """" & gulfstreamcl.DeviceList(arrErrorReport(x).errorObjID).Name & """"
-                            If Name = "" Then
+                            If gulfstreamcl.DeviceList(arrErrorReport(x).errorObjID).Name = "" Then
                                 Name = "Device " & gulfstreamcl.DeviceList(arrErrorReport(x).errorObjID).DeviceID
                             End If
                             itemStr = arrErrorReport(x).errorMessage & Name
@@ -244,10 +246,9 @@ Public Class ErrorReportFrm
             parentCol = errDataSet.Tables("SummaryTable").Columns("ID")
             childCol = errDataSet.Tables("DetailTable").Columns("DeviceID")
 
-            ' This constructor also creates constraints. A detail row whose DeviceID has no
-            ' summary row, such as one from an inactive device, makes the Add throw, and the empty
-            ' Catch then leaves the tables unrelated.
-            relOrdCust = New DataRelation("parent2Child", parentCol, childCol)
+            ' No constraints are created, so a detail row whose DeviceID has no summary row, such
+            ' as one from an inactive device, is only left out of the grid.
+            relOrdCust = New DataRelation("parent2Child", parentCol, childCol, False)
             errDataSet.Tables("DetailTable").ParentRelations.Add(relOrdCust)
         Catch ex As Exception
 
