@@ -90,4 +90,34 @@ Public Class SceneTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub ErrorReportNamesAnUnnamedFloorAndLeavesOutDevicesItDoesNotList()
+        Using window As New MainWindowTests.Window("")
+            Dim gulfstream As JetStream_Lib.GulfStreamCL = GlobalData.gulfstreamcl
+            ' A floor the report-in added before its name came.
+            Dim floor As Integer = gulfstream.AddFloor(3, "", 0)
+            For device As Integer = 0 To 2
+                gulfstream.AddDevice("0x100" & (device + 1), "000D6F00004A530" & (device + 1), 0, True, "1.4", True)
+                GlobalData.arrErrorReport(device) = New errorObj With {.errorObjID = device, .errorItemID = floor, .errorSend = True,
+                    .errorType = ErrorType.FLOOR, .errorMessage = "There are floor name inconsistencies with floor "}
+            Next
+            ' The second is inactive, as a project file may hold it; the third is removed as Remove Device does.
+            gulfstream.DeviceList(1).Active = False
+            gulfstream.DeviceList(2) = Nothing
+            Dim shown As New List(Of String)
+            window.Dialog(Sub() window.Form.ErrorReportToolStripMenuItem.PerformClick(),
+                Sub()
+                    Dim form As ErrorReportFrm = window.Shown(Of ErrorReportFrm)()
+                    form.Invoke(New MethodInvoker(
+                        Sub()
+                            shown.Add(form.UltraGrid1.BindingContext(form.UltraGrid1.DataSource, form.UltraGrid1.DataMember).Count.ToString)
+                            form.UltraGrid1.NavigateTo(0, "parent2Child")
+                            shown.Add(form.UltraGrid1(0, 0) & " " & form.UltraGrid1(0, 1))
+                            form.UltraButton1.PerformClick()
+                        End Sub))
+                End Sub)
+            Assert.Equal({"1", "0x1001 There are floor name inconsistencies with floor Floor 3"}, shown.ToArray())
+        End Using
+    End Sub
+
 End Class

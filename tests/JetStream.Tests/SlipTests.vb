@@ -106,6 +106,23 @@ Public Class SlipTests
         gulfstream.Dispose()
     End Sub
 
+    <Fact>
+    Public Sub UsbDetectedReplyLeavesTheFrameAfterItWhole()
+        Dim gulfstream As New GulfStreamCL()
+        gulfstream.Init()
+        ProgramData.gulfstreamcl = gulfstream
+        gulfstream.AddDevice("0x1001", "000D6F00004A5301", 0, True, "1.4", True)
+        Dim shown As String = ""
+        ProgramData.DiscoveryUpdate = New Action(Of String, Boolean, Boolean, Boolean)(Sub(text, a, b, c) shown = text)
+        ' A USB-detected reply (command 29), then the scene table of scene 5 in the same chunk.
+        Dim table As String = Bytes(0, 255, 34, 34, 0, 5, 0, 40, 0, 5, 0, 3) & New String(Chr(0), 30)
+        ProgramParser.parseData("^" & Chr(12) & " 0x1001 0001  0000  00001D  0000 " & vbCrLf &
+                                "^" & Chr(12) & " 0x1001 0001  002A  000019  0000 " & table & vbCrLf)
+        Assert.Equal("External Bridge", shown)
+        Assert.Equal(40, gulfstream.SceneList(gulfstream.getSceneID(5)).loads(0).Level)
+        gulfstream.Dispose()
+    End Sub
+
     ' ---- network commands ----
 
     <Fact>
@@ -175,6 +192,32 @@ Public Class SlipTests
             End SyncLock
             comm.Dispose()
         End Using
+    End Sub
+
+    <Fact>
+    Public Sub BootloadThatNeverStartsAsksTheGatewayToBeginAgain()
+        Using gateway As New ConnectionTests.StandIn("--devices dimmer --joined")
+            Dim comm As New Comm()
+            comm.SystemType = 0
+            comm.CommPort = gateway.Port
+            comm.BaudRate = 115200
+            comm.OpenPort()
+            comm.TestConnection()
+            Dim image As String = Path.Combine(gateway.folder, "dimmer.ebl")
+            File.WriteAllBytes(image, New Byte(299) {})
+            Dim failed As New ManualResetEvent(False)
+            ' No beginBootloader went first, so nothing answers 'C' and the transfer fails after 20 s.
+            comm.StartDeviceBootload(image, Nothing, Nothing, Nothing, Sub(s, e) failed.Set())
+            Assert.True(failed.WaitOne(30000), gateway.ReadLog())
+            Assert.True(gateway.WaitForLog("<< beginBootloader 3 ""FFFFFFFFFFFFFFFF""\r"), gateway.ReadLog())
+            comm.Dispose()
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub CommandEndedAfterAnEarlierOneIsFoundInTheBuffer()
+        Assert.True(Comm_Functions.boolCommand("OK", "A^OK^"))
+        Assert.False(Comm_Functions.boolCommand("OK", "A^OK"))
     End Sub
 
     ' ---- helpers ----
