@@ -738,7 +738,7 @@ namespace Infragistics.Excel
 
 		/// <summary>
 		/// A COLINFO goes out only for columns that differ from the default in width, collapse
-		/// state, outline or format.
+		/// state, hidden state, outline or format.
 		/// </summary>
 		private static void WriteColumnInfo(TemporaryWriterData writerData, Worksheet ws, BIFFRecordset brs)
 		{
@@ -758,6 +758,7 @@ namespace Infragistics.Excel
 				// if none are non-default: skip 'em
 				if ((columnWidth != ws.DefaultColumnWidth)
 					|| !column.Expanded 
+					|| column.Hidden
 					|| column.OutlineLevel != 0
 					|| !cellFormatPxy.HasDefaultValue)
 				{

@@ -64,6 +64,50 @@ namespace Controls.Tests
             Assert.Equal((uint)bofPositions[1], sheetPosition);
         }
 
+        // A hidden column of the default width gets a COLINFO that says it is hidden.
+        [Fact]
+        public void AHiddenColumnOfTheDefaultWidthIsWrittenHidden()
+        {
+            Workbook workbook = new Workbook();
+            Worksheet sheet = workbook.Worksheets.Add("Rooms");
+            sheet.Rows[0].Cells[2].Value = "Kitchen";
+            sheet.Columns[1].Hidden = true;
+
+            byte[] stream = WorkbookStream(workbook);
+            int colinfo = FindRecord(stream, 0x007D);
+
+            Assert.True(colinfo >= 0, "no COLINFO");
+            Assert.Equal(1, BitConverter.ToUInt16(stream, colinfo + 4));
+            Assert.Equal(1, BitConverter.ToUInt16(stream, colinfo + 12) & 0x0001);
+        }
+
+        private static byte[] WorkbookStream(Workbook workbook)
+        {
+            MemoryStream file = new MemoryStream();
+            BIFF8Writer.WriteWorkbookToStreamEx(workbook, file);
+            using (RootStorage root = RootStorage.Open(new MemoryStream(file.ToArray()), StorageModeFlags.None))
+            using (CfbStream workbookStream = root.OpenStream("Workbook"))
+            {
+                byte[] stream = new byte[workbookStream.Length];
+                int read = 0;
+                while (read < stream.Length)
+                    read += workbookStream.Read(stream, read, stream.Length - read);
+                return stream;
+            }
+        }
+
+        // The position of the first record with the id, or -1.
+        private static int FindRecord(byte[] stream, int id)
+        {
+            for (int position = 0; position + 4 <= stream.Length && stream[position] + stream[position + 1] != 0; )
+            {
+                if (BitConverter.ToUInt16(stream, position) == id)
+                    return position;
+                position += 4 + BitConverter.ToUInt16(stream, position + 2);
+            }
+            return -1;
+        }
+
         // The names with a repeat count where a record follows itself: "FONT*4".
         private static string Runs(List<string> names)
         {
