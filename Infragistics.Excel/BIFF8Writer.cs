@@ -896,7 +896,10 @@ namespace Infragistics.Excel
 						row == cellRegion.FirstRow &&
 						column == cellRegion.FirstColumn)
 					{
-						typeName = cell.Value.GetType().FullName;
+                        if (cell.Value is Enum)
+							typeName = "System.Enum";
+						else
+							typeName = cell.Value.GetType().FullName;
                     }
 				}
 				else

@@ -81,6 +81,22 @@ namespace Controls.Tests
             Assert.Equal(1, BitConverter.ToUInt16(stream, colinfo + 12) & 0x0001);
         }
 
+        // An enum value in the top-left cell of a merged region is written as its name, as in a cell
+        // of its own.
+        [Fact]
+        public void AnEnumInAMergedRegionIsWrittenAsItsName()
+        {
+            Workbook workbook = new Workbook();
+            Worksheet sheet = workbook.Worksheets.Add("Rooms");
+            sheet.MergedCellsRegions.Add(new WorksheetMergedCellsRegion(sheet, 0, 0, 0, 1));
+            sheet.Rows[0].Cells[0].Value = DayOfWeek.Monday;
+
+            byte[] stream = WorkbookStream(workbook);
+
+            Assert.True(FindRecord(stream, 0x00FD) >= 0, "no LABELSST");
+            Assert.Contains("Monday", System.Text.Encoding.ASCII.GetString(stream));
+        }
+
         private static byte[] WorkbookStream(Workbook workbook)
         {
             MemoryStream file = new MemoryStream();
