@@ -148,6 +148,8 @@ namespace Infragistics.Win.FormattedLinkLabel
 				// outside the range of text represented by the current element.
 				if ( selectionRange.IntersectsWith( nodeCaretRange ) )
 				{
+					selectionRange.Intersect( nodeCaretRange );
+
 					// Adjust the range to be relative to the beginning of this element's
 					// caret range.
 					selectionRange.Offset( -nodeCaretRange.Start );
