@@ -519,8 +519,8 @@ namespace Infragistics.Win.UltraWinSchedule.MonthViewSingle
 							continue;
 
                         // Note elements are looked up across the whole month area rather than
-                        // among this day's old children. They are also never added to this day's
-                        // ChildElements here, unlike holidays and appointments.
+                        // among this day's old children. Unlike holidays and appointments, they
+                        // belong to the week element's ChildElements, where a new one is added.
                         NoteUIElement noteUIElement = GetNoteUIElement(oldChildElements, note);
 
                         if (noteUIElement != null)
@@ -564,6 +564,9 @@ namespace Infragistics.Win.UltraWinSchedule.MonthViewSingle
                             }
 
                             noteUIElement.Rect = nextActivityArea;
+
+                            if (!weekUIElement.ChildElements.Contains(noteUIElement))
+                                weekUIElement.ChildElements.Add(noteUIElement);
 
                             // reduce the day area to by the heigh of appointment the current apointment
                             // in some cases only that portion of the appointment will be renderd in this day leaving some extra space
