@@ -896,7 +896,7 @@ namespace Infragistics.Excel
 						row == cellRegion.FirstRow &&
 						column == cellRegion.FirstColumn)
 					{
-                        if (cell.Value is Enum)
+						if (cell.Value is Enum)
 							typeName = "System.Enum";
 						else
 							typeName = cell.Value.GetType().FullName;
