@@ -63,27 +63,19 @@ Public Class SceneTests
                 window.Form.ToolStripButton1.PerformClick()
                 Assert.True(window.WaitFor(Function() Not GlobalData.ReportIn, 25000), "the report-in did not end")
                 Dim shown As New List(Of String)
-                window.Dialog(Sub() window.Form.ErrorReportToolStripMenuItem.PerformClick(),
-                    Sub()
-                        Dim form As ErrorReportFrm = window.Shown(Of ErrorReportFrm)()
-                        form.Invoke(New MethodInvoker(
-                            Sub()
-                                shown.Add(form.UltraGrid1(0, 0) & " " & form.UltraGrid1(0, 1))
-                                form.UltraGrid1.NavigateTo(0, "parent2Child")
-                                shown.Add(form.UltraGrid1(0, 0) & " " & form.UltraGrid1(0, 1))
-                                form.UltraButton1.PerformClick()
-                            End Sub))
+                InErrorReport(window,
+                    Sub(form)
+                        shown.Add(form.UltraGrid1(0, 0) & " " & form.UltraGrid1(0, 1))
+                        form.UltraGrid1.NavigateTo(0, "parent2Child")
+                        shown.Add(form.UltraGrid1(0, 0) & " " & form.UltraGrid1(0, 1))
+                        form.UltraButton1.PerformClick()
                     End Sub)
                 Assert.Equal({"0x1002 ""Dimmer 2"" has 1 configuration error.", "0x1002 There are scene name inconsistencies with scene ""Scene 4 of 1"""}, shown.ToArray())
 
-                window.Dialog(Sub() window.Form.ErrorReportToolStripMenuItem.PerformClick(),
-                    Sub()
-                        Dim form As ErrorReportFrm = window.Shown(Of ErrorReportFrm)()
-                        form.Invoke(New MethodInvoker(
-                            Sub()
-                                shown.Add(form.UltraGrid1.BindingContext(form.UltraGrid1.DataSource, form.UltraGrid1.DataMember).Count.ToString)
-                                form.Close()
-                            End Sub))
+                InErrorReport(window,
+                    Sub(form)
+                        shown.Add(form.UltraGrid1.BindingContext(form.UltraGrid1.DataSource, form.UltraGrid1.DataMember).Count.ToString)
+                        form.Close()
                     End Sub)
                 Assert.Equal("0", shown(2))
             End Using
@@ -105,19 +97,24 @@ Public Class SceneTests
             gulfstream.DeviceList(1).Active = False
             gulfstream.DeviceList(2) = Nothing
             Dim shown As New List(Of String)
-            window.Dialog(Sub() window.Form.ErrorReportToolStripMenuItem.PerformClick(),
-                Sub()
-                    Dim form As ErrorReportFrm = window.Shown(Of ErrorReportFrm)()
-                    form.Invoke(New MethodInvoker(
-                        Sub()
-                            shown.Add(form.UltraGrid1.BindingContext(form.UltraGrid1.DataSource, form.UltraGrid1.DataMember).Count.ToString)
-                            form.UltraGrid1.NavigateTo(0, "parent2Child")
-                            shown.Add(form.UltraGrid1(0, 0) & " " & form.UltraGrid1(0, 1))
-                            form.UltraButton1.PerformClick()
-                        End Sub))
+            InErrorReport(window,
+                Sub(form)
+                    shown.Add(form.UltraGrid1.BindingContext(form.UltraGrid1.DataSource, form.UltraGrid1.DataMember).Count.ToString)
+                    form.UltraGrid1.NavigateTo(0, "parent2Child")
+                    shown.Add(form.UltraGrid1(0, 0) & " " & form.UltraGrid1(0, 1))
+                    form.UltraButton1.PerformClick()
                 End Sub)
             Assert.Equal({"1", "0x1001 There are floor name inconsistencies with floor Floor 3"}, shown.ToArray())
         End Using
+    End Sub
+
+    ''' <summary>Opens the error report from the main window's menu and runs read on its thread.</summary>
+    Private Shared Sub InErrorReport(ByVal window As MainWindowTests.Window, ByVal read As Action(Of ErrorReportFrm))
+        window.Dialog(Sub() window.Form.ErrorReportToolStripMenuItem.PerformClick(),
+            Sub()
+                Dim form As ErrorReportFrm = window.Shown(Of ErrorReportFrm)()
+                form.Invoke(New MethodInvoker(Sub() read(form)))
+            End Sub)
     End Sub
 
 End Class

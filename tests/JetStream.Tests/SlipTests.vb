@@ -167,12 +167,7 @@ Public Class SlipTests
     <Fact>
     Public Sub BootloadHandsOnExactlyTheBytesRead()
         Using gateway As New ConnectionTests.StandIn("--devices dimmer --joined")
-            Dim comm As New Comm()
-            comm.SystemType = 0
-            comm.CommPort = gateway.Port
-            comm.BaudRate = 115200
-            comm.OpenPort()
-            comm.TestConnection()
+            Dim comm As Comm = ConnectComm(gateway)
             Dim received As New List(Of Byte)
             AddHandler comm.DataReceived, Sub(sender As Object, e As JalreLix.Communications.DataSent_or_ReceivedEventArgs)
                                               SyncLock received
@@ -197,12 +192,7 @@ Public Class SlipTests
     <Fact>
     Public Sub BootloadThatNeverStartsAsksTheGatewayToBeginAgain()
         Using gateway As New ConnectionTests.StandIn("--devices dimmer --joined")
-            Dim comm As New Comm()
-            comm.SystemType = 0
-            comm.CommPort = gateway.Port
-            comm.BaudRate = 115200
-            comm.OpenPort()
-            comm.TestConnection()
+            Dim comm As Comm = ConnectComm(gateway)
             Dim image As String = Path.Combine(gateway.folder, "dimmer.ebl")
             File.WriteAllBytes(image, New Byte(299) {})
             Dim failed As New ManualResetEvent(False)
@@ -221,6 +211,17 @@ Public Class SlipTests
     End Sub
 
     ' ---- helpers ----
+
+    ''' <summary>The gateway link alone (002's Comm), its port open and the probe answered.</summary>
+    Private Shared Function ConnectComm(ByVal gateway As ConnectionTests.StandIn) As Comm
+        Dim comm As New Comm()
+        comm.SystemType = 0
+        comm.CommPort = gateway.Port
+        comm.BaudRate = 115200
+        comm.OpenPort()
+        comm.TestConnection()
+        Return comm
+    End Function
 
     ''' <summary>GulfStreamCL connected to the stand-in, with the program's parser on its replies.</summary>
     Private Shared Function ConnectProgram(ByVal gateway As ConnectionTests.StandIn) As GulfStreamCL
