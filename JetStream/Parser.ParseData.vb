@@ -1541,6 +1541,9 @@ Partial Module Parser
                                     End If
 
                                 End If
+                                If Not deviceid > -1 Then
+                                    Exit Select
+                                End If
 
                                 If gulfstreamcl.DeviceList(deviceid).Type = 1 Or gulfstreamcl.DeviceList(deviceid).Type = 3 Then
                                     If buttonid = 2 And Not CurrentForm Is Nothing Then
@@ -1656,7 +1659,7 @@ Partial Module Parser
                                                 Dim position As Integer = gulfstreamcl.SceneList(sceneid).AddDevice(i, gulfstreamcl.DeviceList(i), brightness, fadetime, delay)
                                                 gulfstreamcl.GetScene(sceneid, i, 20)
                                             End If
-                                        ElseIf gulfstreamcl.SceneList(sceneid).Name = "@$PS" Then
+                                        ElseIf i > -1 AndAlso gulfstreamcl.SceneList(sceneid).Name = "@$PS" Then
                                             If sceneid > -1 Then
                                                 gulfstreamcl.SceneList(sceneid).Hash = temphash
                                                 Dim brightness As Integer = Asc(strIn.Substring(j + 6 + z, 1)) * 256
@@ -2285,6 +2288,9 @@ Partial Module Parser
                                 Dim j As Integer = intStart + 35
                                 Dim i As Integer = gulfstreamcl.getDeviceID(makoid, 0)
                                 gulfstreamcl.RemoveCommand(makoid, 274, False)
+                                If Not i > -1 Then
+                                    Exit Select
+                                End If
                                 gulfstreamcl.DeviceList(i).DLSavingsBeginSunday = Asc(strIn.Substring(j, 1))
                                 gulfstreamcl.DeviceList(i).DLSavingsBeginMonth = Asc(strIn.Substring(j + 1, 1))
                                 gulfstreamcl.DeviceList(i).DLSavingsEndSunday = Asc(strIn.Substring(j + 2, 1))

@@ -123,6 +123,21 @@ Public Class SlipTests
         gulfstream.Dispose()
     End Sub
 
+    <Fact>
+    Public Sub RepliesFromADeviceNotInTheListAreLeftWithoutAnError()
+        Using window As New MainWindowTests.Window("")
+            Dim report As Thread = ProgramParser.displayMsgThread
+            ' From 0x9999: a button's settings (17), a scene list naming an unknown scene (25), daylight saving (275).
+            ProgramParser.parseData("^" & Chr(12) & " 0x9999 0001  002A  000011  0000 " & Bytes(2, 0, 0, 0) & vbCrLf &
+                                    "^" & Chr(12) & " 0x9999 0001  002A  000019  0000 " & Bytes(0, 255, 17, 17, 119, 119) & New String(Chr(0), 36) & vbCrLf &
+                                    "^" & Chr(12) & " 0x9999 0001  002A  000113  0000 " & Bytes(2, 3, 1, 11) & vbCrLf)
+            ' The parser reports an error on a thread of its own, ended here before it shows.
+            Dim shown As Thread = ProgramParser.displayMsgThread
+            If shown IsNot report Then shown.Abort()
+            Assert.Same(report, shown)
+        End Using
+    End Sub
+
     ' ---- network commands ----
 
     <Fact>
