@@ -355,8 +355,12 @@ Public Class TestEventFrm
             End If
 
         Catch ex As Exception
-            ' Outside DebugMode, any failure here leaves the form and the device clock unchanged
-            ' without a message.
+            ' The failure takes the place of the test's status, as the device clock may not have
+            ' been set. Finished still sets the clock back.
+            lblStatus.Text = "The event could not be tested: " & ex.Message
+            lblStatus.Appearance.TextHAlign = Infragistics.Win.HAlign.Center
+            lblStatus.Appearance.TextVAlign = Infragistics.Win.VAlign.Middle
+            lblStatus.Size = New Size(406, 110)
             If DebugMode Then
                 MsgBox(ex.ToString)
             End If

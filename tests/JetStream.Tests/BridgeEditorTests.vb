@@ -56,6 +56,16 @@ Public Class BridgeEditorTests
                     End Sub)
                 Assert.True(window.Logged(gateway, "clock set to"), gateway.ReadLog())
                 Assert.EndsWith(" 19:29:55", gateway.LogLines("clock set to")(0))
+                ' An event of no month has no date to test on: the form says so in place of the test's status.
+                GlobalData.gulfstreamcl.DeviceList(0).eventlist(0).Months = New String("0"c, 12)
+                window.Dialog(Sub() window.ClickTool(editor, "Test Event"),
+                    Sub()
+                        Dim box As Form = window.Shown(Of Form)()
+                        box.Invoke(New MethodInvoker(Sub() box.DialogResult = DialogResult.OK))
+                        Dim form As TestEventFrm = window.Shown(Of TestEventFrm)()
+                        Assert.StartsWith("The event could not be tested", MainWindowTests.Window.OnItsThread(form, Function() form.lblStatus.Text))
+                        form.Invoke(New MethodInvoker(AddressOf form.Close))
+                    End Sub)
 
                 ' Summer time from the second Sunday of March to the first Sunday of November.
                 window.Dialog(Sub() window.ClickTool(editor, "Third Party Settings"),
