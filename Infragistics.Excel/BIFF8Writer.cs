@@ -64,7 +64,16 @@ namespace Infragistics.Excel
 		{
 			TemporaryWriterData wd = new TemporaryWriterData(workbook);
 
-			WorkbookToBIFF(wd);
+			try
+			{
+				WorkbookToBIFF(wd);
+			}
+			catch
+			{
+				// A build that fails partway has tagged formats and fonts too.
+				EraseTemporaryData(wd);
+				throw;
+			}
 			wd.MainBIFFStream.FixInternalFilePointers();
     
 			using (System.IO.MemoryStream ms = new System.IO.MemoryStream())
@@ -301,7 +310,16 @@ namespace Infragistics.Excel
 			// performs no size check.
 			TemporaryWriterData wd = new TemporaryWriterData(workbook);
 
-			WorkbookToBIFF(wd);
+			try
+			{
+				WorkbookToBIFF(wd);
+			}
+			catch
+			{
+				// A build that fails partway has tagged formats and fonts too.
+				EraseTemporaryData(wd);
+				throw;
+			}
 			wd.MainBIFFStream.FixInternalFilePointers();
 
 			MemoryStream ms = new MemoryStream();

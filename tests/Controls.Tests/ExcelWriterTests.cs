@@ -97,6 +97,26 @@ namespace Controls.Tests
             Assert.Contains("Monday", System.Text.Encoding.ASCII.GetString(stream));
         }
 
+        // A save that failed partway leaves no format numbers behind: the next save writes the XF
+        // that its date cell refers to.
+        [Fact]
+        public void ASaveAfterAFailedOneWritesTheFormatOfItsDateCell()
+        {
+            Workbook workbook = new Workbook();
+            Worksheet sheet = workbook.Worksheets.Add("Events");
+            sheet.Rows[0].Cells[0].Value = new DateTime(2025, 1, 16, 19, 30, 0);
+            sheet.Rows[0].Cells[1].Value = Guid.Empty;
+            Assert.ThrowsAny<Exception>(() => WorkbookStream(workbook));
+            sheet.Rows[0].Cells[1].Value = "Porch";
+
+            byte[] stream = WorkbookStream(workbook);
+
+            int xfs = 0;
+            for (int position = FindRecord(stream, 0x00E0); BitConverter.ToUInt16(stream, position) == 0x00E0; position += 4 + BitConverter.ToUInt16(stream, position + 2))
+                xfs++;
+            Assert.Equal(22, xfs);
+        }
+
         private static byte[] WorkbookStream(Workbook workbook)
         {
             MemoryStream file = new MemoryStream();
