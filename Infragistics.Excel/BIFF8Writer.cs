@@ -64,16 +64,7 @@ namespace Infragistics.Excel
 		{
 			TemporaryWriterData wd = new TemporaryWriterData(workbook);
 
-			try
-			{
-				WorkbookToBIFF(wd);
-			}
-			catch
-			{
-				// A build that fails partway has tagged formats and fonts too.
-				EraseTemporaryData(wd);
-				throw;
-			}
+			WorkbookToBIFF(wd);
 			wd.MainBIFFStream.FixInternalFilePointers();
     
 			using (System.IO.MemoryStream ms = new System.IO.MemoryStream())
@@ -310,16 +301,7 @@ namespace Infragistics.Excel
 			// performs no size check.
 			TemporaryWriterData wd = new TemporaryWriterData(workbook);
 
-			try
-			{
-				WorkbookToBIFF(wd);
-			}
-			catch
-			{
-				// A build that fails partway has tagged formats and fonts too.
-				EraseTemporaryData(wd);
-				throw;
-			}
+			WorkbookToBIFF(wd);
 			wd.MainBIFFStream.FixInternalFilePointers();
 
 			MemoryStream ms = new MemoryStream();
@@ -351,6 +333,10 @@ namespace Infragistics.Excel
 		/// </summary>
 		private static void WorkbookToBIFF(TemporaryWriterData wd)
 		{
+			// Tags left by an earlier build that failed partway are cleared, so this one numbers
+			// its formats and fonts from the start.
+			EraseTemporaryData(wd);
+
 			// The worksheets come in two parts: the globals first, then each sheet's records.
 
 			BIFFRecordset[] worksheetInternals = new BIFFRecordset[wd.Workbook.Worksheets.Count];
